@@ -1,0 +1,57 @@
+Partial Class LibraryExplorer
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents ImageTab As System.Windows.Forms.ImageList
+    Private WithEvents SplitButtonImages As System.Windows.Forms.ImageList
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ModelCodeToolStripMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ModelFamilyToolStripMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuListViewMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents SearchCompModelCodeToolStripMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewModelPropToolStripViewData As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewDataSheetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents LblHelp As System.Windows.Forms.Label
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabInsert As System.Windows.Forms.TabPage
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents TxtTreePath As System.Windows.Forms.TextBox
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents TabPort As System.Windows.Forms.TabPage
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents ImageList2 As System.Windows.Forms.ImageList
+    Friend WithEvents ContextMenuStripFolder As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AddNewFolderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RenameToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PanelPort As System.Windows.Forms.Panel
+    Friend WithEvents PanelConfigurePort As System.Windows.Forms.Panel
+    Friend WithEvents butPortDataclear As System.Windows.Forms.Button
+    Friend WithEvents ChkClearData As System.Windows.Forms.CheckBox
+    Friend WithEvents ButtResetPortGrid As System.Windows.Forms.Button
+    Friend WithEvents ComboPortSize As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboPortType As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents RadReturnLine As System.Windows.Forms.RadioButton
+    Friend WithEvents RadPressureLine As System.Windows.Forms.RadioButton
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents PictureBoxCollapse As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBoxExpand As System.Windows.Forms.PictureBox
+    Friend WithEvents ChkReplacePort As System.Windows.Forms.CheckBox
+    Friend WithEvents ChkMiddleAligned As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripPort As System.Windows.Forms.ToolStrip
+    Friend WithEvents ListViewPort As JalmeLia.HyDrawSymbolListView
+    Friend WithEvents TxtPortName As System.Windows.Forms.ComboBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents PanelPortEdit As System.Windows.Forms.Panel
+    Friend WithEvents Panel15 As System.Windows.Forms.Panel
+    Friend WithEvents DataGridPort As System.Windows.Forms.DataGridView
+    Friend WithEvents TabSubstem As System.Windows.Forms.TabPage
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents SplitContainerSubSystemMain As System.Windows.Forms.SplitContainer
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents PanelSubSystemSearch As System.Windows.Forms.Panel
+    Friend WithEvents PanelSubSysSrchBtm As System.Windows.Forms.Panel
+    Friend WithEvents BtnSearchSubSystem As System.Windows.Forms.Button
+End Class

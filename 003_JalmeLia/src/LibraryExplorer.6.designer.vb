@@ -1,0 +1,53 @@
+Partial Class LibraryExplorer
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents BtnResetSubSystem As System.Windows.Forms.Button
+    Friend WithEvents Panel19 As System.Windows.Forms.Panel
+    Friend WithEvents PanelSubSystemLibrary As System.Windows.Forms.Panel
+    Friend WithEvents SplitContainerSubsysMainBottom As System.Windows.Forms.SplitContainer
+    Friend WithEvents SplitContainerSubSysLibrary As System.Windows.Forms.SplitContainer
+    Friend WithEvents TreeViewSubSystem As System.Windows.Forms.TreeView
+    Friend WithEvents ListViewSusSystem As HyDrawSymbolListView
+    Friend WithEvents ChkBxSubSysExplode As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelSubSystemLibManager As System.Windows.Forms.Panel
+    Friend WithEvents Panel23 As System.Windows.Forms.Panel
+    Friend WithEvents SplitContainerSubsysSearch As System.Windows.Forms.SplitContainer
+    Friend WithEvents HyDrawSubSysListViewSearch As HyDrawSymbolListView
+    Friend WithEvents Panel25 As System.Windows.Forms.Panel
+    Friend WithEvents ChkSubSystemSearchExploded As System.Windows.Forms.CheckBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents GroupLineSubsystem As HyDrawControls.GroupLine
+    Friend WithEvents Panel26 As System.Windows.Forms.Panel
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents PicCloseSubSysResult As PictureBox
+    Friend WithEvents ExpandToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents CollapseToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents UpdateToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents SplitContainerMain As SplitContainer
+    Friend WithEvents PanelTop As Panel
+    Friend WithEvents PanelLibrary As Panel
+    Friend WithEvents PanelInsideComponentLibrary As Panel
+    Friend WithEvents SplitContainerInsertComponent As SplitContainer
+    Friend WithEvents SplitContainerLibrary As SplitContainer
+    Friend WithEvents PanelInfo As Panel
+    Friend WithEvents PictureBox3 As PictureBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents LSviewMenuSymbol As HyDrawSymbolListView
+    Friend WithEvents PanelLibraryManage As Panel
+    Friend WithEvents Label4 As Label
+    Friend WithEvents tbSymols As ToolStrip
+    Friend WithEvents AddNewFolderDrpDown As ToolStripDropDownButton
+    Friend WithEvents tsbAddNewFolder As ToolStripMenuItem
+    Friend WithEvents tsbRenameFolder As ToolStripMenuItem
+    Friend WithEvents tsbDeleteFolderBut As ToolStripMenuItem
+    Friend WithEvents PictBoxUp As Button
+    Friend WithEvents ComLibrary As ComboBox
+    Friend WithEvents PanelSearchResult As Panel
+    Friend WithEvents SplitContainerSearch As SplitContainer
+    Friend WithEvents lblResultStatus As Label
+    Friend WithEvents PanelSearchClose As Panel
+    Friend WithEvents LabelSearchResult As Label
+    Friend WithEvents PictureBoxClose As PictureBox
+    Friend WithEvents Panel2 As Panel
+    Friend WithEvents SerchresultMsg As Label
+End Class

@@ -1,0 +1,52 @@
+Partial Class LibraryExplorer
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents BtnViewDatatSheet As Button
+    Friend WithEvents BtnViewModelProp As Button
+    Friend WithEvents BtnSearchModelCode As Button
+    Friend WithEvents BtnBack As Button
+    Friend WithEvents PictureBoxClrSymbolSearch As PictureBox
+    Friend WithEvents PanelLSMenuView As Panel
+    Friend WithEvents PanelReplaceChk As Panel
+    Friend WithEvents Panel9 As Panel
+    Friend WithEvents Panel11 As Panel
+    Friend WithEvents PanelAdvSearch As Panel
+    Friend WithEvents BlbAdvSearch As Label
+    Friend WithEvents PictureBox2 As PictureBox
+    Friend WithEvents ToolStrip1 As ToolStrip
+    Friend WithEvents BtnEditMode As ToolStripButton
+    Friend WithEvents EditImageList As ImageList
+    Friend WithEvents tsbMoveUp As ToolStripButton
+    Friend WithEvents tsbMoveDown As ToolStripButton
+    Friend WithEvents tsbFolderSeperator As ToolStripSeparator
+    Friend WithEvents tsbSymbolSeperator As ToolStripSeparator
+    Friend WithEvents LblSerachColapse As Button
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Panel12 As Panel
+    Friend WithEvents BtnShowLinkedModel As Button
+    Friend WithEvents PanelEditControls As LightBorderPanel
+    Friend WithEvents Btn_AddSymbol As ToolStripButton
+    Friend WithEvents PanelAdvControlSubSystem As Panel
+    Friend WithEvents ToolStripSubSystem As ToolStrip
+    Friend WithEvents Btn_AddNewFolder_SubSystem As ToolStripButton
+    Friend WithEvents Btn_RenameFolder_SubSystem As ToolStripButton
+    Friend WithEvents Btn_DeleteFolder_SubSystem As ToolStripButton
+    Friend WithEvents Btn_AddSubSymbol_SubSystem As ToolStripButton
+    Friend WithEvents Btn_BuildnewSymbol_SubSystem As ToolStripButton
+    Friend WithEvents Btn_EditSymbol_SubSymbol As ToolStripButton
+    Friend WithEvents Btn_DeleteSymbol_SubSystem As ToolStripButton
+    Friend WithEvents AddNewFolderDrpDownSubSys As ToolStripDropDownButton
+    Friend WithEvents tsbAddNewFolderSubSys As ToolStripMenuItem
+    Friend WithEvents tsbRenameFolderSubSys As ToolStripMenuItem
+    Friend WithEvents tsbDeleteFolderButSubSys As ToolStripMenuItem
+    Friend WithEvents AddNewSubSysDrpDown As ToolStripDropDownButton
+    Friend WithEvents tsbAddNewSubSys As ToolStripMenuItem
+    Friend WithEvents tsbBuildNewSubSys As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents tsbAddDWGSubSys As ToolStripMenuItem
+    Friend WithEvents tsbEditSubSys As ToolStripMenuItem
+    Friend WithEvents tsbDeleteSubSys As ToolStripMenuItem
+    Friend WithEvents PanelAdvSearchSubsystem As Panel
+    Friend WithEvents PictureBoxCloseSubsystem As PictureBox
+    Friend WithEvents Label6 As Label
+End Class
