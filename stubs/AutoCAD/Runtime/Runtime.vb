@@ -1,0 +1,187 @@
+' Stand-in for the AutoCAD API (not AutoCAD): Autodesk.AutoCAD.Runtime (command attributes, extension loading, errors, RX classes).
+Imports System.Reflection
+
+Namespace Autodesk.AutoCAD.Runtime
+    <Flags> Public Enum CommandFlags
+        Modal = 0
+        Transparent = 1
+        UsePickSet = 2
+        Redraw = 4
+        NoPerspective = 8
+        NoMultiple = 16
+        NoTileMode = 32
+        NoPaperSpace = 64
+        NoOem = 256
+        Undefined = 512
+        InProgress = 1024
+        Defun = 2048
+        NoNewStack = 65536
+        NoInternalLock = 131072
+        DocReadLock = 524288
+        DocExclusiveLock = 1048576
+        Session = 2097152
+        Interruptible = 4194304
+        NoHistory = 8388608
+        NoUndoMarker = 16777216
+        NoBlockEditor = 33554432
+    End Enum
+
+    <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
+    Public Class CommandMethodAttribute
+        Inherits Attribute
+        Public ReadOnly Property GlobalName As String
+        Public ReadOnly Property Flags As CommandFlags
+        Public ReadOnly Property GroupName As String
+        Public Sub New(globalName As String)
+            Me.GlobalName = globalName
+        End Sub
+        Public Sub New(globalName As String, flags As CommandFlags)
+            Me.GlobalName = globalName : Me.Flags = flags
+        End Sub
+        Public Sub New(groupName As String, globalName As String, localizedNameId As String, flags As CommandFlags)
+            Me.GroupName = groupName : Me.GlobalName = globalName : Me.Flags = flags
+        End Sub
+    End Class
+
+    <AttributeUsage(AttributeTargets.Assembly, AllowMultiple:=True)>
+    Public Class CommandClassAttribute
+        Inherits Attribute
+        Public ReadOnly Property Type As Type
+        Public Sub New(t As Type)
+            Type = t
+        End Sub
+    End Class
+
+    <AttributeUsage(AttributeTargets.Assembly)>
+    Public Class ExtensionApplicationAttribute
+        Inherits Attribute
+        Public ReadOnly Property Type As Type
+        Public Sub New(t As Type)
+            Type = t
+        End Sub
+    End Class
+
+    Public Interface IExtensionApplication
+        Sub Initialize()
+        Sub Terminate()
+    End Interface
+
+    Public Enum ErrorStatus
+        OK = 0
+        NotImplementedYet = 3
+        InvalidInput = 5
+        KeyNotFound = 52
+        DuplicateKey = 53
+        InvalidKey = 54
+        NullObjectId = 59
+        WasErased = 64
+        NotOpenForWrite = 71
+        DuplicateRecordName = 98
+        InvalidIndex = 60
+        FileNotFound = 101
+        NoActiveTransactions = 326
+        NotInDatabase = 19
+        WrongObjectType = 18
+        BadDxfSequence = 200
+        UserBreak = 80
+        FilerError = 102
+        InvalidExtents = 144
+        UnknownHandle = 30
+        NotApplicable = 9
+    End Enum
+
+    Public Class Exception
+        Inherits System.Exception
+        Public ReadOnly Property ErrorStatus As ErrorStatus
+        Public Sub New()
+            MyBase.New("eGeneralModelingFailure")
+        End Sub
+        Public Sub New(status As ErrorStatus)
+            MyBase.New("e" & status.ToString())
+            ErrorStatus = status
+        End Sub
+        Public Sub New(status As ErrorStatus, message As String)
+            MyBase.New(message)
+            ErrorStatus = status
+        End Sub
+    End Class
+
+    Public Class RXObject
+        Implements IDisposable
+        Public Shared Function GetClass(t As Type) As RXClass
+            Return RXClass.Of(t)
+        End Function
+        Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+        Public ReadOnly Property IsDisposed As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+    End Class
+
+    Public Class RXClass
+        Private Shared ReadOnly known As New Dictionary(Of Type, RXClass)
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property DxfName As String
+        Public ReadOnly Property ClrType As Type
+        Private Sub New(t As Type)
+            ClrType = t
+            Name = "AcDb" & t.Name
+            Dim dxf = t.GetField("DxfNameOfType", BindingFlags.Public Or BindingFlags.Static)
+            DxfName = If(dxf IsNot Nothing, CStr(dxf.GetValue(Nothing)), t.Name.ToUpperInvariant())
+        End Sub
+        Public Shared Function [Of](t As Type) As RXClass
+            SyncLock known
+                Dim c As RXClass = Nothing
+                If Not known.TryGetValue(t, c) Then c = New RXClass(t) : known(t) = c
+                Return c
+            End SyncLock
+        End Function
+        Public Function IsDerivedFrom(other As RXClass) As Boolean
+            Return other IsNot Nothing AndAlso other.ClrType.IsAssignableFrom(ClrType)
+        End Function
+        Public Overrides Function ToString() As String
+            Return Name
+        End Function
+    End Class
+
+    Public NotInheritable Class ExtensionLoader
+        Private Shared ReadOnly loaded As New Dictionary(Of String, Assembly)(StringComparer.OrdinalIgnoreCase)
+        ''' Raised after an assembly is loaded and its IExtensionApplication initialized; the host registers its commands.
+        Public Shared Event AssemblyLoaded(asm As Assembly)
+        Public Shared Function IsLoaded(path As String) As Boolean
+            Return loaded.ContainsKey(IO.Path.GetFullPath(path))
+        End Function
+        Public Shared ReadOnly Property LoadedAssemblies As IEnumerable(Of Assembly)
+            Get
+                Return loaded.Values.ToList()
+            End Get
+        End Property
+        Public Shared Sub Load(path As String)
+            Dim full = IO.Path.GetFullPath(path)
+            If loaded.ContainsKey(full) Then Return
+            If Not IO.File.Exists(full) Then Throw New Exception(ErrorStatus.FileNotFound, "eFileNotFound: " & path)
+            Dim asm = Assembly.LoadFrom(full)
+            loaded(full) = asm
+            Dim appTypes As New List(Of Type)
+            For Each a As ExtensionApplicationAttribute In asm.GetCustomAttributes(GetType(ExtensionApplicationAttribute), False)
+                If a.Type IsNot Nothing Then appTypes.Add(a.Type)
+            Next
+            If appTypes.Count = 0 Then
+                Dim types As Type()
+                Try
+                    types = asm.GetTypes()
+                Catch ex As ReflectionTypeLoadException
+                    types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
+                End Try
+                appTypes.AddRange(types.Where(Function(t) t.IsClass AndAlso Not t.IsAbstract AndAlso GetType(IExtensionApplication).IsAssignableFrom(t)))
+            End If
+            RaiseEvent AssemblyLoaded(asm)
+            For Each t In appTypes
+                Dim app = DirectCast(Activator.CreateInstance(t), IExtensionApplication)
+                app.Initialize()
+            Next
+        End Sub
+    End Class
+End Namespace
