@@ -15,7 +15,9 @@ Namespace VestLocalization
             Return If(s, key)
         End Function
 
+        ''' <summary>The UI culture; en-US where the system names none (the texts are English).</summary>
         Public Function GetCurrentCulture() As CultureInfo
+            If CultureInfo.CurrentUICulture.Name = "" Then Return GetEnCurrentCulture()
             Return CultureInfo.CurrentUICulture
         End Function
 
