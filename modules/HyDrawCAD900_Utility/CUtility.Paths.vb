@@ -1,6 +1,6 @@
 Namespace HyDrawCAD900_Utility
 
-    ' The library folders: local and corporate sets kept in the registry (RegRead/RegWrite, CUtility.vb);
+    ' The library folders: local and corporate sets kept in the registry (HKCU\Software\HyDrawCAD\Settings);
     ' an unset folder defaults to the library shipped beside the program (bin\Library).
     Partial Public Class CUtility
 
@@ -13,15 +13,23 @@ Namespace HyDrawCAD900_Utility
 
         ''' <summary>A registry value; unset or blank gives the default.</summary>
         Private Shared Function LibraryValue(name As String, defaultValue As String) As String
-            Dim value As String = RegRead(name, "")
-            Return If(value.Trim = "", defaultValue, value)
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\HyDrawCAD\Settings")
+                Dim value As String = If(key Is Nothing, "", CStr(key.GetValue(name, "")))
+                Return If(value.Trim = "", defaultValue, value)
+            End Using
         End Function
+
+        Private Shared Sub SetLibraryValue(name As String, value As String)
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\HyDrawCAD\Settings")
+                key.SetValue(name, If(value, ""))
+            End Using
+        End Sub
 
         Private Shared Function DefaultFolder(kind As String) As String
             Select Case kind
-                Case "SymbolLibraryPath" : Return ShippedLibraryPath & "\Symbol Library"
-                Case "SubSystemDataPath" : Return ShippedLibraryPath & "\Subsystems"
-                Case Else : Return ShippedLibraryPath & "\Data"
+                Case "SymbolLibraryPath" : Return IO.Path.Combine(ShippedLibraryPath, "Symbol Library")
+                Case "SubSystemDataPath" : Return IO.Path.Combine(ShippedLibraryPath, "Subsystems")
+                Case Else : Return IO.Path.Combine(ShippedLibraryPath, "Data")
             End Select
         End Function
 
@@ -30,7 +38,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("IsLocalData", "True") = "True"
             End Get
             Set(value As Boolean)
-                RegWrite("IsLocalData", value.ToString)
+                SetLibraryValue("IsLocalData", value.ToString)
             End Set
         End Property
 
@@ -39,7 +47,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("LocalDataPath", DefaultFolder("DataPath"))
             End Get
             Set(value As String)
-                RegWrite("LocalDataPath", value)
+                SetLibraryValue("LocalDataPath", value)
             End Set
         End Property
 
@@ -48,7 +56,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("LocalSymbolLibraryPath", DefaultFolder("SymbolLibraryPath"))
             End Get
             Set(value As String)
-                RegWrite("LocalSymbolLibraryPath", value)
+                SetLibraryValue("LocalSymbolLibraryPath", value)
             End Set
         End Property
 
@@ -57,7 +65,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("LocalSubSystemDataPath", DefaultFolder("SubSystemDataPath"))
             End Get
             Set(value As String)
-                RegWrite("LocalSubSystemDataPath", value)
+                SetLibraryValue("LocalSubSystemDataPath", value)
             End Set
         End Property
 
@@ -66,7 +74,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("CorporateDataPath", DefaultFolder("DataPath"))
             End Get
             Set(value As String)
-                RegWrite("CorporateDataPath", value)
+                SetLibraryValue("CorporateDataPath", value)
             End Set
         End Property
 
@@ -75,7 +83,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("CorporateSymbolLibraryPath", DefaultFolder("SymbolLibraryPath"))
             End Get
             Set(value As String)
-                RegWrite("CorporateSymbolLibraryPath", value)
+                SetLibraryValue("CorporateSymbolLibraryPath", value)
             End Set
         End Property
 
@@ -84,7 +92,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("CorporateSubSystemDataPath", DefaultFolder("SubSystemDataPath"))
             End Get
             Set(value As String)
-                RegWrite("CorporateSubSystemDataPath", value)
+                SetLibraryValue("CorporateSubSystemDataPath", value)
             End Set
         End Property
 
@@ -129,7 +137,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("UseMDToolsData", "False") = "True"
             End Get
             Set(value As Boolean)
-                RegWrite("UseMDToolsData", value.ToString)
+                SetLibraryValue("UseMDToolsData", value.ToString)
             End Set
         End Property
 
@@ -138,7 +146,7 @@ Namespace HyDrawCAD900_Utility
                 Return LibraryValue("MDToolLibraryPath", "")
             End Get
             Set(value As String)
-                RegWrite("MDToolLibraryPath", value)
+                SetLibraryValue("MDToolLibraryPath", value)
             End Set
         End Property
 
