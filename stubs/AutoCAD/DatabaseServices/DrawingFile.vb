@@ -48,14 +48,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Next
             Dim dir = IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName))
             If Not IO.Directory.Exists(dir) Then IO.Directory.CreateDirectory(dir)
-            IO.File.WriteAllText(fileName, sb.ToString(), Encoding.UTF8)
+            IO.File.WriteAllText(fileName, sb.ToString(), New UTF8Encoding(False))
             Filename = fileName
         End Sub
 
         Private Sub ReadFile(fileName As String)
             If Not IO.File.Exists(fileName) Then Throw New Runtime.Exception(ErrorStatus.FileNotFound, "eFileNotFound: " & fileName)
             Dim lines = IO.File.ReadAllLines(fileName, Encoding.UTF8)
-            If lines.Length = 0 OrElse lines(0).Trim() <> FileMagic Then Throw New Runtime.Exception(ErrorStatus.FilerError, "eBadDwgHeader: " & fileName)
+            If lines.Length = 0 OrElse lines(0).Trim().TrimStart(ChrW(&HFEFF)) <> FileMagic Then Throw New Runtime.Exception(ErrorStatus.FilerError, "eBadDwgHeader: " & fileName)
             Objects.Clear()
             Dim asm = GetType(Database).Assembly
             Dim byHandle As New Dictionary(Of Long, DBObject)

@@ -189,11 +189,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Entity
         Public MustOverride Property StartPoint As Point3d
         Public MustOverride Property EndPoint As Point3d
-        Public Overridable ReadOnly Property Closed As Boolean
+        Public ReadOnly Property Closed As Boolean
             Get
-                Return False
+                Return ClosedCore()
             End Get
         End Property
+        Friend Overridable Function ClosedCore() As Boolean
+            Return False
+        End Function
     End Class
 
     Public Class Line
@@ -302,11 +305,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Set(value As Point3d)
             End Set
         End Property
-        Public Overrides ReadOnly Property Closed As Boolean
-            Get
-                Return True
-            End Get
-        End Property
+        Friend Overrides Function ClosedCore() As Boolean
+            Return True
+        End Function
         Friend Overrides Sub DoTransform(m As Matrix3d)
             C = C.TransformBy(m) : R *= ScaleOf(m) : N = N.TransformBy(m).GetNormal()
         End Sub
@@ -517,14 +518,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub SetEndWidthAt(i As Integer, w As Double)
             WillModify() : EWidths(i) = w
         End Sub
-        Public Overrides ReadOnly Property Closed As Boolean
+        Public Shadows Property Closed As Boolean
             Get
                 Return IsClosed
             End Get
+            Set(value As Boolean)
+                WillModify() : IsClosed = value
+            End Set
         End Property
-        Public Sub SetClosed(value As Boolean)
-            WillModify() : IsClosed = value
-        End Sub
+        Friend Overrides Function ClosedCore() As Boolean
+            Return IsClosed
+        End Function
         Public Property ConstantWidth As Double
             Get
                 Return ConstWidth

@@ -128,8 +128,9 @@ Namespace Autodesk.AutoCAD.Runtime
         Private Sub New(t As Type)
             ClrType = t
             Name = "AcDb" & t.Name
-            Dim dxf = t.GetField("DxfNameOfType", BindingFlags.Public Or BindingFlags.Static)
-            DxfName = If(dxf IsNot Nothing, CStr(dxf.GetValue(Nothing)), t.Name.ToUpperInvariant())
+            Dim known = {"BlockReference:INSERT", "Polyline:LWPOLYLINE", "Polyline2d:POLYLINE", "Polyline3d:POLYLINE", "DBText:TEXT", "AttributeReference:ATTRIB", "AttributeDefinition:ATTDEF", "DBPoint:POINT", "BlockTableRecord:BLOCK_RECORD", "LayerTableRecord:LAYER", "LinetypeTableRecord:LTYPE", "TextStyleTableRecord:STYLE", "RegAppTableRecord:APPID", "DBDictionary:DICTIONARY", "Xrecord:XRECORD"}
+            Dim hit = known.FirstOrDefault(Function(k) k.StartsWith(t.Name & ":"))
+            DxfName = If(hit IsNot Nothing, hit.Substring(t.Name.Length + 1), t.Name.ToUpperInvariant())
         End Sub
         Public Shared Function [Of](t As Type) As RXClass
             SyncLock known
