@@ -300,7 +300,7 @@ Namespace HyDrawCAD_CommonFunction
         End Sub
 
         Public Sub RotateBalloonsForSubSystem(ByVal doc As Document, ByVal blk As BlockReference)
-            Run(doc, Sub(tr) New SymbolProperty(doc).ReDrawSymbolsBalloons(tr, blk, True))
+            Run(doc, Sub(tr) Call New SymbolProperty(doc).ReDrawSymbolsBalloons(tr, blk, True))
         End Sub
 
         Public Sub AlignChildBalloonsAfterRotation(ByVal ids As ObjectIdCollection, ByVal tr As Transaction)
