@@ -116,14 +116,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return NodId
             End Get
         End Property
+        Public Property BlockEditorBlockName As String = ""
         Public ReadOnly Property CurrentSpaceId As ObjectId
             Get
-                Return ModelSpaceId
+                Return Table(BtId)(BlockTableRecord.ModelSpace)
             End Get
         End Property
         Friend ReadOnly Property ModelSpaceId As ObjectId
             Get
-                Return Table(BtId)(BlockTableRecord.ModelSpace)
+                Return Table(BtId).Find(BlockTableRecord.ModelSpace)
             End Get
         End Property
         Public ReadOnly Property ByLayerLinetype As ObjectId

@@ -44,7 +44,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Implements IEnumerable(Of ObjectId)
         Friend Records As New List(Of ObjectId)
         Public Property IncludingErased As Boolean
-        Private Function Find(name As String) As ObjectId
+        Friend Function Find(name As String) As ObjectId
             For Each id As ObjectId In Records
                 If Not id.IsErased AndAlso String.Equals(DirectCast(id.Obj, SymbolTableRecord).Name, name, StringComparison.OrdinalIgnoreCase) Then Return id
             Next
@@ -58,6 +58,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
         Default Public ReadOnly Property Item(name As String) As ObjectId
             Get
+                If TypeOf Me Is BlockTable AndAlso Db IsNot Nothing AndAlso Db.BlockEditorBlockName <> "" AndAlso String.Equals(name, BlockTableRecord.ModelSpace, StringComparison.OrdinalIgnoreCase) AndAlso Has(Db.BlockEditorBlockName) Then name = Db.BlockEditorBlockName
                 Dim id = Find(name)
                 If id.IsNull Then Throw New Runtime.Exception(ErrorStatus.KeyNotFound)
                 Return id

@@ -149,7 +149,6 @@ Namespace Autodesk.AutoCAD.Runtime
 
     Public NotInheritable Class ExtensionLoader
         Private Shared ReadOnly loaded As New Dictionary(Of String, Assembly)(StringComparer.OrdinalIgnoreCase)
-        ''' Raised after an assembly is loaded and its IExtensionApplication initialized; the host registers its commands.
         Public Shared Event AssemblyLoaded(asm As Assembly)
         Public Shared Function IsLoaded(path As String) As Boolean
             Return loaded.ContainsKey(IO.Path.GetFullPath(path))
