@@ -166,7 +166,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Overrides Sub Dispose()
         End Sub
 
-        ' ---- state of all persistent fields, used by transactions (undo), cloning and files
         Private Shared ReadOnly fieldCache As New Dictionary(Of Type, FieldInfo())
         Friend Shared Function StateFields(t As Type) As FieldInfo()
             SyncLock fieldCache

@@ -340,7 +340,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If Not Loading Then RaiseEvent ObjectModified(Me, New ObjectEventArgs(o))
         End Sub
 
-        ' ---- cloning between and within drawings
         Public Sub DeepCloneObjects(identifiers As ObjectIdCollection, id As ObjectId, mapping As IdMapping, deferXlation As Boolean)
             CloneInto(identifiers, id, mapping, DuplicateRecordCloning.Ignore)
         End Sub
