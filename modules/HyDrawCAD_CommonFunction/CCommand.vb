@@ -72,12 +72,13 @@ Namespace HyDrawCAD_CommonFunction
 
         ''' <summary>Asks for one symbol (ports when includePorts; connectors and envelopes when includeOthers).</summary>
         Public Shared Function SelectASymbol(ByVal doc As Document, ByRef id As ObjectId, ByVal prompt As String, ByVal includePorts As Boolean, ByVal includeOthers As Boolean) As Boolean
-            Dim opts As New PromptEntityOptions(vbLf & prompt)
+            Dim opts As New PromptSelectionOptions With {.MessageForAdding = vbLf & prompt, .SingleOnly = True}
             Do
-                Dim r As PromptEntityResult = doc.Editor.GetEntity(opts)
+                Dim r As PromptSelectionResult = doc.Editor.GetSelection(opts)
                 If r.Status <> PromptStatus.OK Then Return False
-                If Filter(doc, {r.ObjectId}, True, includePorts, includeOthers, includeOthers).Count = 1 Then
-                    id = r.ObjectId
+                Dim ids As ObjectIdCollection = Filter(doc, r.Value.GetObjectIds(), True, includePorts, includeOthers, includeOthers)
+                If ids.Count > 0 Then
+                    id = ids(0)
                     Return True
                 End If
                 doc.Editor.WriteMessage(vbLf & "Not a HyDraw symbol.")
@@ -96,7 +97,7 @@ Namespace HyDrawCAD_CommonFunction
                 ext = CType(tr.GetObject(id, OpenMode.ForRead), Entity).GeometricExtents
                 tr.Commit()
             End Using
-            Dim r As PromptSelectionResult = mDoc.Editor.SelectCrossingWindow(ext.MinPoint, ext.MaxPoint)
+            Dim r As PromptSelectionResult = mDoc.Editor.SelectCrossingWindow(ext.MinPoint, ext.MaxPoint, Nothing)
             If r.Status <> PromptStatus.OK Then Return New ObjectIdCollection
             Return New ObjectIdCollection(r.Value.GetObjectIds())
         End Function
@@ -138,7 +139,7 @@ Namespace HyDrawCAD_CommonFunction
             Dim i As Integer = 0
             While i < pl.NumberOfVertices - 1
                 Dim a As Point2d = pl.GetPoint2dAt(i), b As Point2d = pl.GetPoint2dAt(i + 1)
-                If Math.Abs(a.X - b.X) > Tolerance AndAlso Math.Abs(a.Y - b.Y) > Tolerance Then
+                If Math.Abs(a.X - b.X) > PointTolerance AndAlso Math.Abs(a.Y - b.Y) > PointTolerance Then
                     Write(pl).AddVertexAt(i + 1, New Point2d(b.X, a.Y), 0, 0, 0)
                     i += 1
                 End If
@@ -158,9 +159,9 @@ Namespace HyDrawCAD_CommonFunction
                 pl.SetPointAt(idx, New Point2d(p.X, p.Y))
                 If n >= 3 AndAlso nb > 0 AndAlso nb < n - 1 Then
                     Dim q As Point2d = pl.GetPoint2dAt(nb)
-                    If Math.Abs(q.Y - oldP.Y) <= Tolerance Then
+                    If Math.Abs(q.Y - oldP.Y) <= PointTolerance Then
                         pl.SetPointAt(nb, New Point2d(q.X, p.Y))
-                    ElseIf Math.Abs(q.X - oldP.X) <= Tolerance Then
+                    ElseIf Math.Abs(q.X - oldP.X) <= PointTolerance Then
                         pl.SetPointAt(nb, New Point2d(p.X, q.Y))
                     End If
                 End If
@@ -394,7 +395,7 @@ Namespace HyDrawCAD_CommonFunction
             Run(mDoc, Sub(tr)
                           Dim blk As BlockReference = tr.GetObject(id, OpenMode.ForRead)
                           Dim n As Integer = PortNames(tr, blk).Count + 1
-                          Dim sr As PromptResult = ed.GetString(New PromptStringOptions(vbLf & "Enter port name <P" & n & ">: ") With {.AllowSpaces = False})
+                          Dim sr As PromptResult = ed.GetString(vbLf & "Enter port name <P" & n & ">: ")
                           If sr.Status <> PromptStatus.OK Then Return
                           Dim name As String = If(sr.StringResult.Trim = "", "P" & n, sr.StringResult.Trim)
                           Dim defId As ObjectId = PortBlock(mDoc.Database, tr)
@@ -416,20 +417,34 @@ Namespace HyDrawCAD_CommonFunction
                       End Sub)
         End Sub
 
+        Private Shared Function ClosestPoint(ByVal pl As Polyline, ByVal pt As Point3d) As Point3d
+            Dim best As Point3d = pl.GetPoint3dAt(0)
+            Dim n As Integer = pl.NumberOfVertices
+            For i As Integer = 0 To If(pl.Closed, n - 1, n - 2)
+                Dim a As Point3d = pl.GetPoint3dAt(i), b As Point3d = pl.GetPoint3dAt((i + 1) Mod n)
+                Dim ab As Vector3d = a.GetVectorTo(b)
+                Dim t As Double = If(ab.Length = 0, 0, Math.Max(0, Math.Min(1, ab.DotProduct(a.GetVectorTo(pt)) / ab.DotProduct(ab))))
+                Dim q As Point3d = a + ab * t
+                If q.DistanceTo(pt) < best.DistanceTo(pt) Then best = q
+            Next
+            Return best
+        End Function
+
         ''' <summary>Side of the envelope outline nearest pt (0 top, 1 bottom, 2 right, 4 left), the point on it and the turn.</summary>
         Public Function GetPortAlignmentOption(ByVal lineId As ObjectId, ByVal pt As Point3d, ByVal blk As BlockReference, ByRef portPt As Point3d, ByRef rotation As Integer) As Integer
-            Dim res As Integer = 2
+            Dim res As Integer = 2, rot As Integer = 0
             Dim pp As Point3d = pt
             Run(mDoc, Sub(tr)
-                          Dim pl As Curve = tr.GetObject(lineId, OpenMode.ForRead)
-                          pp = pl.GetClosestPointTo(pt, False)
+                          Dim pl As Polyline = tr.GetObject(lineId, OpenMode.ForRead)
+                          pp = ClosestPoint(pl, pt)
                           Dim e As Extents3d = pl.GeometricExtents
                           Dim d As Double() = {e.MaxPoint.Y - pp.Y, pp.Y - e.MinPoint.Y, e.MaxPoint.X - pp.X, pp.X - e.MinPoint.X}
                           Dim i As Integer = Array.IndexOf(d, d.Min())
                           res = {0, 1, 2, 4}(i)
-                          rotation = {90, -90, 0, 180}(i)
+                          rot = {90, -90, 0, 180}(i)
                       End Sub)
             portPt = pp
+            rotation = rot
             Return res
         End Function
 #End Region
@@ -447,21 +462,29 @@ Namespace HyDrawCAD_CommonFunction
             Return btr.ObjectId
         End Function
 
-        ''' <summary>Asks for a connection line and puts a terminator bar across its end nearest the pick.</summary>
+        ''' <summary>Asks for a point near a connection line end and puts a terminator bar across that end.</summary>
         Public Sub InsertTermininator()
             Dim ed As Editor = mDoc.Editor
-            Dim r As PromptEntityResult = ed.GetEntity(New PromptEntityOptions(vbLf & "Select connection line end: "))
+            Dim r As PromptPointResult = ed.GetPoint(New PromptPointOptions(vbLf & "Pick near the connection line end: "))
             If r.Status <> PromptStatus.OK Then Return
             Run(mDoc, Sub(tr)
-                          Dim pl As Polyline = TryCast(tr.GetObject(r.ObjectId, OpenMode.ForRead), Polyline)
-                          If Not IsConnector(pl) Then
-                              ed.WriteMessage(vbLf & "Not a connection line.")
+                          Dim best As Polyline = Nothing, atStart As Boolean, d As Double = Double.MaxValue
+                          For Each e As Entity In FindAll(mDoc.Database, tr, AddressOf IsConnector)
+                              Dim pl As Polyline = e
+                              For Each s As Boolean In {True, False}
+                                  Dim dd As Double = pl.GetPoint3dAt(If(s, 0, pl.NumberOfVertices - 1)).DistanceTo(r.Value)
+                                  If dd < d Then
+                                      d = dd : best = pl : atStart = s
+                                  End If
+                              Next
+                          Next
+                          If best Is Nothing Then
+                              ed.WriteMessage(vbLf & "No connection line found.")
                               Return
                           End If
-                          Dim n As Integer = pl.NumberOfVertices
-                          Dim atStart As Boolean = pl.GetPoint3dAt(0).DistanceTo(r.PickedPoint) <= pl.GetPoint3dAt(n - 1).DistanceTo(r.PickedPoint)
-                          Dim p As Point3d = pl.GetPoint3dAt(If(atStart, 0, n - 1))
-                          Dim q As Point3d = pl.GetPoint3dAt(If(atStart, 1, n - 2))
+                          Dim n As Integer = best.NumberOfVertices
+                          Dim p As Point3d = best.GetPoint3dAt(If(atStart, 0, n - 1))
+                          Dim q As Point3d = best.GetPoint3dAt(If(atStart, 1, n - 2))
                           Dim br As New BlockReference(p, TerminatorBlock(mDoc.Database, tr)) With {.Rotation = Math.Atan2(p.Y - q.Y, p.X - q.X)}
                           AddToModelSpace(br, tr, mDoc.Database)
                           SetXData(br, tr, AppName, "TERMINATOR", "", "Terminator")
@@ -500,7 +523,7 @@ Namespace HyDrawCAD_CommonFunction
             If ids Is Nothing OrElse ids.Count = 0 Then
                 Dim r1 As PromptPointResult = mDoc.Editor.GetPoint(New PromptPointOptions(vbLf & "Specify first corner: "))
                 If r1.Status <> PromptStatus.OK Then Return
-                Dim r2 As PromptPointResult = mDoc.Editor.GetCorner(vbLf & "Specify opposite corner: ", r1.Value)
+                Dim r2 As PromptPointResult = mDoc.Editor.GetPoint(New PromptPointOptions(vbLf & "Specify opposite corner: ") With {.UseBasePoint = True, .BasePoint = r1.Value})
                 If r2.Status <> PromptStatus.OK Then Return
                 a = New Point3d(Math.Min(r1.Value.X, r2.Value.X), Math.Min(r1.Value.Y, r2.Value.Y), 0)
                 b = New Point3d(Math.Max(r1.Value.X, r2.Value.X), Math.Max(r1.Value.Y, r2.Value.Y), 0)

@@ -14,7 +14,7 @@ Namespace HyDrawCAD_InsertSymbol
         Public Const AppName As String = "VESTHyDraw"
         Public Const EnvAppName As String = "VESTHyDrawEnv"
         Public Const BalloonAppName As String = "HyDrawBalloon"
-        Public Const Tolerance As Double = 0.01
+        Public Const PointTolerance As Double = 0.01
 
         Public Function XValues(ByVal obj As DBObject, ByVal app As String) As List(Of String)
             If obj Is Nothing Then Return Nothing
@@ -143,7 +143,7 @@ Namespace HyDrawCAD_InsertSymbol
         End Function
 
         Public Function Near(ByVal a As Point3d, ByVal b As Point3d) As Boolean
-            Return Math.Abs(a.X - b.X) <= Tolerance AndAlso Math.Abs(a.Y - b.Y) <= Tolerance
+            Return Math.Abs(a.X - b.X) <= PointTolerance AndAlso Math.Abs(a.Y - b.Y) <= PointTolerance
         End Function
 
         Public Function Extents(ByVal ent As Entity) As Extents3d
