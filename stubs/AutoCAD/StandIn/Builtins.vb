@@ -1,0 +1,201 @@
+' Stand-in for the AutoCAD API (not AutoCAD): plain versions of the AutoCAD commands the code sends, and SAVEAS/OPEN/LIST.
+Imports System.Globalization
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+
+Namespace AcadStandIn
+    Friend NotInheritable Class Builtins
+        Private Const BackupName As String = "*BEDIT_BACKUP", SavedModel As String = "*BEDIT_MODEL"
+        Private Shared ReadOnly Property Docs As DocumentCollection
+            Get
+                Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+            End Get
+        End Property
+        Private Shared Function Ask(prompt As String) As String
+            Dim a As String = Nothing
+            Return If(Host.ReadAnswer(prompt, a), a.Trim(), Nothing)
+        End Function
+
+        Friend Shared Sub Register()
+            Host.AddBuiltin("ABOUT", Sub(d) Console.WriteLine("acad.exe: stand-in host for the AutoCAD API (not AutoCAD)."))
+            Host.AddBuiltin("HELP", Sub(d) Console.WriteLine("Commands:" & vbLf & "  " & String.Join(vbLf & "  ", Host.CommandNames())))
+            Host.AddBuiltin("QUIT", Sub(d) Host.Quit = True)
+            Host.AddBuiltin("EXIT", Sub(d) Host.Quit = True)
+            Host.AddBuiltin("OPEN", Sub(d)
+                                        Dim f = Ask("Enter name of drawing to open: ")
+                                        If Not String.IsNullOrEmpty(f) Then Docs.Open(f, False)
+                                    End Sub)
+            Host.AddBuiltin("SAVEAS", Sub(d)
+                                          Dim f = Ask("Save drawing as <" & d.Name & ">: ")
+                                          If f Is Nothing Then Return
+                                          If f = "" Then f = d.Name
+                                          If IO.Path.GetExtension(f) = "" Then f &= ".dwg"
+                                          d.Database.SaveAs(f, DwgVersion.Current)
+                                          d.Name = IO.Path.GetFullPath(f)
+                                          Console.WriteLine("Saved " & d.Name)
+                                      End Sub)
+            Host.AddBuiltin("CLOSE", Sub(d) If d IsNot Nothing Then Docs.Close(d))
+            Host.AddBuiltin("SELECT", Sub(d)
+                                          Dim r = d.Editor.GetSelection()
+                                          If r.Status = PromptStatus.OK Then d.Editor.SetImpliedSelection(r.Value.GetObjectIds())
+                                      End Sub)
+            Host.AddBuiltin("LIST", Sub(d)
+                                        Dim r = If(d.Editor.SelectImplied().Status = PromptStatus.OK, d.Editor.SelectImplied(), d.Editor.GetSelection())
+                                        If r.Status = PromptStatus.OK Then List(d, r.Value.GetObjectIds())
+                                    End Sub)
+            Host.AddBuiltin("ZOOM", AddressOf Zoom)
+            Host.AddBuiltin("BEDIT", AddressOf BEdit)
+            Host.AddBuiltin("BSAVE", Sub(d) If d.EditedBlock IsNot Nothing Then Backup(d, True) : Console.WriteLine("Block definition " & d.EditedBlock & " saved."))
+            Host.AddBuiltin("BCLOSE", AddressOf BClose)
+        End Sub
+
+        Private Shared Function F(p As Point3d) As String
+            Return String.Format(CultureInfo.InvariantCulture, "X={0:0.####}  Y={1:0.####}  Z={2:0.####}", p.X, p.Y, p.Z)
+        End Function
+        ''' <summary>What AutoCAD's LIST shows, in short: type, layer, handle, geometry, attributes, texts and XData.</summary>
+        Private Shared Sub List(d As Document, ids As ObjectId())
+            Using tr = d.Database.TransactionManager.StartTransaction()
+                For Each id In ids
+                    Dim en = TryCast(tr.GetObject(id, OpenMode.ForRead), Entity)
+                    If en Is Nothing Then Continue For
+                    Console.WriteLine(String.Format("{0,-16}Layer: ""{1}""  Handle = {2:X}", id.ObjectClass.DxfName, en.Layer, id.Handle.Value))
+                    Select Case True
+                        Case TypeOf en Is BlockReference
+                            Dim br = DirectCast(en, BlockReference)
+                            Console.WriteLine("  Block: " & br.Name & "  at " & F(br.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}", br.Rotation))
+                            For Each aid As ObjectId In br.AttributeCollection
+                                Dim ar = DirectCast(tr.GetObject(aid, OpenMode.ForRead), AttributeReference)
+                                Console.WriteLine("  Attribute " & ar.Tag & " = " & ar.TextString)
+                            Next
+                        Case TypeOf en Is DBText
+                            Dim t = DirectCast(en, DBText)
+                            Console.WriteLine("  Text: " & t.TextString & "  at " & F(t.Position))
+                        Case TypeOf en Is MText : Console.WriteLine("  Contents: " & DirectCast(en, MText).Contents)
+                        Case TypeOf en Is Line : Console.WriteLine("  from " & F(DirectCast(en, Line).StartPoint) & "  to " & F(DirectCast(en, Line).EndPoint))
+                        Case TypeOf en Is Circle : Console.WriteLine("  center " & F(DirectCast(en, Circle).Center) & "  radius " & DirectCast(en, Circle).Radius.ToString(CultureInfo.InvariantCulture))
+                        Case TypeOf en Is Arc : Console.WriteLine("  center " & F(DirectCast(en, Arc).Center) & "  radius " & DirectCast(en, Arc).Radius.ToString(CultureInfo.InvariantCulture))
+                        Case TypeOf en Is Polyline
+                            Dim pl = DirectCast(en, Polyline)
+                            For i = 0 To pl.NumberOfVertices - 1
+                                Console.WriteLine("  at " & F(pl.GetPoint3dAt(i)))
+                            Next
+                    End Select
+                    For Each app In en.XDataApps
+                        Dim vals = en.GetXDataForApplication(app).AsArray().Skip(1).Select(Function(v) Convert.ToString(v.Value, CultureInfo.InvariantCulture))
+                        Console.WriteLine("  XData " & app & ": " & String.Join(" | ", vals))
+                    Next
+                Next
+                tr.Commit()
+            End Using
+        End Sub
+
+        ''' <summary>E/A: the view shows the drawing's extents; nX: the view is scaled by n.</summary>
+        Private Shared Sub Zoom(d As Document)
+            Dim o = Ask("Specify corner of window, enter a scale factor (nX or nXP), or [All/Extents]: ")
+            If String.IsNullOrEmpty(o) Then Return
+            o = o.TrimStart("_"c).ToUpperInvariant()
+            Dim v = d.Editor.GetCurrentView()
+            If o.StartsWith("E") OrElse o.StartsWith("A") Then
+                Dim b = Preview.Bounds(d.Database)
+                If b.IsEmpty Then Return
+                v.CenterPoint = New Point2d(b.X + b.Width / 2, b.Y + b.Height / 2) : v.Width = b.Width : v.Height = b.Height
+            Else
+                Dim n As Double
+                If Not Double.TryParse(o.TrimEnd("P"c).TrimEnd("X"c), NumberStyles.Float, CultureInfo.InvariantCulture, n) OrElse n <= 0 Then Return
+                v.Width /= n : v.Height /= n
+            End If
+            d.Editor.SetCurrentView(v)
+        End Sub
+
+        ''' <summary>_-BEDIT: the block's content becomes the current space (it takes the model space's name until BCLOSE).</summary>
+        Private Shared Sub BEdit(d As Document)
+            Dim name = Ask("Enter block name: ")
+            If String.IsNullOrEmpty(name) OrElse d.EditedBlock IsNot Nothing Then Return
+            Dim db = d.Database
+            Using tr = db.TransactionManager.StartTransaction()
+                Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
+                If Not bt.Has(name) Then
+                    bt.UpgradeOpen()
+                    Dim rec As New BlockTableRecord With {.Name = name}
+                    bt.Add(rec) : tr.AddNewlyCreatedDBObject(rec, True)
+                End If
+                Dim ms = DirectCast(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                Dim blk = DirectCast(tr.GetObject(bt(name), OpenMode.ForRead), BlockTableRecord)
+                name = blk.Name
+                ms.RecName = SavedModel : blk.RecName = BlockTableRecord.ModelSpace
+                tr.Commit()
+            End Using
+            d.EditedBlock = name
+            Backup(d, False)
+            Console.WriteLine("Block editor: " & name)
+        End Sub
+        ''' <summary>Keeps a copy of the edited block's entities (for BCLOSE Discard); replace drops the old copy first.</summary>
+        Private Shared Sub Backup(d As Document, replace As Boolean)
+            Dim db = d.Database
+            Using tr = db.TransactionManager.StartTransaction()
+                Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForWrite), BlockTable)
+                If bt.Has(BackupName) Then
+                    If Not replace Then tr.Commit() : Return
+                    EraseAll(tr, bt(BackupName), True)
+                End If
+                Dim rec As New BlockTableRecord With {.Name = BackupName}
+                bt.Add(rec) : tr.AddNewlyCreatedDBObject(rec, True)
+                CopyEntities(tr, bt(BlockTableRecord.ModelSpace), rec.ObjectId)
+                tr.Commit()
+            End Using
+        End Sub
+        Private Shared Sub CopyEntities(tr As Transaction, fromId As ObjectId, toId As ObjectId)
+            Dim ids As New ObjectIdCollection
+            For Each id As ObjectId In DirectCast(tr.GetObject(fromId, OpenMode.ForRead), BlockTableRecord)
+                ids.Add(id)
+            Next
+            If ids.Count > 0 Then fromId.Database.DeepCloneObjects(ids, toId, New IdMapping, False)
+        End Sub
+        Private Shared Sub EraseAll(tr As Transaction, recId As ObjectId, andRecord As Boolean)
+            Dim rec = DirectCast(tr.GetObject(recId, OpenMode.ForWrite), BlockTableRecord)
+            For Each id As ObjectId In rec.Cast(Of ObjectId).ToList()
+                tr.GetObject(id, OpenMode.ForWrite).Erase()
+            Next
+            If andRecord Then rec.Erase()
+        End Sub
+        ''' <summary>BCLOSE: Save keeps the edits, Discard restores the block as it was at BEDIT/BSAVE; names go back.</summary>
+        Private Shared Sub BClose(d As Document)
+            If d.EditedBlock Is Nothing Then Return
+            Dim o = Ask("Save changes to " & d.EditedBlock & "? [Save/Discard] <Save>: ")
+            If o Is Nothing Then Return
+            Dim discard = o.TrimStart("_"c).StartsWith("D", StringComparison.OrdinalIgnoreCase)
+            Dim db = d.Database
+            Using tr = db.TransactionManager.StartTransaction()
+                Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
+                Dim blkId = bt(BlockTableRecord.ModelSpace)
+                If discard Then
+                    EraseAll(tr, blkId, False)
+                    CopyEntities(tr, bt(BackupName), blkId)
+                End If
+                DirectCast(tr.GetObject(blkId, OpenMode.ForRead), BlockTableRecord).RecName = d.EditedBlock
+                DirectCast(tr.GetObject(bt(SavedModel), OpenMode.ForRead), BlockTableRecord).RecName = BlockTableRecord.ModelSpace
+                EraseAll(tr, bt(BackupName), True)
+                tr.Commit()
+            End Using
+            Console.WriteLine(If(discard, "Changes discarded: ", "Block saved: ") & d.EditedBlock)
+            d.EditedBlock = Nothing
+        End Sub
+    End Class
+
+    ''' <summary>The AutoLISP forms the code sends: (command "name" "answer" ...) and (princ).</summary>
+    Friend NotInheritable Class Lisp
+        Friend Shared Sub Eval(form As String)
+            Dim body = form.Trim().TrimStart("("c).TrimEnd(")"c).Trim()
+            Dim args = Text.RegularExpressions.Regex.Matches(body, """([^""]*)""|(\S+)").Cast(Of Text.RegularExpressions.Match).
+                Select(Function(m) If(m.Groups(1).Success, m.Groups(1).Value, m.Groups(2).Value)).ToList()
+            If args.Count = 0 Then Return
+            Select Case args(0).ToLowerInvariant()
+                Case "command" : Host.PushFront(args.Skip(1))
+                Case "princ"
+                Case Else : Console.WriteLine("; error: no function definition: " & args(0).ToUpperInvariant())
+            End Select
+        End Sub
+    End Class
+End Namespace
