@@ -797,10 +797,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
         Friend Overrides Sub DoTransform(m As Matrix3d)
             Dim xv = New Vector3d(Math.Cos(Rot), Math.Sin(Rot), 0).TransformBy(m)
+            Dim yv = New Vector3d(-Math.Sin(Rot), Math.Cos(Rot), 0).TransformBy(m)
             Pos = Pos.TransformBy(m) : AlignPt = AlignPt.TransformBy(m)
             H *= ScaleOf(m)
             Rot = Angle(xv)
-            If m.Determinant3 < 0 Then MirX = Not MirX
+            If yv.DotProduct(New Vector3d(-xv.Y, xv.X, 0)) < 0 Then MirY = Not MirY
         End Sub
         Friend Function TextWidth() As Double
             Return Math.Max(Txt.Length, 1) * H * WFactor * 0.8
@@ -812,8 +813,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Dim dy = If(VMode = TextVerticalMode.TextTop, -H, If(VMode = TextVerticalMode.TextVerticalMid, -H / 2, 0))
                 baseP = AlignPt + New Vector3d(dx * Math.Cos(Rot) - dy * Math.Sin(Rot), dx * Math.Sin(Rot) + dy * Math.Cos(Rot), 0)
             End If
-            Dim sx = If(MirX, -1, 1)
-            Return {New Point3d(0, 0, 0), New Point3d(w * sx, 0, 0), New Point3d(w * sx, H, 0), New Point3d(0, H, 0)}.Select(
+            Dim sx = If(MirX, -1, 1), sy = If(MirY, -1, 1)
+            Return {New Point3d(0, 0, 0), New Point3d(w * sx, 0, 0), New Point3d(w * sx, H * sy, 0), New Point3d(0, H * sy, 0)}.Select(
                 Function(p) New Point3d(baseP.X + p.X * Math.Cos(Rot) - p.Y * Math.Sin(Rot), baseP.Y + p.X * Math.Sin(Rot) + p.Y * Math.Cos(Rot), baseP.Z))
         End Function
     End Class
