@@ -27,10 +27,10 @@ Public Class FHyDrawUpdate
             Exit Sub
         End If
 
-        ' Upper-casing makes the match case-insensitive. The result ends with "\", so file names
-        ' can be appended directly, e.g. "C:\HYDRAW BIN\HYDRAWCAD900 LICENSECHECK.DLL" becomes
-        ' "C:\HYDRAW BIN\".
-        sPath = sPath.ToUpper.Replace("\HYDRAWCAD900 LICENSECHECK.DLL", "\")
+        ' The match is case-insensitive and the path keeps its case. The result ends with "\", so file
+        ' names can be appended directly, e.g. "C:\HyDraw Bin\HyDrawCAD900 LicenseCheck.dll" becomes
+        ' "C:\HyDraw Bin\".
+        sPath = sPath.Remove(sPath.ToUpper.LastIndexOf("\HYDRAWCAD900 LICENSECHECK.DLL") + 1)
         Dim sPathOEM As String = sPath.ToUpper.Replace("\HYDRAW BIN\", "\")
 
         Dim sUpdated As String
