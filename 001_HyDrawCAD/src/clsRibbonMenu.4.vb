@@ -10,11 +10,6 @@ Imports Autodesk.Windows
 Imports HydrawControls
 
 Partial Public Class clsRibbonMenu: Implements IExtensionApplication
-    ''' <summary>
-    ''' Every title, label and tooltip below is read through this field, so it must be set before
-    ''' either group is added; called on Nothing, GetString raises a NullReferenceException.
-    ''' </summary>
-    Dim oResManager As VestLocalization.ResManager
 #Region "Add Ribbon item "
 
 #Region "Modify symbol Group"
