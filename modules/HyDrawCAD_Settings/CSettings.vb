@@ -24,7 +24,7 @@ Namespace HyDrawCAD_Settings
                         Dim lines As ConnectionConfig.Connections = New ConnectionConfig().ConnectionLines
                         Dim list As New BindingList(Of ConnectionConfig.LineType)(lines.ConnectionTypes)
                         page = New DataGridView With {.DataSource = list, .AllowUserToDeleteRows = False, .Name = "GridConnections"}
-                        save = Sub() New ConnectionConfig().SaveConnectionLines(lines)
+                        save = Sub() Call New ConnectionConfig().SaveConnectionLines(lines)
                     Case ESettingFormSection.ERPDataSetting
                         Dim erp As New ERPSettings
                         page = New PropertyGrid With {.SelectedObject = erp, .Name = "GridSettings"}
