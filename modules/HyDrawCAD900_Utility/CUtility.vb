@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Xml.Serialization
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Microsoft.Win32
@@ -154,44 +153,44 @@ Namespace HyDrawCAD900_Utility
         End Sub
 
         ''' <summary>
-        ''' The HyDraw settings of the drawing (Xrecord "HyDrawSettings" of its named objects
-        ''' dictionary); for no drawing, or a drawing without them, the program defaults.
+        ''' The HyDraw settings of the drawing (Xrecord "HyDrawSettings" of its named objects dictionary,
+        ''' one "Name=Value" text per setting) over the program defaults (registry value DrawingSettings).
         ''' </summary>
         Public Shared Function ReadData(ByVal doc As Document) As Settings
-            Dim xml As String = Nothing
+            Dim result As New HyDrawCAD2021_Utility.Settings
+            Dim lines As New List(Of String)(RegRead("DrawingSettings", "").Split(ChrW(10)))
             If doc IsNot Nothing Then
                 Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
                     Dim nod As DBDictionary = CType(tr.GetObject(doc.Database.NamedObjectsDictionaryId, OpenMode.ForRead), DBDictionary)
                     If nod.Contains(SettingsRecordName) Then
                         Dim rec As Xrecord = CType(tr.GetObject(nod.GetAt(SettingsRecordName), OpenMode.ForRead), Xrecord)
-                        xml = String.Concat(rec.Data.AsArray().Select(Function(tv) CStr(tv.Value)))
+                        lines.AddRange(rec.Data.AsArray().Select(Function(tv) CStr(tv.Value)))
                     End If
                     tr.Commit()
                 End Using
             End If
-            If xml Is Nothing Then xml = RegRead("DrawingSettings", "")
-            If xml = "" Then Return New HyDrawCAD2021_Utility.Settings
-            Using reader As New StringReader(xml)
-                Return CType(New XmlSerializer(GetType(HyDrawCAD2021_Utility.Settings)).Deserialize(reader), Settings)
-            End Using
+            For Each line As String In lines
+                Dim i As Integer = line.IndexOf("="c)
+                Dim p = If(i > 0, GetType(Settings).GetProperty(line.Substring(0, i)), Nothing)
+                If p Is Nothing Then Continue For
+                Dim value As String = line.Substring(i + 1)
+                p.SetValue(result, If(p.PropertyType.IsEnum, [Enum].ToObject(p.PropertyType, CInt(value)), Convert.ChangeType(value, p.PropertyType, Globalization.CultureInfo.InvariantCulture)))
+            Next
+            Return result
         End Function
 
         ''' <summary>Keeps the settings in the drawing; with no drawing, as the program defaults.</summary>
         Public Shared Sub SaveData(ByVal oSettings As Settings, ByVal doc As Document)
-            Dim xml As String
-            Using writer As New StringWriter()
-                Call New XmlSerializer(oSettings.GetType()).Serialize(writer, oSettings)
-                xml = writer.ToString()
-            End Using
+            Dim lines As New List(Of String)
+            For Each p In GetType(Settings).GetProperties()
+                Dim value As Object = p.GetValue(oSettings)
+                If p.PropertyType.IsEnum Then value = CInt(value)
+                lines.Add(p.Name & "=" & Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))
+            Next
             If doc Is Nothing Then
-                RegWrite("DrawingSettings", xml)
+                RegWrite("DrawingSettings", String.Join(ChrW(10), lines))
                 Return
             End If
-            ' Text values are kept in pieces of 250 characters, as DXF strings are limited.
-            Dim values As New List(Of TypedValue)
-            For i As Integer = 0 To xml.Length - 1 Step 250
-                values.Add(New TypedValue(CInt(DxfCode.Text), xml.Substring(i, Math.Min(250, xml.Length - i))))
-            Next
             Using docLock As DocumentLock = doc.LockDocument()
                 Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
                     Dim nod As DBDictionary = CType(tr.GetObject(doc.Database.NamedObjectsDictionaryId, OpenMode.ForWrite), DBDictionary)
@@ -203,7 +202,7 @@ Namespace HyDrawCAD900_Utility
                         nod.SetAt(SettingsRecordName, rec)
                         tr.AddNewlyCreatedDBObject(rec, True)
                     End If
-                    rec.Data = New ResultBuffer(values.ToArray())
+                    rec.Data = New ResultBuffer(lines.Select(Function(l) New TypedValue(CInt(DxfCode.Text), l)).ToArray())
                     tr.Commit()
                 End Using
             End Using
