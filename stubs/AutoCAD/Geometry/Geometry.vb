@@ -80,6 +80,18 @@ Namespace Autodesk.AutoCAD.Geometry
                 Return If(a < 0, a + 2 * Math.PI, a)
             End Get
         End Property
+        Public Shared Operator +(a As Vector2d, b As Vector2d) As Vector2d
+            Return New Vector2d(a.X + b.X, a.Y + b.Y)
+        End Operator
+        Public Shared Operator -(a As Vector2d, b As Vector2d) As Vector2d
+            Return New Vector2d(a.X - b.X, a.Y - b.Y)
+        End Operator
+        Public Shared Operator *(a As Vector2d, f As Double) As Vector2d
+            Return New Vector2d(a.X * f, a.Y * f)
+        End Operator
+        Public Shared Operator /(a As Vector2d, f As Double) As Vector2d
+            Return New Vector2d(a.X / f, a.Y / f)
+        End Operator
         Public Overrides Function ToString() As String
             Return String.Format(CultureInfo.InvariantCulture, "({0},{1})", X, Y)
         End Function
