@@ -220,6 +220,12 @@ Namespace AcadStandIn
         Public Shared Sub Execute(token As String)
             Dim t = token.Trim()
             If t = "" OrElse t.Contains(ChrW(3)) Then Return
+            Dim sp = t.IndexOf(" "c)
+            If sp > 0 AndAlso Not t.StartsWith("(") AndAlso Not IsCommand(t) Then
+                ' typed "CMD answer ...": the space ends the command name as Enter does
+                PushFront(Tokenize(t.Substring(sp + 1)))
+                t = t.Substring(0, sp)
+            End If
             If Not t.StartsWith("(") Then RunCommand(t) : Return
             For Each form In Tokenize(t).Where(Function(x) x.StartsWith("("))
                 Lisp.Eval(form)
