@@ -506,7 +506,7 @@ Public Class HyDrawContextMenu
         Dim myImgeGraphics As Image = Nothing
         Dim DrawingImage As Bitmap
         Dim myColor As System.Drawing.SolidBrush
-        Dim strIcon As String = My.Application.Info.DirectoryPath & "\Line.ico"
+        Dim strIcon As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "Line.ico")
         myImgeGraphics = Image.FromFile(strIcon)
         myImgeGraphics.HorizontalResolution.Equals(256.0F)
         myImgeGraphics.VerticalResolution.Equals(256.0F)
@@ -526,7 +526,7 @@ Public Class HyDrawContextMenu
         Dim myImgeGraphics As Image = Nothing
         Dim DrawingImage As Bitmap
         Dim myColor As System.Drawing.SolidBrush
-        Dim strIcon As String = My.Application.Info.DirectoryPath & "\Line-Dash.ico"
+        Dim strIcon As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "Line-Dash.ico")
         myImgeGraphics = Image.FromFile(strIcon)
         myImgeGraphics.HorizontalResolution.Equals(256.0F)
         myImgeGraphics.VerticalResolution.Equals(256.0F)
@@ -597,9 +597,8 @@ Public Class HyDrawContextMenu
 
     Sub ConnLine(ByVal sender As Object, ByVal e As EventArgs)
         ' sender is the MenuItem that was clicked, read late-bound. Its Text is the
-        ' ConnectionTypeName caption, not the InternalName, so ChangeConLine receives the display
-        ' name.
-        ChangeConLine(sender.Text)
+        ' ConnectionTypeName caption; ChangeConLine receives the InternalName it stands for.
+        ChangeConLine(New HyDrawCAD900_Utility.ConnectionConfig().ConnectionLines.InternalNameByName(sender.Text))
     End Sub
 
     Private Sub GetSelected()

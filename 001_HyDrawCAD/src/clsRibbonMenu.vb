@@ -212,7 +212,7 @@ Partial Public Class clsRibbonMenu
             UpdateConnectionLines(MoreConnecLines)
 
             '----Refresh to Library Explorer ---------'
-            JalmeLia.VESTCommands.UpdateLibraryExplorer()
+            JalmeLia.VESTCommands.UpdateLibraryExplorer(True)
 
             asdoc = acApp.DocumentManager.MdiActiveDocument
 
