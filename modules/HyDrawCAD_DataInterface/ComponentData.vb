@@ -134,11 +134,11 @@ Namespace HyDrawCAD_DataInterface
             Return CStr(If(UnitType = 1, rows(0)("ImperialUnit"), rows(0)("MetricUnit")))
         End Function
 
-        ''' <summary>Numeric properties: data type 1 (decimal) or 2 (integer), or any property with a unit.</summary>
+        ''' <summary>Numeric properties: data type 2 (integer) or 3 (decimal), or any property with a unit.</summary>
         Public Function IsNumericProperty(ByVal InternalName As String) As Boolean
             Dim r As DataRow = PropertyRow(InternalName)
             If r Is Nothing Then Return False
-            Return (Not IsDBNull(r("Datatype")) AndAlso (CInt(r("Datatype")) = 1 OrElse CInt(r("Datatype")) = 2)) OrElse GetPropertyUnitCategoryID(InternalName) > 0
+            Return (Not IsDBNull(r("Datatype")) AndAlso (CInt(r("Datatype")) = 2 OrElse CInt(r("Datatype")) = 3)) OrElse GetPropertyUnitCategoryID(InternalName) > 0
         End Function
 
         Public Function GetPropertyUnitCategoryID(ByVal InternalName As String) As Integer
@@ -164,6 +164,67 @@ Namespace HyDrawCAD_DataInterface
             If rows.Length > 0 Then typeID = CInt(rows(0)("ID"))
             Dim view As New DataView(Table("MasterValues"), "TableName = " & DataStore.Q(TableName) & " AND (ComponentTypeID = 0 OR ComponentTypeID IS NULL OR ComponentTypeID = " & typeID & ")", "Value", DataViewRowState.CurrentRows)
             Return view.ToTable(True, "Value")
+        End Function
+
+        ''' <summary>A value kept in the data's unit given in the unit of a unit type (0 metric, 1 imperial); other values unchanged.</summary>
+        Friend Function ToUnitType(ByVal InternalName As String, ByVal Value As Object, ByVal UnitType As Integer) As Object
+            Dim category As Integer = GetPropertyUnitCategoryID(InternalName)
+            If category = 0 OrElse Value Is Nothing OrElse IsDBNull(Value) Then Return Value
+            Dim units As New HyDrawGenData()
+            Return units.GetConvertedValue(CStr(Value), units.GetUnitIDByInternalName(CategoryUnit(category, units.GetCurrentDataUnitType())),
+                                           units.GetUnitIDByInternalName(CategoryUnit(category, UnitType)))
+        End Function
+
+        Friend Function NewPropertySpec(ByVal r As DataRow, ByVal UnitType As Integer) As HyDrawSystem.PropertySpec
+            Dim spec As New HyDrawSystem.PropertySpec(CStr(r("InternalName")), GetPropertyDisplayname(CStr(r("InternalName")), UnitType))
+            spec.Datatype = If(IsDBNull(r("Datatype")), 1, CInt(r("Datatype")))
+            spec.UnitCategory = If(IsDBNull(r("UnitCategoryID")), 0, CInt(r("UnitCategoryID")))
+            spec.SortKey = If(IsDBNull(r("SortKey")), 0, CInt(r("SortKey")))
+            spec.Visible = True
+            Return spec
+        End Function
+
+        ''' <summary>
+        ''' The properties of a component type (all component properties when none are assigned to it), named for
+        ''' the unit type; with a model code, filled with that model's values.
+        ''' </summary>
+        Public Function GetPropertiesInsertSymbol(ByVal ComponentType As String, ByVal ApplicationID As Integer, ByVal UnitType As Integer, ByVal ModelCode As String) As HyDrawSystem.Properties
+            Dim typeID As Integer = GetCompTypeIDFromCompType(ComponentType, ApplicationID)
+            Dim ids As New List(Of Integer)
+            For Each link As DataRow In Table("ComponentTypeProperties").Select("ComponentTypeID = " & typeID)
+                ids.Add(CInt(link("PropertyID")))
+            Next
+            Dim filter As String = If(ids.Count > 0, "PropertyID IN " & DataStore.InList(ids), "IsSubSystem = False OR IsSubSystem IS NULL")
+            Dim model As HyDrawSystem.Properties = If(String.IsNullOrEmpty(ModelCode), Nothing, GetModelProperties(ModelCode, UnitType))
+            Dim result As New HyDrawSystem.Properties
+            For Each r As DataRow In Table("Properties").Select(filter, "SortKey, PropertyID")
+                Dim spec As HyDrawSystem.PropertySpec = NewPropertySpec(r, UnitType)
+                If model IsNot Nothing AndAlso model.PropertyExists(spec.InternalName) Then spec.Value = model(spec.InternalName).Value
+                result.AddProperty(spec)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>A model's data (ModelCode, BaseModel, PartNumber, Manufacturer, Description, then its property values in the unit type); empty for an unknown model.</summary>
+        Public Function GetModelProperties(ByVal ModelCode As String, ByVal UnitType As Integer) As HyDrawSystem.Properties
+            Dim result As New HyDrawSystem.Properties
+            Dim m As DataRow = ModelRow(ModelCode)
+            If m Is Nothing Then Return result
+            For Each c As String In {"ModelCode", "BaseModel", "PartNumber", "Manufacturer", "Description"}
+                Dim r As DataRow = PropertyRow(c)
+                Dim spec As HyDrawSystem.PropertySpec = If(r Is Nothing, New HyDrawSystem.PropertySpec(c, c), NewPropertySpec(r, UnitType))
+                spec.Value = If(IsDBNull(m(c)), "", m(c))
+                result.AddProperty(spec)
+            Next
+            For Each v As DataRow In Table("ModelPropertyValues").Select("ModelCodeID = " & CInt(m("ModelCodeID")))
+                Dim name As String = CStr(v("InternalName"))
+                If result.PropertyExists(name) Then Continue For
+                Dim r As DataRow = PropertyRow(name)
+                Dim spec As HyDrawSystem.PropertySpec = If(r Is Nothing, New HyDrawSystem.PropertySpec(name, name), NewPropertySpec(r, UnitType))
+                spec.Value = ToUnitType(name, v("Value"), UnitType)
+                result.AddProperty(spec)
+            Next
+            Return result
         End Function
 
 #End Region

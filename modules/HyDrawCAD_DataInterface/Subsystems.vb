@@ -4,7 +4,7 @@ Namespace HyDrawCAD_DataInterface
     ''' Subsystem data: subsystem types (categories: component types marked IsSubSystems), subsystem models
     ''' (models marked IsSubSystem, linked to their drawing) and the master values of their properties.
     ''' </summary>
-    Partial Public Class Subsystems
+    Public Class Subsystems
         Implements IDisposable
 
         Private ReadOnly mPath As String = DataStore.GeneralDataPath()
@@ -122,6 +122,57 @@ Namespace HyDrawCAD_DataInterface
             Next
             Save()
             menu.DeleteFolderAndSymbol(CInt(FolderID), SymbolPath, LibraryName)
+        End Sub
+
+        ''' <summary>
+        ''' The properties a new subsystem is described by: TypeProperties gets its type (Category); the result holds
+        ''' the other subsystem properties, named for the unit type.
+        ''' </summary>
+        Public Function GetHyDrawSubSystemProperties(ByVal Application As String, ByRef TypeProperties As HyDrawSystem.Properties, ByVal UnitType As Integer) As HyDrawSystem.Properties
+            Dim data As New ComponentData(mPath)
+            Dim result As New HyDrawSystem.Properties
+            TypeProperties = New HyDrawSystem.Properties
+            For Each r As DataRow In Table("Properties").Select("IsSubSystem = True", "SortKey, PropertyID")
+                Dim spec As HyDrawSystem.PropertySpec = data.NewPropertySpec(r, UnitType)
+                If spec.InternalName = "Category" Then TypeProperties.AddProperty(spec) Else result.AddProperty(spec)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>False, with the names in Message, when a required property has no value.</summary>
+        Public Function ValidateForRequiredData(ByVal SubsystemProperties As HyDrawSystem.Properties, ByRef Message As String) As Boolean
+            Dim missing As New List(Of String)
+            For Each spec As HyDrawSystem.PropertySpec In SubsystemProperties
+                Dim r() As DataRow = Table("Properties").Select("InternalName = " & DataStore.Q(spec.InternalName) & " AND IsRequired = True")
+                If r.Length > 0 AndAlso CStr(If(spec.Value, "")).Trim = "" Then missing.Add(spec.Name)
+            Next
+            Message = String.Join(", ", missing)
+            Return missing.Count = 0
+        End Function
+
+        ''' <summary>
+        ''' Records a new subsystem model: its drawing (GUID) in the Subsystems library, its type (category), its
+        ''' manufacturer and description and its other property values (given in the unit type, kept in the data's unit).
+        ''' </summary>
+        Public Sub AddSubSystem(ByVal SubsystemProperties As Object, ByVal DrawingName As String, ByVal Application As String, ByVal Category As String, ByVal UnitType As Integer)
+            Dim data As New ComponentData(mPath), units As New HyDrawGenData()
+            Dim appID As Integer = units.GetApplicationID(Application)
+            Dim models As DataTable = Table("Models")
+            Dim id As Integer = DataStore.NextID(models, "ModelCodeID")
+            Dim m As DataRow = models.Rows.Add(id, id.ToString, "", "", "", data.GetCompTypeIDFromCompType(Category, appID), appID, "", "", True)
+            For Each spec As HyDrawSystem.PropertySpec In CType(SubsystemProperties, HyDrawSystem.Properties)
+                Dim value As String = CStr(If(spec.Value, ""))
+                If models.Columns.Contains(spec.InternalName) AndAlso spec.InternalName <> "ModelCode" Then
+                    m(spec.InternalName) = value
+                ElseIf value <> "" Then
+                    Dim unitCategory As Integer = data.GetPropertyUnitCategoryID(spec.InternalName)
+                    If unitCategory > 0 Then value = units.GetConvertedValue(value, units.GetUnitIDByInternalName(data.GetPropertyUnits(spec.InternalName, UnitType)),
+                                                                         units.GetUnitIDByInternalName(data.GetPropertyUnits(spec.InternalName, units.GetCurrentDataUnitType())))
+                    Table("ModelPropertyValues").Rows.Add(id, spec.InternalName, value)
+                End If
+            Next
+            Table("ModelSymbols").Rows.Add(id, DrawingName, units.GetLibraryID("Subsystems"))
+            Save()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose

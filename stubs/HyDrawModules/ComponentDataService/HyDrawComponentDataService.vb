@@ -136,6 +136,26 @@ Namespace HyDrawCAD_DataInterface
             Return New DataView(t, "LibraryID = " & LibraryID, "", DataViewRowState.CurrentRows).ToTable()
         End Function
 
+        ''' <summary>A model's data in the unit type (Nothing for an unknown model).</summary>
+        Public Function GetModelProperties(ByVal SerialNumber As String, ByVal ModelCode As String, ByVal UnitType As Integer, ByVal IsUserOnlineData As Boolean) As HyDrawSystem.ModelData
+            Dim found As HyDrawSystem.Properties = mData.GetModelProperties(ModelCode, UnitType)
+            If found.Count = 0 Then Return Nothing
+            Dim result As New HyDrawSystem.ModelData
+            For Each spec As HyDrawSystem.PropertySpec In found
+                result.AddProperty(spec)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>The documents linked to a model (file name, description, folder).</summary>
+        Public Function GetLnkedDocs(ByVal SerialNumber As String, ByVal ModelCode As String, ByVal IsUserOnlineData As Boolean) As HyDrawSystem.LinkedData
+            Dim result As New HyDrawSystem.LinkedData
+            For Each r As DataRow In mData.GetLinkDocs(mData.getModelCodeIDbyModelCode(ModelCode)).Rows
+                result.Add(New HyDrawSystem.LinkedDocument With {.FileName = CStr(r("FileName")), .Description = r("Description").ToString, .FolderPath = r("DocPath").ToString})
+            Next
+            Return result
+        End Function
+
         Public Function GetDataSheet(ByVal SerialNumber As String, ByVal ModelCode As String, ByVal IsUserOnlineData As Boolean) As String
             Return mData.GetDataSheet(ModelCode)
         End Function
