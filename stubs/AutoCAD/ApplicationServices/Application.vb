@@ -101,6 +101,10 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Shared Sub AddObjectContextMenuExtension(rxClass As Runtime.RXClass, e As Autodesk.AutoCAD.Windows.ContextMenuExtension)
             ObjectMenus.Add(New KeyValuePair(Of Runtime.RXClass, Autodesk.AutoCAD.Windows.ContextMenuExtension)(rxClass, e))
         End Sub
+        ''' <summary>Stand-in view: the context menus attached for the class or one of its base classes.</summary>
+        Public Shared Function GetObjectContextMenus(rxClass As Runtime.RXClass) As Autodesk.AutoCAD.Windows.ContextMenuExtension()
+            Return ObjectMenus.Where(Function(p) rxClass.IsDerivedFrom(p.Key)).Select(Function(p) p.Value).ToArray()
+        End Function
         Public Shared Sub RemoveObjectContextMenuExtension(rxClass As Runtime.RXClass, e As Autodesk.AutoCAD.Windows.ContextMenuExtension)
             ObjectMenus.RemoveAll(Function(p) p.Key Is rxClass AndAlso p.Value Is e)
         End Sub

@@ -1,4 +1,4 @@
-' Stand-in for the AutoCAD API (not AutoCAD): plain versions of the AutoCAD commands the code sends, and SAVEAS/OPEN/LIST.
+' Stand-in for the AutoCAD API (not AutoCAD): plain versions of the AutoCAD commands the code sends or reacts to, SAVEAS/OPEN/LIST, SELECT/RCLICK.
 Imports System.Globalization
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -45,10 +45,74 @@ Namespace AcadStandIn
                                         Dim r = If(d.Editor.SelectImplied().Status = PromptStatus.OK, d.Editor.SelectImplied(), d.Editor.GetSelection())
                                         If r.Status = PromptStatus.OK Then List(d, r.Value.GetObjectIds())
                                     End Sub)
+            Host.AddBuiltin("ERASE", Sub(d)
+                                         Dim ids = Picked(d)
+                                         If ids Is Nothing Then Return
+                                         Using tr = d.Database.TransactionManager.StartTransaction()
+                                             For Each id In ids
+                                                 tr.GetObject(id, OpenMode.ForWrite).Erase()
+                                             Next
+                                             tr.Commit()
+                                         End Using
+                                         d.Editor.SetImpliedSelection(Nothing)
+                                     End Sub)
+            Host.AddBuiltin("MOVE", Sub(d) MoveCopy(d, False))
+            Host.AddBuiltin("COPY", Sub(d) MoveCopy(d, True))
+            Host.AddBuiltin("RCLICK", AddressOf RightClick)
             Host.AddBuiltin("ZOOM", AddressOf Zoom)
             Host.AddBuiltin("BEDIT", AddressOf BEdit)
             Host.AddBuiltin("BSAVE", Sub(d) If d.EditedBlock IsNot Nothing Then Backup(d, True) : Console.WriteLine("Block definition " & d.EditedBlock & " saved."))
             Host.AddBuiltin("BCLOSE", AddressOf BClose)
+        End Sub
+
+        ''' <summary>The pickfirst set when there is one, else a selection prompt; Nothing when empty or cancelled.</summary>
+        Private Shared Function Picked(d As Document) As ObjectId()
+            Dim r = d.Editor.SelectImplied()
+            If r.Status <> PromptStatus.OK Then r = d.Editor.GetSelection()
+            Return If(r.Status = PromptStatus.OK, r.Value.GetObjectIds(), Nothing)
+        End Function
+        ''' <summary>MOVE / COPY: objects, base point, second point; COPY appends clones to the same space and moves those.</summary>
+        Private Shared Sub MoveCopy(d As Document, copy As Boolean)
+            Dim ids = Picked(d)
+            If ids Is Nothing Then Return
+            Dim p1 = d.Editor.GetPoint(New PromptPointOptions("Specify base point: "))
+            If p1.Status <> PromptStatus.OK Then Return
+            Dim p2 = d.Editor.GetPoint(New PromptPointOptions("Specify second point: ") With {.BasePoint = p1.Value, .UseBasePoint = True})
+            If p2.Status <> PromptStatus.OK Then Return
+            Dim m = Matrix3d.Displacement(p1.Value.GetVectorTo(p2.Value))
+            Using tr = d.Database.TransactionManager.StartTransaction()
+                If copy Then
+                    Dim map As New IdMapping
+                    Dim col As New ObjectIdCollection(ids)
+                    d.Database.DeepCloneObjects(col, DirectCast(tr.GetObject(ids(0), OpenMode.ForRead), Entity).OwnerId, map, False)
+                    ids = map.Where(Function(p) p.IsPrimary AndAlso p.IsCloned).Select(Function(p) p.Value).ToArray()
+                End If
+                For Each id In ids
+                    DirectCast(tr.GetObject(id, OpenMode.ForWrite), Entity).TransformBy(m)
+                Next
+                tr.Commit()
+            End Using
+            d.Editor.SetImpliedSelection(Nothing)
+        End Sub
+        ''' <summary>RCLICK: the context menu AutoCAD shows for the first object of the pickfirst set; the answer is an item's text (submenu item: "Menu/Item").</summary>
+        Private Shared Sub RightClick(d As Document)
+            Dim r = d.Editor.SelectImplied()
+            If r.Status <> PromptStatus.OK Then Console.WriteLine("Nothing selected (use SELECT first).") : Return
+            Dim cls = r.Value(0).ObjectId.ObjectClass
+            Dim items As New Dictionary(Of String, Autodesk.AutoCAD.Windows.MenuItem)(StringComparer.OrdinalIgnoreCase)
+            For Each ext In Autodesk.AutoCAD.ApplicationServices.Application.ObjectMenus.Where(Function(p) cls.IsDerivedFrom(p.Key)).Select(Function(p) p.Value)
+                For Each mi In ext.MenuItems
+                    items(mi.Text) = mi
+                    For Each sb In mi.MenuItems
+                        items(mi.Text & "/" & sb.Text) = sb
+                    Next
+                Next
+            Next
+            If items.Count = 0 Then Console.WriteLine("No menu items for " & cls.DxfName & ".") : Return
+            Console.WriteLine(String.Join(vbLf, items.Keys.Select(Function(k) "  " & k)))
+            Dim a = Ask("Item: ")
+            Dim hit As Autodesk.AutoCAD.Windows.MenuItem = Nothing
+            If Not String.IsNullOrEmpty(a) AndAlso items.TryGetValue(a, hit) Then hit.PerformClick()
         End Sub
 
         Private Shared Function F(p As Point3d) As String
