@@ -116,7 +116,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return NodId
             End Get
         End Property
-        Public Property BlockEditorBlockName As String = ""
         Public ReadOnly Property CurrentSpaceId As ObjectId
             Get
                 Return Table(BtId)(BlockTableRecord.ModelSpace)

@@ -46,7 +46,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                     End If
                 Next
             Next
-            Dim dir = IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName))
+            Dim dir = IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName.Replace("\"c, IO.Path.DirectorySeparatorChar)))
             If Not IO.Directory.Exists(dir) Then IO.Directory.CreateDirectory(dir)
             IO.File.WriteAllText(fileName, sb.ToString(), New UTF8Encoding(False))
             Filename = fileName

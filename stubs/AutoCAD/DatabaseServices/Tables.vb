@@ -58,7 +58,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
         Default Public ReadOnly Property Item(name As String) As ObjectId
             Get
-                If TypeOf Me Is BlockTable AndAlso Db IsNot Nothing AndAlso Db.BlockEditorBlockName <> "" AndAlso String.Equals(name, BlockTableRecord.ModelSpace, StringComparison.OrdinalIgnoreCase) AndAlso Has(Db.BlockEditorBlockName) Then name = Db.BlockEditorBlockName
                 Dim id = Find(name)
                 If id.IsNull Then Throw New Runtime.Exception(ErrorStatus.KeyNotFound)
                 Return id

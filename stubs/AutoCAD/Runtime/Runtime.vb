@@ -150,8 +150,11 @@ Namespace Autodesk.AutoCAD.Runtime
     Public NotInheritable Class ExtensionLoader
         Private Shared ReadOnly loaded As New Dictionary(Of String, Assembly)(StringComparer.OrdinalIgnoreCase)
         Public Shared Event AssemblyLoaded(asm As Assembly)
+        Private Shared Function FullPath(path As String) As String
+            Return IO.Path.GetFullPath(path.Replace("\"c, IO.Path.DirectorySeparatorChar))
+        End Function
         Public Shared Function IsLoaded(path As String) As Boolean
-            Return loaded.ContainsKey(IO.Path.GetFullPath(path))
+            Return loaded.ContainsKey(FullPath(path))
         End Function
         Public Shared ReadOnly Property LoadedAssemblies As IEnumerable(Of Assembly)
             Get
@@ -159,7 +162,7 @@ Namespace Autodesk.AutoCAD.Runtime
             End Get
         End Property
         Public Shared Sub Load(path As String)
-            Dim full = IO.Path.GetFullPath(path)
+            Dim full = FullPath(path)
             If loaded.ContainsKey(full) Then Return
             If Not IO.File.Exists(full) Then Throw New Exception(ErrorStatus.FileNotFound, "eFileNotFound: " & path)
             Dim asm = Assembly.LoadFrom(full)
