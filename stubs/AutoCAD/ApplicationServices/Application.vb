@@ -45,7 +45,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
             End Select
             Dim v As Object = Nothing
             If SysVars.TryGetValue(name, v) Then Return v
-            Throw New ArgumentException("eInvalidInput")
+            Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
         End Function
 
         Public Shared Sub SetSystemVariable(name As String, value As Object)
@@ -53,7 +53,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
             Select Case name.ToUpperInvariant()
                 Case "LTSCALE" : If db IsNot Nothing Then db.Ltscale = CDbl(value)
                 Case "INSBASE" : If db IsNot Nothing Then db.Insbase = CType(value, Point3d)
-                Case "CMDACTIVE", "BLOCKEDITOR", "DWGNAME" : Throw New ArgumentException("eInvalidInput")
+                Case "CMDACTIVE", "BLOCKEDITOR", "DWGNAME" : Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
                 Case Else : SysVars(name) = value
             End Select
             RaiseEvent SystemVariableChanged(Nothing, New SystemVariableChangedEventArgs(name, True))
