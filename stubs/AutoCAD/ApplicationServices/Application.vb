@@ -45,7 +45,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
             End Select
             Dim v As Object = Nothing
             If SysVars.TryGetValue(name, v) Then Return v
-            Throw New ArgumentException("eInvalidInput")
+            Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
         End Function
 
         Public Shared Sub SetSystemVariable(name As String, value As Object)
@@ -53,7 +53,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
             Select Case name.ToUpperInvariant()
                 Case "LTSCALE" : If db IsNot Nothing Then db.Ltscale = CDbl(value)
                 Case "INSBASE" : If db IsNot Nothing Then db.Insbase = CType(value, Point3d)
-                Case "CMDACTIVE", "BLOCKEDITOR", "DWGNAME" : Throw New ArgumentException("eInvalidInput")
+                Case "CMDACTIVE", "BLOCKEDITOR", "DWGNAME" : Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
                 Case Else : SysVars(name) = value
             End Select
             RaiseEvent SystemVariableChanged(Nothing, New SystemVariableChangedEventArgs(name, True))
@@ -101,6 +101,10 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Shared Sub AddObjectContextMenuExtension(rxClass As Runtime.RXClass, e As Autodesk.AutoCAD.Windows.ContextMenuExtension)
             ObjectMenus.Add(New KeyValuePair(Of Runtime.RXClass, Autodesk.AutoCAD.Windows.ContextMenuExtension)(rxClass, e))
         End Sub
+        ''' <summary>Stand-in view: the context menus attached for the class or one of its base classes.</summary>
+        Public Shared Function GetObjectContextMenus(rxClass As Runtime.RXClass) As Autodesk.AutoCAD.Windows.ContextMenuExtension()
+            Return ObjectMenus.Where(Function(p) rxClass.IsDerivedFrom(p.Key)).Select(Function(p) p.Value).ToArray()
+        End Function
         Public Shared Sub RemoveObjectContextMenuExtension(rxClass As Runtime.RXClass, e As Autodesk.AutoCAD.Windows.ContextMenuExtension)
             ObjectMenus.RemoveAll(Function(p) p.Key Is rxClass AndAlso p.Value Is e)
         End Sub
