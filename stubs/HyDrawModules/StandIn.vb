@@ -16,7 +16,7 @@ Namespace HyDrawStubModules
         End Function
 
         Public Sub Say(text As String)
-            Doc().Editor.WriteMessage(vbLf & text)
+            If Doc() Is Nothing Then Console.WriteLine(text) Else Doc().Editor.WriteMessage(vbLf & text)
         End Sub
 
         ' Runs work in the locked active drawing inside one transaction; commits when work returns True.
@@ -139,6 +139,7 @@ Namespace HyDrawStubModules
                     If String.Equals(CStr(ps.Item(i).InternalName), name, StringComparison.OrdinalIgnoreCase) Then
                         ps.Item(i).Value = value
                         sp.SaveSymbolProperties(e, ps, g)
+                        If TypeOf e Is BlockReference Then sp.UpdateEntityDisplayText(Doc().Database.TransactionManager.TopTransaction, e, name, name, value)
                         Return True
                     End If
                 Next
