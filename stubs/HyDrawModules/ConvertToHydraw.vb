@@ -7,7 +7,7 @@ Namespace HyDrawCAD_ConvertToHydraw
     Public Class ClsConvertToHydraw
         Public Sub ConvertToHydraw()
             InDrawing(Function(tr)
-                          Dim objs = Pick(tr, "Select lines and polylines to convert: ", "").Where(Function(e) (TypeOf e Is Line OrElse TypeOf e Is Polyline) AndAlso Not IsKind(e, "C") AndAlso Not IsKind(e, "SC")).ToList()
+                          Dim objs = Pick(tr, "Select lines and polylines to convert: ", "").Where(Function(e) (TypeOf e Is Line OrElse TypeOf e Is Polyline) AndAlso Not IsKind(e, "SC") AndAlso e.GetXDataForApplication("VESTHyDrawEnv") Is Nothing).ToList()
                           If objs.Count = 0 Then Say("Convert to HyDraw: no plain line selected.") : Return False
                           Dim types = New HyDrawCAD900_Utility.ConnectionConfig().ConnectionLines.ConnectionTypes.Select(Function(t) t.InternalName).ToArray()
                           Dim type = AskKeyword("Connection type [" & String.Join("/", types) & "]", types(0), types)
