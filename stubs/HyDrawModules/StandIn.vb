@@ -62,7 +62,9 @@ Namespace HyDrawStubModules
         Public Function Pick(tr As Transaction, message As String, kind As String, Optional mode As OpenMode = OpenMode.ForWrite, Optional implied As Boolean = True) As List(Of Entity)
             Dim ed As Editor = Doc().Editor
             Dim res As PromptSelectionResult = If(implied, ed.SelectImplied(), Nothing)
-            If res Is Nothing OrElse res.Status <> PromptStatus.OK Then
+            If res IsNot Nothing AndAlso res.Status = PromptStatus.OK Then
+                ed.SetImpliedSelection(Nothing)
+            Else
                 Dim o As New PromptSelectionOptions()
                 o.MessageForAdding = message
                 res = ed.GetSelection(o)
@@ -78,17 +80,14 @@ Namespace HyDrawStubModules
 
         ' Answer to a text prompt; def when the answer is empty; Nothing when cancelled.
         Public Function AskString(message As String, Optional def As String = Nothing) As String
-            Dim o As New PromptStringOptions(message)
-            o.AllowSpaces = True
-            If def IsNot Nothing Then o.DefaultValue = def : o.UseDefaultValue = True
-            Dim r As PromptResult = Doc().Editor.GetString(o)
+            Dim r As PromptResult = Doc().Editor.GetString(vbLf & message & If(def Is Nothing, "", " <" & def & ">") & ": ")
             If r.Status <> PromptStatus.OK Then Return Nothing
             If r.StringResult = "" Then Return def
             Return r.StringResult
         End Function
 
         Public Function AskNumber(message As String, def As Double) As Double?
-            Dim s = AskString(message & " <" & def.ToString(CultureInfo.InvariantCulture) & ">", def.ToString(CultureInfo.InvariantCulture))
+            Dim s = AskString(message, def.ToString(CultureInfo.InvariantCulture))
             Dim v As Double
             If s IsNot Nothing AndAlso Double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, v) Then Return v
             Return Nothing
