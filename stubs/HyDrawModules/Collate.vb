@@ -12,10 +12,10 @@ Namespace HyDrawCAD_Collate
                           names = Entities(tr, "S").Cast(Of BlockReference)().Select(Function(b) b.Name).Distinct().ToList()
                           Return False
                       End Function)
-            Dim libDir = HyDrawCAD900_Utility.CUtility.SymbolLibraryPath
+            Dim libDir = New HyDrawCAD900_Utility.CUtility().SymbolLibraryPath
             Dim files = If(Directory.Exists(libDir), Directory.GetFiles(libDir, "*.dwg", SearchOption.AllDirectories), New String() {})
             Dim found = names.Select(Function(n) files.FirstOrDefault(Function(f) Path.GetFileNameWithoutExtension(f).Equals(n, StringComparison.OrdinalIgnoreCase))).ToList()
-            Dim missing = found.Count(Function(f) f Is Nothing)
+            Dim missing = found.Where(Function(f) f Is Nothing).Count()
             found.Add(Doc().Name)
             Collect("CAD files", found, missing)
         End Sub

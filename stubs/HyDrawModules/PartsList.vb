@@ -28,12 +28,12 @@ Namespace HyDrawCAD_PartsList
 
         Public Sub InsertFromPartList()
             InDrawing(Function(tr)
-                          Dim parts = Parts(tr)
-                          If parts.Count = 0 Then Say("Insert from parts list: the drawing has no symbols.") : Return False
-                          For i = 0 To parts.Count - 1 : Say((i + 1) & ": " & parts(i).Key.Replace("|", " ")) : Next
+                          Dim plist = Parts(tr)
+                          If plist.Count = 0 Then Say("Insert from parts list: the drawing has no symbols.") : Return False
+                          For i = 0 To plist.Count - 1 : Say((i + 1) & ": " & plist(i).Key.Replace("|", " ")) : Next
                           Dim n = AskNumber("Part number to insert", 1)
-                          If n Is Nothing OrElse n.Value < 1 OrElse n.Value > parts.Count Then Return False
-                          Dim src = parts(CInt(n.Value) - 1).First()
+                          If n Is Nothing OrElse n.Value < 1 OrElse n.Value > plist.Count Then Return False
+                          Dim src = plist(CInt(n.Value) - 1).First()
                           Dim at = AskPoint("Insertion point: ")
                           If at Is Nothing Then Return False
                           Dim br As New BlockReference(at.Value, src.BlockTableRecord)

@@ -37,7 +37,7 @@ Namespace HyDrawCAD_DesignNote
         ' Moves the design-note icon of ent by the displacement (ent moved, its icon follows).
         Public Shared Sub RelocateDesignNoteIcon(tr As Transaction, ent As Entity, displacement As Matrix3d)
             Dim h = ent.Handle.ToString()
-            For Each id As ObjectId In ModelSpace(tr)
+            For Each id As ObjectId In HyDrawStubModules.StandIn.ModelSpace(tr)
                 Dim t = TryCast(tr.GetObject(id, OpenMode.ForRead), DBText)
                 If t Is Nothing OrElse XValue(t, ClsDesignNote.App) <> h Then Continue For
                 t.UpgradeOpen()

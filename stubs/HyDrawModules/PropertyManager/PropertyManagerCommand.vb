@@ -14,11 +14,11 @@ Namespace HyDrawCAD900_PropertyManager
                           Dim e = objs(0)
                           Dim sp As New SymbolProperty(Doc())
                           Say("Property Manager: " & Label(e) & If(TypeOf e Is BlockReference, ", component type " & sp.GetComponentType(e), ""))
-                          Dim props = Props(e)
-                          For Each p In props : Say(String.Format("  [{0}] {1} = {2}", p(0), p(1), p(2))) : Next
+                          Dim all = Props(e)
+                          For Each p In all : Say(String.Format("  [{0}] {1} = {2}", p(0), p(1), p(2))) : Next
                           Dim note As String = sp.ReadDesignNote(e)
                           If Not String.IsNullOrEmpty(note) Then Say("  Design note: " & note)
-                          Say(String.Format("Property Manager: {0} properties.", props.Count))
+                          Say(String.Format("Property Manager: {0} properties.", all.Count))
                           Return False
                       End Function)
         End Sub
