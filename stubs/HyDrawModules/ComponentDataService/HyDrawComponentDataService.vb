@@ -156,6 +156,13 @@ Namespace HyDrawCAD_DataInterface
             Return result
         End Function
 
+        ''' <summary>The manufacturers chosen in the data-access settings (Nothing when none are stored: all).</summary>
+        Public Function FetchManufacturersFromXml() As String()
+            Dim stored As ManufacturersSettings = ManufacturerNames.ReadSettings()
+            If stored Is Nothing Then Return Nothing
+            Return stored.Manufacturers.ManufacturerNames.Where(Function(m) m.IsChecked).Select(Function(m) m.Name).ToArray()
+        End Function
+
         Public Function GetDataSheet(ByVal SerialNumber As String, ByVal ModelCode As String, ByVal IsUserOnlineData As Boolean) As String
             Return mData.GetDataSheet(ModelCode)
         End Function
