@@ -14,7 +14,7 @@ Namespace HyDraw_AddNewDisplayFormat
                           Dim fmt = AskString("Display format", "{ItemID}")
                           If fmt Is Nothing Then Return False
                           For Each e In objs
-                              Dim text = Regex.Replace(fmt, "\{(\w+)\}", Function(m) Prop(e, m.Groups(1).Value))
+                              Dim text = Regex.Replace(fmt, "\{(\w+)\}", Function(m) Value(e, m.Groups(1).Value))
                               Dim br = TryCast(e, BlockReference)
                               Dim at = If(br IsNot Nothing, br.Position, Vertices(CType(e, Polyline))(0))
                               AddText(tr, at + New Vector3d(0, -5, 0), text)

@@ -15,7 +15,7 @@ Namespace HyDrawCAD_AlignSymbols
         End Sub
 
         Public Sub AlignSymbol()
-            Dim dir = AskKeyword("Align [Horizontal/Vertical]", "Vertical", "Horizontal", "Vertical")
+            Dim dir = AskKeyword("Align", "Vertical", "Horizontal", "Vertical")
             If dir IsNot Nothing Then Align("Select symbols: ", "S", dir)
         End Sub
 

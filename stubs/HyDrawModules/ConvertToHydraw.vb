@@ -10,7 +10,7 @@ Namespace HyDrawCAD_ConvertToHydraw
                           Dim objs = Pick(tr, "Select lines and polylines to convert: ", "").Where(Function(e) (TypeOf e Is Line OrElse TypeOf e Is Polyline) AndAlso Not IsKind(e, "SC") AndAlso e.GetXDataForApplication("VESTHyDrawEnv") Is Nothing).ToList()
                           If objs.Count = 0 Then Say("Convert to HyDraw: no plain line selected.") : Return False
                           Dim types = New HyDrawCAD900_Utility.ConnectionConfig().ConnectionLines.ConnectionTypes.Select(Function(t) t.InternalName).ToArray()
-                          Dim type = AskKeyword("Connection type [" & String.Join("/", types) & "]", types(0), types)
+                          Dim type = AskKeyword("Connection type", types(0), types)
                           If type Is Nothing Then Return False
                           For Each e In objs
                               Dim pl = TryCast(e, Polyline)

@@ -34,7 +34,7 @@ Namespace HyDrawCAD_ReAssignItemID
                               Dim owner As Entity = Nothing
                               If Not byHandle.TryGetValue(CStr(v(1).Value).ToUpperInvariant(), owner) Then orphans += 1 : Continue For
                               Dim name = If(v.Length > 2, CStr(v(2).Value), "ItemID")
-                              Dim value = If(name.Equals("ItemID", StringComparison.OrdinalIgnoreCase), ItemID(owner), Prop(owner, name))
+                              Dim value = StandIn.Value(owner, name)
                               If t.TextString <> value Then t.UpgradeOpen() : t.TextString = value : n += 1
                           Next
                           Say(String.Format("Update balloons: {0} balloons rewritten, {1} without their symbol.", n, orphans))

@@ -15,7 +15,7 @@ Namespace HyDrawCAD_ShowHideProperties
                           Dim tag = AskString("Property", tags(0))
                           If tag Is Nothing Then Return False
                           Dim hit = atts.Where(Function(a) a.Tag.Equals(tag, StringComparison.OrdinalIgnoreCase)).ToList()
-                          Dim show = AskKeyword("[Show/Hide]", If(hit.Any(Function(a) a.Invisible), "Show", "Hide"), "Show", "Hide")
+                          Dim show = AskKeyword("Property texts", If(hit.Any(Function(a) a.Invisible), "Show", "Hide"), "Show", "Hide")
                           If show Is Nothing Then Return False
                           For Each a In hit : a.Invisible = (show = "Hide") : Next
                           Say(String.Format("Show/hide properties: {0} on {1} symbols: {2}.", tag, hit.Count, show.ToLowerInvariant()))

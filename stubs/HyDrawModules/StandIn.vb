@@ -80,7 +80,7 @@ Namespace HyDrawStubModules
 
         ' Answer to a text prompt; def when the answer is empty; Nothing when cancelled.
         Public Function AskString(message As String, Optional def As String = Nothing) As String
-            Dim r As PromptResult = Doc().Editor.GetString(vbLf & message & If(def Is Nothing, "", " <" & def & ">") & ": ")
+            Dim r As PromptResult = Doc().Editor.GetString(vbLf & message & If(String.IsNullOrEmpty(def), "", " <" & def & ">") & ": ")
             If r.Status <> PromptStatus.OK Then Return Nothing
             If r.StringResult = "" Then Return def
             Return r.StringResult
@@ -226,6 +226,11 @@ Namespace HyDrawStubModules
             Dim br = TryCast(e, BlockReference)
             Dim a = If(br Is Nothing, Nothing, Attr(br, "ITEM#"))
             Return If(a IsNot Nothing, a.TextString, Prop(e, "ItemID"))
+        End Function
+
+        ' Value of a property for display: the item ID, else the property of that internal name.
+        Public Function Value(e As Entity, name As String) As String
+            Return If(name.Equals("ItemID", StringComparison.OrdinalIgnoreCase), ItemID(e), Prop(e, name))
         End Function
 
         Public Function SetItemID(e As Entity, value As String) As Boolean

@@ -13,7 +13,7 @@ Namespace HyDraw_UnitConverter
 
         Public Sub HyDrawUnit()
             Dim names = Enumerable.Range(0, Units.GetLength(0)).Select(Function(i) CStr(Units(i, 0))).ToArray()
-            Dim u = AskKeyword("Unit of the value [" & String.Join("/", names) & "]", "Bar", names)
+            Dim u = AskKeyword("Unit of the value", "Bar", names)
             If u Is Nothing Then Return
             Dim k = Array.FindIndex(names, Function(n) n.Equals(u, StringComparison.OrdinalIgnoreCase))
             Dim v = AskNumber("Value in " & CStr(Units(k, 1)), 1)

@@ -33,7 +33,7 @@ Namespace HyDrawCAD900_Connections
         <CommandMethod("CustomLine")> Public Sub CustomLine()
             Dim custom = New ConnectionConfig().ConnectionLines.ConnectionTypes.Skip(6).Select(Function(t) t.InternalName).ToArray()
             If custom.Length = 0 Then Say("Custom line: no custom connection type is configured.") : Return
-            Dim name = AskKeyword("Connection type [" & String.Join("/", custom) & "]", custom(0), custom)
+            Dim name = AskKeyword("Connection type", custom(0), custom)
             If name IsNot Nothing Then Draw(name)
         End Sub
 
