@@ -18,40 +18,6 @@ Imports Autodesk.AutoCAD.Windows
 Partial Public Class LibraryExplorer
     Inherits System.Windows.Forms.UserControl
 
-    ''' <summary>
-    ''' These fields are Shared because the InsertExtPort command method runs on an instance AutoCAD
-    ''' creates per document, not on this panel's instance.
-    ''' </summary>
-    Private Shared oPortSizeList As CPortSizeList
-    Private Shared ExternalPortSymbolName As String
-    Private Shared AskForSymbolInsertionPoint As Boolean
-    Private Shared SymbolInsertionPoint As Geometry.Point3d
-    Private Shared ExternalPortOpPressure As String
-    Private Shared ExternalPortFlow As String
-    Private ClearingPortData As Boolean
-    Private Applicationid As Integer
-    Private Shared resManager As VestLocalization.ResManager
-    Private ErrorinConnection As Boolean
-    Private oSubSystemType As DataTable
-    Private FPTComponentType As DataTable
-    Private FPTComponentGroup As DataTable
-    Private FPTComponentsFetched As Boolean
-    Private Shared TextSymbolReplace As String
-    Private Shared ExternalPortItemID As String
-    Private Shared ClearPortData As Boolean
-    Private Shared Alignment As String
-
-    Friend WithEvents ChkClearData As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkReplacePort As System.Windows.Forms.CheckBox
-    Friend WithEvents ChkMiddleAligned As System.Windows.Forms.CheckBox
-    Friend WithEvents TxtPortName As System.Windows.Forms.ComboBox
-    Friend WithEvents DataGridPort As System.Windows.Forms.DataGridView
-    Friend WithEvents CombCompType As System.Windows.Forms.ComboBox
-    Friend WithEvents rbVESTOnlineData As System.Windows.Forms.RadioButton
-    Friend WithEvents CombStackCategory As System.Windows.Forms.ComboBox
-    Friend WithEvents Btn_AddPort As System.Windows.Forms.ToolStripButton
-    Friend WithEvents Btn_EditPort As System.Windows.Forms.ToolStripButton
-    Friend WithEvents Btn_DeletePort As System.Windows.Forms.ToolStripButton
 
     Private Sub ListViewPort_ControlListViewClick(ByVal sender As Object, _
                                                   ByVal SymbolSelected As Boolean, _

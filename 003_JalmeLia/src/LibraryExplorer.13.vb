@@ -18,9 +18,7 @@ Partial Public Class LibraryExplorer
 
     'Variables to hold information for selected symbol from search
 
-    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
 
-    Private Property oActiveDocument As Autodesk.AutoCAD.ApplicationServices.Document
 
     ''' <summary>
     ''' Mutates and returns the same Properties. Numeric values are converted from the unit stored

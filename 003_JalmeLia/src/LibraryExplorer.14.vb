@@ -28,7 +28,6 @@ Imports HyDrawCAD2021.Utility
 Partial Public Class LibraryExplorer
     Inherits System.Windows.Forms.UserControl
 
-    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
 #Region " End Of Line Components resource file creator Variables "
 #End Region
 

@@ -21,7 +21,6 @@ Imports HyDrawCAD.Connections
 Imports HyDrawCAD.PropertyManager
 Imports HyDrawCAD.Settings
 Imports HyDrawCAD_DataInterface
-Imports HyDrawControls = HyDrawCAD.Controls
 Imports System.Drawing.Imaging
 Imports HyDrawCAD.CommonFunction
 Imports HyDrawCAD_Exception

@@ -31,7 +31,6 @@ Imports JalmeLia.VESTCheckComboBox
 Partial Public Class LibraryExplorer
     Inherits System.Windows.Forms.UserControl
 
-    Private Property oActiveDocument As Document
 
 
     <CommandMethod("InsertSubSys")>
