@@ -99,13 +99,13 @@ Partial Public Class LibraryExplorer
                 strLibiraryName = str(str.Length - 5)
 
                 GetDatabaseNamebyLibraryName(strLibiraryName, strDatabaseListName, strDatabasePath)
-                strDrawingName = oUtility.GetFileName(SelectedSymbolName())
+                strDrawingName = oUtility.GetFileName(SelectedSymbolName)
                 ' str(0) is the drawing name up to its first dot. "Valve.dwg" gives "Valve", and
                 ' "Valve.v2.dwg" also gives "Valve".
                 str = strDrawingName.Split(".")
 
                 strDatabasePath = oUtility.SymbolLibraryPath & strDatabasePath
-                strDrawingFolderPath = oUtility.SymbolLibraryPath & symbolLibPath()
+                strDrawingFolderPath = oUtility.SymbolLibraryPath & symbolLibPath
 
                 Dim oNodeData As New CNodeData
                 ' A False result ends the command silently, and strMsg is not shown. The
@@ -151,7 +151,7 @@ Partial Public Class LibraryExplorer
                     oSymbol.InsertPointZ = SymbolInsertionPoint.Z
                 End If
                 If IsLocalComponentData Then
-                    oSymbol.ModelCode = SelectedModelCode()
+                    oSymbol.ModelCode = SelectedModelCode
                 Else
                     oSymbol.ModelCode = String.Empty
                 End If

@@ -165,7 +165,7 @@ Partial Public Class LibraryExplorer
         Dim SerachCriterias As SearchCriteria
         Dim FlowUnitString As String
         Dim HyDrawGenericData As New HyDrawGenData
-        oActiveDocument = Application.DocumentManager.MdiActiveDocument
+        oActiveDocument = Core.Application.DocumentManager.MdiActiveDocument
         Dim sPressUnit As String
         Dim sFlowUnit As String
         Dim oHyDrawUnit As New HyDrawUnits(oActiveDocument, False)

@@ -87,7 +87,7 @@ Class VestLibraryDataGridView
 
                     ' Width is header text plus scrollbar plus 10. A 60-px header with a 17-px
                     ' scrollbar gives 87. Column 4 keeps its width.
-                    Me.Columns(i).Width = System.Drawing.TextRenderer.MeasureText(Me.Columns(i).HeaderText, Me.Font).Width _
+                    Me.Columns(i).Width = System.Windows.Forms.TextRenderer.MeasureText(Me.Columns(i).HeaderText, Me.Font).Width _
                         + System.Windows.Forms.SystemInformation.VerticalScrollBarWidth + 10
             End Select
         Next
