@@ -404,12 +404,12 @@ Partial Public Class AddSymbol
         If IsBuildMode Then
             ' In build mode the project id goes in the slot that otherwise takes the application
             ' type, and no symbol id is passed.
-            AddSymbolBuild(True, False, ProjectID, oSymbolId)
+            AddValidSymbol(True, False, ProjectID, oSymbolId)
         Else
             If (hasValidSymbol) Then
                 appType = oSymbolProperty.GetApplicationType(oActiveDocument, oValidSymbolId)
                 ComponentType = oSymbolProperty.GetComponentType(oValidSymbolId)
-                AddSymbolBuild(False, True, appType, oValidSymbolId)
+                AddValidSymbol(False, True, appType, oValidSymbolId)
             Else
                 ' With no valid symbol among the picked entities, the form itself is shown
                 ' modelessly.

@@ -430,7 +430,7 @@ Partial Public Class AddSymbol
         If IsSubsystem Then
             AddSubSystem(False, False, "", Nothing)
         Else
-            AddSymbol(False, False, "", Nothing)
+            AddValidSymbol(False, False, "", Nothing)
         End If
         Me.Close()
     End Sub

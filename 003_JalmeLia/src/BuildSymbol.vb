@@ -42,7 +42,7 @@ Public Class BuildSymbol
     End Sub
 
 #End Region
-    Public Sub c()
+    Public Sub BuildNewSymbol()
         Try
 
 

@@ -143,7 +143,7 @@ Partial Public Class LibraryExplorer
     ''' <summary>
     ''' A VisualBasic Collection is 1-based. Item(1) is the first element, and Item(0) throws.
     ''' </summary>
-    Private oFPTUnitCol As Microsoft.VisualBasic.Collection
+    Private oFPTUnitCol As New Microsoft.VisualBasic.Collection
     Private ErrorinConnection As Boolean
     Private ManufacturersLoading As Boolean
     Private oComponentType As System.Data.DataTable
