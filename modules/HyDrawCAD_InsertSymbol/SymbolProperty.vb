@@ -54,12 +54,12 @@ Namespace HyDrawCAD_InsertSymbol
                 If Not create Then Return Nothing
                 Write(obj).CreateExtensionDictionary()
             End If
-            Dim dict As DBDictionary = tr.GetObject(obj.ExtensionDictionary, OpenMode.ForRead)
-            If dict.Contains(group) Then Return tr.GetObject(dict.GetAt(group), If(create, OpenMode.ForWrite, OpenMode.ForRead))
+            Dim dict As DBDictionary = obj.ExtensionDictionary.GetObject(OpenMode.ForRead)
+            If dict.Contains(group) Then Return dict.GetAt(group).GetObject(If(create, OpenMode.ForWrite, OpenMode.ForRead))
             If Not create Then Return Nothing
             Dim xr As New Xrecord
             Write(dict).SetAt(group, xr)
-            tr.AddNewlyCreatedDBObject(xr, True)
+            If tr IsNot Nothing Then tr.AddNewlyCreatedDBObject(xr, True)
             Return xr
         End Function
 
