@@ -172,9 +172,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Next
             Next
         End Sub
-        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, points As Point3dCollection, thisGraphicSystemMarker As Long, otherGraphicSystemMarker As Long)
-            IntersectWith(entityPointer, intersectType, points, IntPtr.Zero, IntPtr.Zero)
-        End Sub
 
         Friend Shared Function Angle(v As Vector3d) As Double
             Dim a = Math.Atan2(v.Y, v.X)
