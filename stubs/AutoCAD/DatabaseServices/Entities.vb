@@ -742,9 +742,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         Public Property Justify As AttachmentPoint
             Get
-                If HMode = TextHorizontalMode.TextLeft AndAlso VMode = TextVerticalMode.TextBase Then Return AttachmentPoint.BaseLeft
-                Dim v = {AttachmentPoint.BaseLeft, AttachmentPoint.BottomLeft, AttachmentPoint.MiddleLeft, AttachmentPoint.TopLeft}(VMode)
-                Return CType(CInt(v) + Math.Min(CInt(HMode), 2) * If(v >= AttachmentPoint.BaseLeft, 1, 1), AttachmentPoint)
+                If VMode <> TextVerticalMode.TextBase Then Return CType((3 - CInt(VMode)) * 3 + Math.Min(CInt(HMode), 2) + 1, AttachmentPoint)
+                Return {AttachmentPoint.BaseLeft, AttachmentPoint.BaseCenter, AttachmentPoint.BaseRight, AttachmentPoint.BaseAlign, AttachmentPoint.BaseMid, AttachmentPoint.BaseFit}(HMode)
             End Get
             Set(value As AttachmentPoint)
                 WillModify()

@@ -3,7 +3,7 @@ Imports System.Globalization
 
 Namespace Autodesk.AutoCAD.Geometry
     Public Class Tolerance
-        Public Shared Property [Global] As New Tolerance(0.0000000001, 0.000000000001)
+        Public Shared Property [Global] As New Tolerance(0.000000000001, 0.0000000001)
         Public ReadOnly Property EqualPoint As Double
         Public ReadOnly Property EqualVector As Double
         Public Sub New(equalVector As Double, equalPoint As Double)
