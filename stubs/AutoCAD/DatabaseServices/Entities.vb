@@ -1060,6 +1060,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend BtrId As ObjectId
         Friend Atts As New List(Of ObjectId)
         Friend N As Vector3d = Vector3d.ZAxis
+        <Transient> Friend ExplodedFrom As Tuple(Of BlockReference, Matrix3d)
         Public Sub New()
         End Sub
         Public Sub New(position As Point3d, blockTableRecord As ObjectId)
@@ -1184,6 +1185,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Dim e = TryCast(id.Obj, Entity)
                 If e Is Nothing Then Continue For
                 Dim c = e.GetTransformedCopy(bt)
+                If TypeOf c Is BlockReference Then DirectCast(c, BlockReference).ExplodedFrom = Tuple.Create(DirectCast(e, BlockReference), bt)
                 If c.LayerName = "0" Then c.LayerName = LayerName
                 If c.EntColor.IsByBlock Then c.EntColor = EntColor
                 entitySet.Add(c)
@@ -1195,6 +1197,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Explode(col)
             For Each e As Entity In col
                 ownerBtr.AppendEntity(e)
+                Dim nested = TryCast(e, BlockReference)
+                If nested?.ExplodedFrom Is Nothing Then Continue For
+                For Each aid In nested.ExplodedFrom.Item1.Atts
+                    If aid.IsErased Then Continue For
+                    Dim a = DirectCast(DirectCast(aid.Obj, AttributeReference).Clone(), AttributeReference)
+                    a.DoTransform(nested.ExplodedFrom.Item2)
+                    nested.AttributeCollection.AppendAttribute(a)
+                Next
+                nested.ExplodedFrom = Nothing
             Next
         End Sub
         Friend Overrides Function OwnedIds() As IEnumerable(Of ObjectId)
