@@ -172,9 +172,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Next
             Next
         End Sub
-        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, points As Point3dCollection, thisGraphicSystemMarker As Long, otherGraphicSystemMarker As Long)
-            IntersectWith(entityPointer, intersectType, points, IntPtr.Zero, IntPtr.Zero)
-        End Sub
 
         Friend Shared Function Angle(v As Vector3d) As Double
             Dim a = Math.Atan2(v.Y, v.X)
@@ -745,9 +742,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         Public Property Justify As AttachmentPoint
             Get
-                If HMode = TextHorizontalMode.TextLeft AndAlso VMode = TextVerticalMode.TextBase Then Return AttachmentPoint.BaseLeft
-                Dim v = {AttachmentPoint.BaseLeft, AttachmentPoint.BottomLeft, AttachmentPoint.MiddleLeft, AttachmentPoint.TopLeft}(VMode)
-                Return CType(CInt(v) + Math.Min(CInt(HMode), 2) * If(v >= AttachmentPoint.BaseLeft, 1, 1), AttachmentPoint)
+                If VMode <> TextVerticalMode.TextBase Then Return CType((3 - CInt(VMode)) * 3 + Math.Min(CInt(HMode), 2) + 1, AttachmentPoint)
+                Return {AttachmentPoint.BaseLeft, AttachmentPoint.BaseCenter, AttachmentPoint.BaseRight, AttachmentPoint.BaseAlign, AttachmentPoint.BaseMid, AttachmentPoint.BaseFit}(HMode)
             End Get
             Set(value As AttachmentPoint)
                 WillModify()
@@ -1064,6 +1060,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend BtrId As ObjectId
         Friend Atts As New List(Of ObjectId)
         Friend N As Vector3d = Vector3d.ZAxis
+        <Transient> Friend ExplodedFrom As Tuple(Of BlockReference, Matrix3d)
         Public Sub New()
         End Sub
         Public Sub New(position As Point3d, blockTableRecord As ObjectId)
@@ -1188,6 +1185,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Dim e = TryCast(id.Obj, Entity)
                 If e Is Nothing Then Continue For
                 Dim c = e.GetTransformedCopy(bt)
+                If TypeOf c Is BlockReference Then DirectCast(c, BlockReference).ExplodedFrom = Tuple.Create(DirectCast(e, BlockReference), bt)
                 If c.LayerName = "0" Then c.LayerName = LayerName
                 If c.EntColor.IsByBlock Then c.EntColor = EntColor
                 entitySet.Add(c)
@@ -1199,6 +1197,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Explode(col)
             For Each e As Entity In col
                 ownerBtr.AppendEntity(e)
+                Dim nested = TryCast(e, BlockReference)
+                If nested?.ExplodedFrom Is Nothing Then Continue For
+                For Each aid In nested.ExplodedFrom.Item1.Atts
+                    If aid.IsErased Then Continue For
+                    Dim a = DirectCast(DirectCast(aid.Obj, AttributeReference).Clone(), AttributeReference)
+                    a.DoTransform(nested.ExplodedFrom.Item2)
+                    nested.AttributeCollection.AppendAttribute(a)
+                Next
+                nested.ExplodedFrom = Nothing
             Next
         End Sub
         Friend Overrides Function OwnedIds() As IEnumerable(Of ObjectId)
