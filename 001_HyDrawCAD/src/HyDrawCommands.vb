@@ -22,7 +22,7 @@ Public Class HyDrawCommands
     Dim acdoc As Document
     Const FPtMsgCaption As String = "ComponentData.example Data Service"
     Const HyDrawMsgCaption As String = "HyDraw CAD900"
-    Dim oConn As New OleDbConnection
+    Dim oConn As OleDbConnection
 #End Region
 
     <CommandMethod("FPTGetStock")>
