@@ -1,0 +1,147 @@
+Imports System.Data
+Imports System.Reflection
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Microsoft.Win32
+Imports JalmeLia
+
+''' <summary>
+''' A copy of the shipped library, filled by hand with one symbol (V01, Directional Valve, linked to model
+''' DV-100), one subsystem (S01) and the shipped port symbols; the palette built as LoadLibraryExplorer builds
+''' it and filled as its Load handler does after the licence check (which refuses here).
+''' </summary>
+Public Class ExplorerFixture
+    Implements IDisposable
+
+    Private Const Key As String = "Software\HyDrawCAD\Settings"
+    Private ReadOnly Names As String() = {"IsLocalData", "LocalDataPath", "LocalSymbolLibraryPath", "LocalSubSystemDataPath"}
+    Private ReadOnly Saved As New Dictionary(Of String, Object)
+    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "HyDrawLib " & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Doc As Document
+    Public ReadOnly Palette As HyDrawPaletteSet
+    Public ReadOnly Explorer As LibraryExplorer
+
+    Public Sub New()
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(My.Application.Info.DirectoryPath, "Library"), Root)
+        Using k = Registry.CurrentUser.CreateSubKey(Key)
+            For Each n In Names
+                Saved(n) = k.GetValue(n)
+            Next
+            k.SetValue("IsLocalData", "True")
+            k.SetValue("LocalDataPath", Path.Combine(Root, "Data"))
+            k.SetValue("LocalSymbolLibraryPath", Path.Combine(Root, "Symbol Library"))
+            k.SetValue("LocalSubSystemDataPath", Path.Combine(Root, "Subsystems"))
+        End Using
+        Dim sLib = Path.Combine(Root, "Symbol Library")
+        AddSymbol(Path.Combine(sLib, "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"), Path.Combine(sLib, "Hydraulic Symbols", "Symbols"), "Valves", "V01", "Directional Valve")
+        AddSymbol(Path.Combine(Root, "Subsystems", "MenuData", "Subsystems.xml"), Path.Combine(Root, "Subsystems", "Symbols"), "Units", "S01", "Power Unit")
+        Dim ds As New DataSet
+        Dim sData = Path.Combine(Root, "Data", "HyDrawData.xml")
+        ds.ReadXml(sData)
+        ds.Tables("Models").Rows.Add(501, "DV-100", "DV", "PN-100", "Acme", 4, 1, "Valve 100", "", False)
+        ds.Tables("ModelSymbols").Rows.Add(501, "V01", 41)
+        ds.WriteXml(sData, XmlWriteMode.WriteSchema)
+
+        Doc = Application.DocumentManager.Add("")
+        Dim ResMan As New VestLocalization.ResManager
+        Palette = New HyDrawPaletteSet(ResMan.GetString("HyDrawLibraryExplorer"), "LibraryExplorer", New Guid("52E011C5-2801-495E-9085-46097F799F33"))
+        LibraryExplorer.SetResourceManager(ResMan)
+        Explorer = New LibraryExplorer
+        VESTCommands.mypalete = Explorer
+        Palette.Add(ResMan.GetString("HyDrawLibraryExplorer"), Explorer)
+        Palette.Size = New Drawing.Size(550, 800)
+        Palette.Visible = True
+        Explorer.PopulateLibraryExplorer()
+        Explorer.SearchUsingLibrary()
+        Windows.Forms.Application.DoEvents()
+    End Sub
+
+    ''' <summary>A symbol drawing (a circle and a line), its thumbnail and its row in a menu database's first folder.</summary>
+    Private Shared Sub AddSymbol(sMenuDb As String, sSymbols As String, sFolder As String, sName As String, sType As String)
+        Dim sDir = Path.Combine(sSymbols, sFolder)
+        Directory.CreateDirectory(Path.Combine(sDir, sFolder & "dwg"))
+        Directory.CreateDirectory(Path.Combine(sDir, sFolder & "gif"))
+        Using db As New Database(True, True), tr = db.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
+            For Each e As Entity In New Entity() {New Circle(New Point3d(5, 5, 0), Vector3d.ZAxis, 5), New Line(New Point3d(0, 0, 0), New Point3d(10, 10, 0))}
+                ms.AppendEntity(e)
+                tr.AddNewlyCreatedDBObject(e, True)
+            Next
+            tr.Commit()
+            db.SaveAs(Path.Combine(sDir, sFolder & "dwg", sName & ".dwg"), DwgVersion.Current)
+        End Using
+        Using bmp As New Drawing.Bitmap(32, 32)
+            bmp.Save(Path.Combine(sDir, sFolder & "gif", sName & ".gif"), Drawing.Imaging.ImageFormat.Gif)
+        End Using
+        Using oData As New HyDrawCAD_DataInterface.SymbolLibraryData(sMenuDb)
+            oData.AddNewSymbolData(sName, 1, sFolder, sType, "Hydraulic", True)
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Palette.Dispose()
+        Using k = Registry.CurrentUser.CreateSubKey(Key)
+            For Each n In Names
+                If Saved(n) Is Nothing Then k.DeleteValue(n, False) Else k.SetValue(n, Saved(n))
+            Next
+        End Using
+        Directory.Delete(Root, True)
+    End Sub
+End Class
+
+''' <summary>Library Explorer jobs L1-L7 through the explorer's own code, then the rules they rest on.</summary>
+Public Class ExplorerTests
+    Implements IClassFixture(Of ExplorerFixture)
+
+    Private ReadOnly F As ExplorerFixture
+    Private ReadOnly LE As LibraryExplorer
+    Private Const All As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static
+
+    Public Sub New(fixture As ExplorerFixture)
+        F = fixture
+        LE = fixture.Explorer
+    End Sub
+
+    Private Shared Function Invoke(o As Object, sName As String, ParamArray args As Object()) As Object
+        Dim m = o.GetType().GetMethods(All).First(Function(x) x.Name = sName AndAlso x.GetParameters().Length = args.Length)
+        Return m.Invoke(If(m.IsStatic, Nothing, o), args)
+    End Function
+
+    Private Shared Function Field(o As Object, sName As String) As Object
+        Return o.GetType().GetField(sName, All).GetValue(o)
+    End Function
+
+    Private Function Ctl(Of T As Control)(sName As String) As T
+        Return CType(LE.Controls.Find(sName, True)(0), T)
+    End Function
+
+    Private Function Tiles(sList As String) As List(Of String)
+        Dim lv = CType(Ctl(Of HyDrawSymbolListView)(sList).Controls.Find("ListViewExplorer", True)(0), ListView)
+        Return lv.Items.Cast(Of ListViewItem).Select(Function(i) Convert.ToString(i.Tag)).ToList()
+    End Function
+
+    ''' <summary>Clicks a leaf folder of the component tree as the user does.</summary>
+    Private Sub OpenFolder(sTree As String, sHandler As String, sFolder As String)
+        Dim tv = Ctl(Of TreeView)(sTree)
+        Dim node = tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = sFolder)
+        tv.SelectedNode = node
+        Invoke(LE, sHandler, tv, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, node.Bounds.X + 40, node.Bounds.Y + 2))
+    End Sub
+
+    <Fact>
+    Public Sub L1_CommandRefusesAndPaletteOpensOnTheShippedLibrary()
+        VESTCommands.LoadLibraryExplorer()
+        Assert.Null(VESTCommands.LibraryExplorerPaletteSet)
+        Assert.True(LibraryExplorer.isInitialize)
+        Assert.Equal({"Hydraulic Symbols"}, Ctl(Of ComboBox)("ComLibrary").Items.Cast(Of Object).Select(Function(x) x.ToString()))
+        Assert.Equal("General", Ctl(Of TreeView)("TreeViewComponent").Nodes(0).Text)
+        Assert.Equal("General", Ctl(Of TreeView)("TreeViewSubSystem").Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub L2_FolderShowsItsSymbols()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
+        Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LSviewMenuSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
+    End Sub
+End Class
