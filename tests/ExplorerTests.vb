@@ -43,6 +43,7 @@ Public Class ExplorerFixture
         ds.Tables("ModelSymbols").Rows.Add(501, "V01", 41)
         ds.WriteXml(sData, XmlWriteMode.WriteSchema)
 
+        AcadStandIn.Host.LoadAssembly(GetType(LibraryExplorer).Assembly.Location)
         Doc = Application.DocumentManager.Add("")
         Dim ResMan As New VestLocalization.ResManager
         Palette = New HyDrawPaletteSet(ResMan.GetString("HyDrawLibraryExplorer"), "LibraryExplorer", New Guid("52E011C5-2801-495E-9085-46097F799F33"))
@@ -129,6 +130,46 @@ Public Class ExplorerTests
         Invoke(LE, sHandler, tv, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, node.Bounds.X + 40, node.Bounds.Y + 2))
     End Sub
 
+    ''' <summary>Runs what the explorer sent to the command line (SendStringToExecute) as the host does; returns the commands.</summary>
+    Private Shared Function RunSent() As List(Of String)
+        Dim ran As New List(Of String), t As String = Nothing
+        Do
+            AcadStandIn.Host.ReadAnswer("", t)
+            If t Is Nothing Then Return ran
+            If Not t.Contains(ChrW(3)) AndAlso t.Trim <> "" Then ran.Add(t.Trim) : AcadStandIn.Host.Execute(t)
+        Loop
+    End Function
+
+    Private Function ModelSpace() As List(Of Entity)
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(F.Doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            Return ms.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToList()
+        End Using
+    End Function
+
+    ''' <summary>What the InsertSymbol command does behind its licence check, with the symbol the explorer chose.</summary>
+    Private Function InsertChosenSymbol() As ObjectId
+        Dim pm = GetType(LibraryExplorer).Assembly.GetType("JalmeLia.PublicModule")
+        Dim args As Object() = {Field(LE, "SelectedLibraryName"), "", ""}
+        pm.GetMethod("GetDatabaseNamebyLibraryName").Invoke(Nothing, args)
+        Dim oUtility As New HyDrawCAD2021_Utility.CUtility
+        Dim nd = Activator.CreateInstance(GetType(LibraryExplorer).Assembly.GetType("JalmeLia.CNodeData"), True)
+        Dim sName = Path.GetFileNameWithoutExtension(CStr(Field(LE, "SelectedSymbolName")).Replace("\", "/"))
+        Dim found As Object() = {oUtility.SymbolLibraryPath & CStr(args(2)), sName, "", "", "", ""}
+        Assert.True(CBool(nd.GetType().GetMethod("GetSymbolDetailsByDrawingName").Invoke(nd, found)))
+        Dim pt = CType(Field(LE, "SymbolInsertionPoint"), Point3d)
+        Dim oSymbol As New HyDrawCAD_InsertSymbol.CInsertSymbol With {
+            .DrawingFolderPath = oUtility.SymbolLibraryPath & CStr(Field(LE, "symbolLibPath")) & "\" & CStr(found(2)) & "\" & CStr(found(2)) & "dwg",
+            .DrawingName = sName & ".dwg", .DataLibrary = CStr(args(1)), .ComponentType = CStr(found(4)), .SymbolType = CStr(found(3)),
+            .AskInsertionPoint = CBool(Field(LE, "AskForSymbolInsertionPoint")), .InsertPointX = pt.X, .InsertPointY = pt.Y}
+        Dim id As ObjectId, sMsg As String = ""
+        Using oLock = F.Doc.LockDocument(), tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Assert.True(oSymbol.InsertSymbol(id, sMsg), sMsg)
+            tr.Commit()
+        End Using
+        Return id
+    End Function
+
     <Fact>
     Public Sub L1_CommandRefusesAndPaletteOpensOnTheShippedLibrary()
         VESTCommands.LoadLibraryExplorer()
@@ -143,5 +184,26 @@ Public Class ExplorerTests
     Public Sub L2_FolderShowsItsSymbols()
         OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
         Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LSviewMenuSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
+    End Sub
+    <Fact>
+    Public Sub L3_DoubleClickAndDropInsertTheSymbol()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol")
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items(0).Selected = True
+        Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.EndsWith("Valvesdwg\V01.dwg", CStr(Field(LE, "SelectedSymbolName")))
+        Assert.True(CBool(Field(LE, "AskForSymbolInsertionPoint")))
+        Dim nBefore = ModelSpace().Count
+        Assert.Equal({"InsertSymbol"}, RunSent())
+        Assert.Equal(nBefore, ModelSpace().Count)
+        Invoke(LE, "LSviewMenuSymbol_SymbolDroped", CStr(Field(LE, "SelectedSymbolName")), New Point3d(40, 20, 0))
+        Assert.Equal({"InsertSymbol"}, RunSent())
+        Dim id = InsertChosenSymbol()
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim br = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+            Assert.Equal(New Point3d(40, 20, 0), br.Position)
+            Assert.True(New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).IsValidSymbol(br))
+        End Using
     End Sub
 End Class
