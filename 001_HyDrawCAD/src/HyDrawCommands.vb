@@ -60,7 +60,7 @@ Public Class HyDrawCommands
 
             ' Process.Start with a URL opens it through the shell in the default browser.
             Process.Start("https://www.blockdesign-partner.example/")
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resMan.GetString("FollowingErrorInWebPage") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
         Finally
             resMan = Nothing
@@ -217,7 +217,7 @@ Public Class HyDrawCommands
                 MsgBox(resMan.GetString("UserManualNotFound"), MsgBoxStyle.OkOnly, HyDrawMsgCaption)
             End If
             DirInfo = Nothing
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resMan.GetString("FollowingErrorInUserManual") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
         Finally
             resMan = Nothing
@@ -237,7 +237,7 @@ Public Class HyDrawCommands
         Try
             Process.Start("http://www.componentdata.example/Contact-Us.asp")
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resMan.GetString("FollowingErrorInWebPage") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
         Finally
             resMan = Nothing
@@ -271,7 +271,7 @@ Public Class HyDrawCommands
         Try
             Process.Start("http://www.componentdata.example/ComponentData.asp")
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resMan.GetString("FollowingErrorInWebPage") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
         Finally
             resMan = Nothing
@@ -337,7 +337,7 @@ Public Class HyDrawCommands
         Dim resMan As ResManager = New ResManager
         Try
             Process.Start("http://www.componentdata.example/Terms-and-Conditions-Disclaimer.asp")
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resMan.GetString("FollowingErrorInWebPage") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
         Finally
             resMan = Nothing
@@ -1160,7 +1160,7 @@ Public Class HyDrawCommands
         Try
 
             Process.Start("http://www.hydraulic-blocks.example/")
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox(resMan.GetString("FollowingErrorInWebPage") & Environment.NewLine & ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
         Finally
             resMan = Nothing
