@@ -85,11 +85,176 @@ Public Class Commands001Tests
     <InlineData("QMSubmitDesign", "hy", "Submit design: 2 symbols and 1 connections submitted by hy")>
     <InlineData("QMDesignStatus", "hy", "Design status: no design of this drawing has been submitted")>
     <InlineData("InsertGaugePort", "{C}||5,15", "Gauge port G1")>
+    <InlineData("CollateCADFiles", "{TMP}/hd001", "1 symbols without a library drawing")>
+    <InlineData("CollateDocs", "{TMP}/hd001", "Collate: 0 documents copied to")>
+    <InlineData("ExportToMDTools", "{TMP}/hd001.csv", "lines written to")>
+    <InlineData("SolenoidInfo", "{S1}||", "Solenoid info of 1 (SOLVALVE)")>
+    <InlineData("EditPortName", "{S2}||A|", "Edit port name: 1 of 2 ports of SOLVALVE renamed")>
     Public Sub CommandRunsItsModule(cmd As String, answers As String, expected As String)
         Using c As New Circuit
-            Dim out = Run(cmd, c.Answer(answers).Split("|"c))
+            Dim out = Run(cmd, c.Answer(answers).Replace("{TMP}", Path.GetTempPath().TrimEnd("/"c)).Split("|"c))
             Assert.Contains(expected, out)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub InsertSymPortAddsANamedPortToThePreselectedSymbolsDefinition()
+        Using c As New Circuit
+            Preselect(c.Sym1)
+            Run("InsertSymPort", "10,5", "X")
+            Dim def = c.Get(Of BlockTableRecord)(c.Get(Of BlockReference)(c.Sym1).BlockTableRecord)
+            Assert.Equal(3, def.Cast(Of ObjectId).Count(Function(i) TypeOf c.Get(Of DBObject)(i) Is BlockReference))
+        End Using
+    End Sub
+
+    ''' <summary>Called on 001's own HyDrawCommands: EditSymbol is also 003's command, and the host runs the one loaded last.</summary>
+    <Fact>
+    Public Sub EditSymbolOpensThePreselectedSymbolsBlockInTheBlockEditor()
+        Using c As New Circuit
+            Preselect(c.Sym2)
+            Dim out As New StringWriter, old = Console.Out
+            Console.SetOut(out)
+            Try
+                Call New HyDrawCommands().EditSymbol()
+                RunQueued(False)
+            Finally
+            Console.SetOut(old)
+            End Try
+            Assert.Contains("Block editor: SOLVALVE", out.ToString())
+            Run("BCLOSE", "Discard")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShowHidePortNameHidesThePortNamesOfThePreselectedSymbol()
+        Using c As New Circuit
+            Preselect(c.Sym1)
+            Run("ShowHidePortName", "Hide")
+            Assert.False(New HyDrawCAD_CommonFunction.CCommand(c.Doc).IsPortNameVisible(c.Sym1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InsertTerminatorPutsATerminatorOnTheNearestConnectorEnd()
+        Using c As New Circuit
+            Run("InsertTerminator", "6,11")
+            Dim t = Assert.Single(c.WithXData("VESTHyDraw").OfType(Of BlockReference).Where(Function(b) HyDrawCAD_InsertSymbol.Kind(b) = "TERMINATOR"))
+            Assert.Equal(New Point3d(5, 10, 0), t.Position)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnvelopeDrawsAnEnvelopeRoundTheSymbolsPicked()
+        Using c As New Circuit
+            Run("Envelope", c.Answer("{S2}"), "")
+            Assert.Equal(2, c.WithXData("VESTHyDrawEnv").Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShowHideDesignNotesShowsTheNoteIconOfTheSymbolWithANote()
+        Using c As New Circuit
+            Run("ShowHideDesignNotes")
+            Assert.Single(c.WithXData("HyDrawDesignNote"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditTitleBlockSetsTheFieldsOfTheInsertedTitleBlock()
+        Using c As New Circuit
+            Run("InsertTitleBlock", "0,-100", "Pump unit")
+            Dim out = Run("EditTitleBlock", "Press unit", "", "", "", "", "", "", "")
+            Assert.Contains("Edit title block:", out)
+            Assert.Contains("fields set", out)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ERPInterfaceRefreshesThePropertiesOfTheSymbolWithTheModelCode()
+        Using c As New Circuit
+            Dim csv = Path.Combine(Path.GetTempPath(), "hd001-erp.csv")
+            File.WriteAllText(csv, "DV-100,Price,99" & vbLf)
+            Assert.Contains("1 properties refreshed on 1 symbols", Run("ERPInterface", csv))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("ralvoVikPurgeData", "ralvoVikManifolds data deleted successfully.")>
+    <InlineData("QMPurgeData", "Quote data purged successfully.")>
+    Public Sub PurgeCommandsClearTheQuoteDataOfTheDrawingAndItsSymbols(cmd As String, done As String)
+        Using c As New Circuit, d As New Dialogs("OK")
+            Run(cmd)
+            Assert.Contains(d.Seen, Function(t) t.EndsWith(done))
+            Assert.Empty(c.WithXData("QMProperties"))
+            Assert.Single(c.WithXData("OtherApp"))
+            Assert.Empty(QuoteRecord(c).Data.AsArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PurgeCancelledKeepsTheQuoteData()
+        Using c As New Circuit, d As New Dialogs("Cancel")
+            Run("QMPurgeData")
+            Assert.Equal(2, c.WithXData("QMProperties").Count)
+            Assert.Single(QuoteRecord(c).Data.AsArray())
+        End Using
+    End Sub
+
+    Private Shared Function QuoteRecord(c As Circuit) As Xrecord
+        Dim x = c.Get(Of DBDictionary)(c.Get(Of DBObject)(c.Doc.Database.NamedObjectsDictionaryId).ExtensionDictionary)
+        Return c.Get(Of Xrecord)(x.GetAt("CalneVelProperties"))
+    End Function
+
+    <Fact>
+    Public Sub CC1SavesTheQuickManifoldsSettingsTypedInItsForm()
+        Dim u As New HyDrawCAD900_Utility.CUtility
+        Dim old = {u.QMUserName, u.QMPassword, u.MDToolLibraryPath}, oldUse = u.UseMDToolsData
+        Try
+            Using c As New Circuit
+                Run("CC1")
+                Dim f = System.Windows.Forms.Application.OpenForms.OfType(Of FQMSettings).Single()
+                Dim ctl = Function(n As String) Dialogs.All(f).First(Function(x) x.Name = n)
+                ctl("txtQmUsername").Text = "qm-user"
+                ctl("txtQMPassword").Text = "secret"
+                CType(ctl("optMyMDToolsLibrary"), RadioButton).Checked = True
+                ctl("txtMDToolsLibrary").Text = "/data/mdtools"
+                CType(ctl("ButtOK"), Button).PerformClick()
+                Assert.Equal({"qm-user", "secret", "/data/mdtools"}, {u.QMUserName, u.QMPassword, u.MDToolLibraryPath})
+                Assert.True(u.UseMDToolsData)
+            End Using
+        Finally
+            u.QMUserName = old(0) : u.QMPassword = old(1) : u.MDToolLibraryPath = old(2) : u.UseMDToolsData = oldUse
+        End Try
+    End Sub
+
+    ''' <summary>The dialog commands: each opens its form (the settings dialog at its page), and the test answers it.</summary>
+    <Theory>
+    <InlineData("CC4", "OK", "Version: R1")>
+    <InlineData("LicenseInfo", "OK", "None")>
+    <InlineData("HyDrawOptions", "OK", "Settings")>
+    <InlineData("ConfigCon", "OK", "GridConnections")>
+    <InlineData("ERPSetting", "Cancel", "ERPSettings")>
+    <InlineData("InternetSettings", "Cancel", "QMSettings")>
+    <InlineData("FPTDataSetting", "OK", "Component data access")>
+    <InlineData("FTPSubsInfo", "OK", "ComponentData.example Data Service")>
+    <InlineData("UserManual", "OK", "The user manual was not found.")>
+    <InlineData("CC3", "OK", "error occurred while opening the web page")>
+    <InlineData("FPTContact", "OK", "error occurred while opening the web page")>
+    <InlineData("FPTCompData", "OK", "error occurred while opening the web page")>
+    <InlineData("FPTTerms", "OK", "error occurred while opening the web page")>
+    <InlineData("QMHome", "OK", "error occurred while opening the web page")>
+    Public Sub DialogCommandsShowTheirForm(cmd As String, button As String, expected As String)
+        Using c As New Circuit, d As New Dialogs(button, AddressOf Page)
+            Dim out = Run(cmd)
+            Assert.DoesNotContain("; error", out)
+            Assert.Contains(d.Seen, Function(t) t.Contains(expected))
+        End Using
+    End Sub
+
+    Private Shared Sub Page(f As Form)
+        Dim g = Dialogs.All(f).FirstOrDefault(Function(x) x.Name.StartsWith("Grid"))
+        If TypeOf g Is PropertyGrid Then f.Text &= " " & CType(g, PropertyGrid).SelectedObject.GetType().Name
+        If TypeOf g Is DataGridView Then f.Text &= " " & g.Name
     End Sub
 
 End Class

@@ -199,8 +199,8 @@ Friend Class Dialogs
         AddHandler Tmr.Tick, Sub()
                                  For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
                                      Dim box = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                     Seen.Add(f.Text & ": " & If(box IsNot Nothing, CStr(box.GetValue(f)), String.Join(" ", Texts(f))))
                                      fill?.Invoke(f)
+                                     Seen.Add(f.Text & ": " & If(box IsNot Nothing, CStr(box.GetValue(f)), String.Join(" ", Texts(f))))
                                      Dim b = All(f).OfType(Of Button).FirstOrDefault(Function(x) x.Text.Replace("&", "") = button)
                                      If b IsNot Nothing Then b.PerformClick() Else f.Close()
                                  Next

@@ -179,7 +179,7 @@ Partial Public Class clsRibbonMenu
     ''' Returns a WPF image for a ribbon button, built from either a connection drawing or an icon
     ''' of the same name.
     ''' </summary>
-    Private Function LoadImage(ByVal ImageName As String) As BitmapImage
+    Private Function LoadImage(ByVal ImageName As String) As Object
         Dim bmpImage As BitmapImage
         Dim memStream As New MemoryStream()
         ' The match is a case-sensitive substring test, so any name containing one of these words,
