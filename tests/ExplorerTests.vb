@@ -33,9 +33,8 @@ Public Class ExplorerFixture
             k.SetValue("LocalSymbolLibraryPath", Path.Combine(Root, "Symbol Library"))
             k.SetValue("LocalSubSystemDataPath", Path.Combine(Root, "Subsystems"))
         End Using
-        Dim sLib = Path.Combine(Root, "Symbol Library")
-        AddSymbol(Path.Combine(sLib, "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"), Path.Combine(sLib, "Hydraulic Symbols", "Symbols"), "Valves", "V01", "Directional Valve")
-        AddSymbol(Path.Combine(Root, "Subsystems", "MenuData", "Subsystems.xml"), Path.Combine(Root, "Subsystems", "Symbols"), "Units", "S01", "Power Unit")
+        AddSymbol(Root, "Hydraulic Symbols", "Valves", "V01", "Directional Valve", 1)
+        AddSymbol(Root, "Subsystems", "Units", "S01", "Power Unit", 1)
         Dim ds As New DataSet
         Dim sData = Path.Combine(Root, "Data", "HyDrawData.xml")
         ds.ReadXml(sData)
@@ -58,9 +57,11 @@ Public Class ExplorerFixture
         Windows.Forms.Application.DoEvents()
     End Sub
 
-    ''' <summary>A symbol drawing (a circle and a line), its thumbnail and its row in a menu database's first folder.</summary>
-    Private Shared Sub AddSymbol(sMenuDb As String, sSymbols As String, sFolder As String, sName As String, sType As String)
-        Dim sDir = Path.Combine(sSymbols, sFolder)
+    ''' <summary>A symbol drawing (a circle and a line), its thumbnail and its row in a folder of a library's menu database.</summary>
+    Friend Shared Sub AddSymbol(sRoot As String, sLibrary As String, sFolder As String, sName As String, sType As String, nFolderID As Integer)
+        Dim sLib = If(sLibrary = "Subsystems", Path.Combine(sRoot, "Subsystems"), Path.Combine(sRoot, "Symbol Library", sLibrary))
+        Dim sMenuDb = Path.Combine(sLib, "MenuData", If(sLibrary = "Subsystems", "Subsystems.xml", "HydraulicSymbols.xml"))
+        Dim sDir = Path.Combine(sLib, "Symbols", sFolder)
         Directory.CreateDirectory(Path.Combine(sDir, sFolder & "dwg"))
         Directory.CreateDirectory(Path.Combine(sDir, sFolder & "gif"))
         Using db As New Database(True, True), tr = db.TransactionManager.StartTransaction()
@@ -76,7 +77,7 @@ Public Class ExplorerFixture
             bmp.Save(Path.Combine(sDir, sFolder & "gif", sName & ".gif"), Drawing.Imaging.ImageFormat.Gif)
         End Using
         Using oData As New HyDrawCAD_DataInterface.SymbolLibraryData(sMenuDb)
-            oData.AddNewSymbolData(sName, 1, sFolder, sType, "Hydraulic", True)
+            oData.AddNewSymbolData(sName, nFolderID, sFolder, sType, "Hydraulic", True)
         End Using
     End Sub
 
@@ -122,10 +123,14 @@ Public Class ExplorerTests
         Return lv.Items.Cast(Of ListViewItem).Select(Function(i) Convert.ToString(i.Tag)).ToList()
     End Function
 
+    Private Shared Function Flatten(ns As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return ns.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(Flatten(n.Nodes)))
+    End Function
+
     ''' <summary>Clicks a leaf folder of the component tree as the user does.</summary>
     Private Sub OpenFolder(sTree As String, sHandler As String, sFolder As String)
         Dim tv = Ctl(Of TreeView)(sTree)
-        Dim node = tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = sFolder)
+        Dim node = Flatten(tv.Nodes).First(Function(n) n.Text = sFolder)
         tv.SelectedNode = node
         Invoke(LE, sHandler, tv, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, node.Bounds.X + 40, node.Bounds.Y + 2))
     End Sub
@@ -205,5 +210,85 @@ Public Class ExplorerTests
             Assert.Equal(New Point3d(40, 20, 0), br.Position)
             Assert.True(New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).IsValidSymbol(br))
         End Using
+    End Sub
+    ''' <summary>Answers the next modal dialog or message box the code opens: types the text, clicks the button.</summary>
+    Private Shared Sub Answer(sButton As String, Optional sText As String = Nothing)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim f = Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                               If f Is Nothing Then Return
+                               t.Stop()
+                               If sText IsNot Nothing Then f.Controls.OfType(Of TextBox).First().Text = sText
+                               f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick()
+                           End Sub
+        t.Start()
+    End Sub
+
+    Private Function Click(sButton As String, Optional o As Object = Nothing) As Object
+        o = If(o, LE)
+        Dim b = CType(o.GetType().GetProperty(sButton, All).GetValue(o), ToolStripItem)
+        b.PerformClick()
+        Return b
+    End Function
+
+    Private Function MenuDb() As DataSet
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))
+        Return ds
+    End Function
+
+    <Fact>
+    Public Sub L7_EditModeAddsRenamesMovesAndDeletesFolders()
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent")
+        Click("BtnEditMode")
+        tv.SelectedNode = Nothing
+        Answer("OK", "Pumps")
+        Click("Btn_AddNewFolder_Component")
+        Dim node = tv.SelectedNode
+        Assert.Equal("Pumps", node.Text)
+        Answer("OK", "Hand pumps")
+        Click("Btn_RenameFolder_Component")
+        Assert.Equal("Hand pumps", node.Text)
+        Assert.Equal(1, MenuDb().Tables("MenuData").Select("NodeName = 'Hand pumps' AND NodeID = " & CInt(node.Tag)).Length)
+        Dim prev = node.PrevNode
+        Click("tsbMoveUp")
+        Assert.Same(prev, node.NextNode)
+        Dim order = MenuDb().Tables("MenuData").Select("ParentID = 0", "SortOrder").Select(Function(r) CStr(r("NodeName"))).ToList()
+        Assert.Equal(order.IndexOf(prev.Text) - 1, order.IndexOf("Hand pumps"))
+        Click("tsbMoveDown")
+        Assert.Same(prev, node.PrevNode)
+        Answer("Yes")
+        Click("Btn_DeleteFolder_Component")
+        Assert.DoesNotContain(node, tv.Nodes.Cast(Of TreeNode))
+        Assert.Empty(MenuDb().Tables("MenuData").Select("NodeID = " & CInt(node.Tag)))
+        Click("BtnEditMode")
+    End Sub
+
+    <Fact>
+    Public Sub L7_FolderMovesIntoAnotherAndItsSymbolIsDeleted()
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent")
+        Dim oData As New HyDrawCAD_DataInterface.SymbolLibraryData(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))
+        Dim nFrom = oData.AddMenuItem(0, "From"), nTo = oData.AddMenuItem(0, "To")
+        ExplorerFixture.AddSymbol(F.Root, "Hydraulic Symbols", "Motors", "M09", "Motor", nFrom)
+        Invoke(LE, "ComLibrary_SelectedIndexChanged", Nothing, EventArgs.Empty)
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "From")
+        Dim target = tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "To")
+        Dim pt = tv.PointToScreen(New Drawing.Point(target.Bounds.X + 5, target.Bounds.Y + 2))
+        Dim drag As New DragEventArgs(New DataObject(tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "From")), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+        Invoke(LE, "TreeViewComponent_DragOver", tv, drag)
+        Answer("Yes")
+        Invoke(LE, "TreeViewComponent_DragDrop", tv, drag)
+        Assert.Equal("From", target.Nodes(0).Text)
+        Assert.Equal(nTo, CInt(MenuDb().Tables("MenuData").Select("NodeID = " & nFrom)(0)("ParentID")))
+        target.Expand()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "From")
+        Dim lv = CType(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items(0).Selected = True
+        Invoke(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol"), "ListViewExplorer_Mouseup", lv, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Answer("Yes")
+        Click("Btn_DeleteSymbol_Component")
+        Assert.Empty(MenuDb().Tables("Symbols").Select("DrawingName = 'M09'"))
+        Assert.False(File.Exists(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols", "Motors", "Motorsdwg", "M09.dwg")))
+        Assert.Empty(lv.Items)
     End Sub
 End Class

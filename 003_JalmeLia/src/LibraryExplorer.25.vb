@@ -415,7 +415,7 @@ Partial Public Class LibraryExplorer
             Dim SymboldrawingName As String = String.Empty
 
             GetDatabaseNamebyLibraryName(SelectedLibraryName, libName, libDBPath)
-            Dim db = New SymbolLibraryData(libDBPath)
+            Dim db = New SymbolLibraryData(oUtility.SymbolLibraryPath & libDBPath)
             If Not objItem Is Nothing Then
                 ' Dropping a symbol on the folder already shown does nothing. Otherwise the symbol
                 ' is moved by its drawing name, the file name without extension taken from the

@@ -270,12 +270,6 @@ Partial Public Class LibraryExplorer
             End If
         End Sub
 
-        Private Sub BtnDeleteSymbolFromSearch_Click(sender As Object, e As MouseEventArgs) Handles BtnDeleteSymbolFromSearch.MouseDown, BtnDeleteSymbolFromSearch.Click
-        End Sub
-
-        Private Sub tsbDeleteSymbol_Click(sender As Object, e As MouseEventArgs) Handles Btn_DeleteSymbol_Component.MouseDown, Btn_DeleteSymbol_Component.Click
-        End Sub
-
         Private Sub BtnDeleteSubsysFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSubsysFromSearch.MouseDown, BtnDeleteSubsysFromSearch.Click
             ' PerformClick ignores a disabled item, so the delete item is enabled before it is
             ' triggered.
