@@ -95,7 +95,7 @@ Partial Public Class AddSymbol
             fs.Close()
             fs.Dispose()
             System.IO.File.Delete(filepath + ".bmp")
-            img1.Save(Me.strGifFilename)
+            Using gif As New FileStream(Me.strGifFilename, FileMode.Create) : img1.Save(gif, System.Drawing.Imaging.ImageFormat.Png) : End Using
             img1.Dispose()
         Catch
         End Try

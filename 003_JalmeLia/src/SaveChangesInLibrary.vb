@@ -404,7 +404,7 @@ Public Class SaveChangesInLibrary
             ' image read from a stream needs that stream while it is used.
             fs.Close() : fs.Dispose()
             File.Delete(strFile & ".bmp")
-            oBitmap.Save(strGifFilename) : oBitmap.Dispose()
+            Using gif As New FileStream(strGifFilename, FileMode.Create) : oBitmap.Save(gif, System.Drawing.Imaging.ImageFormat.Png) : End Using : oBitmap.Dispose()
 
         Catch
 

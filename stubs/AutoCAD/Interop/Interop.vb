@@ -75,8 +75,9 @@ Namespace Autodesk.AutoCAD.Interop
         ''' <summary>Writes the selection set's entities, drawn in the current view at the window size, to file & "." & extension.</summary>
         Public Sub Export(fileName As String, extension As String, selectionSet As AcadSelectionSet)
             Dim ids = selectionSet.Items.Select(Function(e) e.ObjectID).ToList()
-            Using bmp = AcadStandIn.Preview.Draw(Doc.Database, Width, Height, ids, Doc.Editor.GetCurrentView())
-                bmp.Save(fileName & "." & extension.ToLowerInvariant(), Drawing.Imaging.ImageFormat.Bmp)
+            ' through a FileStream, so MONO_IOMAP maps a path written with "\" (GDI+ file names are not mapped)
+            Using bmp = AcadStandIn.Preview.Draw(Doc.Database, Width, Height, ids, Doc.Editor.GetCurrentView()), fs As New IO.FileStream(fileName & "." & extension.ToLowerInvariant(), IO.FileMode.Create)
+                bmp.Save(fs, Drawing.Imaging.ImageFormat.Bmp)
             End Using
         End Sub
     End Class

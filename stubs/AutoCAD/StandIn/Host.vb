@@ -232,6 +232,14 @@ Namespace AcadStandIn
             Next
         End Sub
 
+        ''' <summary>The command loop over queued input only (sent text, then QueueInput answers) until none is left; no stdin.</summary>
+        Public Shared Sub RunQueued()
+            Dim token As String = Nothing
+            Do While Not Quit AndAlso TakeQueued(token)
+                Execute(token)
+            Loop
+        End Sub
+
         ''' <summary>The host loop: reads stdin on a background thread and runs each line on this (UI) thread.</summary>
         Public Shared Sub Run()
             Stdin = New BlockingCollection(Of String)
