@@ -65,7 +65,7 @@ Public Class BuildSymbol
             oDoc = Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Add(oDocMgr, "HyDraw Metric.dwt")
             HyDrawCAD2021_Utility.CUtility.SaveData(oUnits, oDoc)
 
-            AddUserDataInDoc(oDoc, "FolderID", LibraryExplorer.mvrComponentFolderID)
+            AddUserDataInDoc(oDoc, "FolderID", If(LibraryType.ToUpperInvariant() = "SUBSYSTEM", LibraryExplorer.mvrSubsystemFolderID, LibraryExplorer.mvrComponentFolderID))
             AddUserDataInDoc(oDoc, "LibraryID", LibraryExplorer.oLibraryID)
 
             BuildSymbolFromBlockEditor(EditMode.IsAddMaster, oDoc)

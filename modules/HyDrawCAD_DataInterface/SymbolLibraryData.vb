@@ -111,7 +111,7 @@ Namespace HyDrawCAD_DataInterface
 
         ''' <summary>
         ''' A new symbol row: the drawing (file name without extension) in a folder, its folder under Symbols
-        ''' (Path), its component type and application given by name, last in the folder's display order.
+        ''' (Path), its component type and application given by name; display order 0 (the caller sets it with UpdateDisplayOrder).
         ''' </summary>
         Public Sub AddNewSymbolData(ByVal DrawingName As String, ByVal FolderID As Integer, ByVal Path As String, ByVal ComponentType As String, ByVal ApplicationType As String, ByVal IsUserSymbol As Boolean)
             Dim general As New ComponentData()
@@ -123,8 +123,7 @@ Namespace HyDrawCAD_DataInterface
             r("Path") = Path
             r("ComponentTypeID") = typeID
             r("ApplicationID") = appID
-            Dim max As Object = Symbols.Compute("Max(DisplayOrder)", "FolderID = " & FolderID)
-            r("DisplayOrder") = If(IsDBNull(max), 0, CInt(max) + 1)
+            r("DisplayOrder") = 0
             r("DateModified") = DateTime.Now
             r("IsUserSymbol") = IsUserSymbol
             Symbols.Rows.Add(r)

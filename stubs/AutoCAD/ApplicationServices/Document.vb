@@ -45,6 +45,8 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Friend DbmodStack As New Stack(Of Integer)
         ''' <summary>Name of the block open in the block editor (_-BEDIT), Nothing when closed.</summary>
         Friend EditedBlock As String
+        ''' <summary>The edited block changed since BEDIT/BSAVE.</summary>
+        Friend BlockChanged As Boolean
         Public ReadOnly Property Database As Database
         Public ReadOnly Property Editor As Editor
         Public Property Name As String

@@ -192,6 +192,9 @@ Namespace AcadStandIn
                 tr.Commit()
             End Using
             d.EditedBlock = name
+            AddHandler db.ObjectAppended, AddressOf Changed
+            AddHandler db.ObjectModified, AddressOf Changed
+            AddHandler db.ObjectErased, AddressOf Changed
             Backup(d, False)
             Console.WriteLine("Block editor: " & name)
         End Sub
@@ -209,6 +212,13 @@ Namespace AcadStandIn
                 CopyEntities(tr, bt(BlockTableRecord.ModelSpace), rec.ObjectId)
                 tr.Commit()
             End Using
+            d.BlockChanged = False
+        End Sub
+        ''' <summary>Marks the edited block changed (BCLOSE asks Save/Discard only then, as AutoCAD does).</summary>
+        Private Shared Sub Changed(sender As Object, e As EventArgs)
+            For Each d As Document In Docs
+                If d.Database Is sender AndAlso d.EditedBlock IsNot Nothing Then d.BlockChanged = True
+            Next
         End Sub
         Private Shared Sub CopyEntities(tr As Transaction, fromId As ObjectId, toId As ObjectId)
             Dim ids As New ObjectIdCollection
@@ -227,10 +237,13 @@ Namespace AcadStandIn
         ''' <summary>BCLOSE: Save keeps the edits, Discard restores the block as it was at BEDIT/BSAVE; names go back.</summary>
         Private Shared Sub BClose(d As Document)
             If d.EditedBlock Is Nothing Then Return
-            Dim o = Ask("Save changes to " & d.EditedBlock & "? [Save/Discard] <Save>: ")
+            Dim o = If(d.BlockChanged, Ask("Save changes to " & d.EditedBlock & "? [Save/Discard] <Save>: "), "")
             If o Is Nothing Then Return
             Dim discard = o.TrimStart("_"c).StartsWith("D", StringComparison.OrdinalIgnoreCase)
             Dim db = d.Database
+            RemoveHandler db.ObjectAppended, AddressOf Changed
+            RemoveHandler db.ObjectModified, AddressOf Changed
+            RemoveHandler db.ObjectErased, AddressOf Changed
             Using tr = db.TransactionManager.StartTransaction()
                 Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
                 Dim blkId = bt(BlockTableRecord.ModelSpace)
