@@ -152,24 +152,30 @@ Public Class ExplorerTests
         End Using
     End Function
 
-    ''' <summary>What the InsertSymbol command does behind its licence check, with the symbol the explorer chose.</summary>
-    Private Function InsertChosenSymbol() As ObjectId
+    ''' <summary>What InsertSymbol (InsertSubSys) does behind its licence check, with the symbol the explorer chose.</summary>
+    Private Function InsertChosenSymbol(Optional bSubsystem As Boolean = False) As ObjectId
         Dim pm = GetType(LibraryExplorer).Assembly.GetType("JalmeLia.PublicModule")
-        Dim args As Object() = {Field(LE, "SelectedLibraryName"), "", ""}
-        pm.GetMethod("GetDatabaseNamebyLibraryName").Invoke(Nothing, args)
+        Dim args As Object() = {If(bSubsystem, "Subsystems", Field(LE, "SelectedLibraryName")), "", ""}
+        Dim sDb = CStr(pm.GetMethod(If(bSubsystem, "GetDatabaseNamebyLibraryNameSubSystem", "GetDatabaseNamebyLibraryName"), All).Invoke(Nothing, args))
         Dim oUtility As New HyDrawCAD2021_Utility.CUtility
         Dim nd = Activator.CreateInstance(GetType(LibraryExplorer).Assembly.GetType("JalmeLia.CNodeData"), True)
         Dim sName = Path.GetFileNameWithoutExtension(CStr(Field(LE, "SelectedSymbolName")).Replace("\", "/"))
-        Dim found As Object() = {oUtility.SymbolLibraryPath & CStr(args(2)), sName, "", "", "", ""}
+        Dim found As Object() = {If(bSubsystem, oUtility.SubSystemDataPath & "\MenuData\" & sDb, oUtility.SymbolLibraryPath & CStr(args(2))), sName, "", "", "", ""}
         Assert.True(CBool(nd.GetType().GetMethod("GetSymbolDetailsByDrawingName").Invoke(nd, found)))
         Dim pt = CType(Field(LE, "SymbolInsertionPoint"), Point3d)
+        Dim sFolder = If(bSubsystem, oUtility.SubSystemDataPath & "\Symbols", oUtility.SymbolLibraryPath & CStr(Field(LE, "symbolLibPath")))
         Dim oSymbol As New HyDrawCAD_InsertSymbol.CInsertSymbol With {
-            .DrawingFolderPath = oUtility.SymbolLibraryPath & CStr(Field(LE, "symbolLibPath")) & "\" & CStr(found(2)) & "\" & CStr(found(2)) & "dwg",
+            .DrawingFolderPath = sFolder & "\" & CStr(found(2)) & "\" & CStr(found(2)) & "dwg", .IsSubSystem = bSubsystem,
             .DrawingName = sName & ".dwg", .DataLibrary = CStr(args(1)), .ComponentType = CStr(found(4)), .SymbolType = CStr(found(3)),
             .AskInsertionPoint = CBool(Field(LE, "AskForSymbolInsertionPoint")), .InsertPointX = pt.X, .InsertPointY = pt.Y}
         Dim id As ObjectId, sMsg As String = ""
+        If bSubsystem AndAlso CStr(Field(LE, "TextSubSystemReplace")) <> "" Then oSymbol.ItemID = CStr(Field(LE, "TextSubSystemReplace"))
         Using oLock = F.Doc.LockDocument(), tr = F.Doc.Database.TransactionManager.StartTransaction()
-            Assert.True(oSymbol.InsertSymbol(id, sMsg), sMsg)
+            If bSubsystem AndAlso oSymbol.ItemID <> "" Then
+                Assert.True(oSymbol.InsertExplodedSymbol(id, sMsg, False), sMsg)
+            Else
+                Assert.True(oSymbol.InsertSymbol(id, sMsg), sMsg)
+            End If
             tr.Commit()
         End Using
         Return id
@@ -290,5 +296,49 @@ Public Class ExplorerTests
         Assert.Empty(MenuDb().Tables("Symbols").Select("DrawingName = 'M09'"))
         Assert.False(File.Exists(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols", "Motors", "Motorsdwg", "M09.dwg")))
         Assert.Empty(lv.Items)
+    End Sub
+    <Fact>
+    Public Sub L5_PortTabInsertsAnExternalPort()
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewPort")
+        Assert.Contains("@00148Circle@\Miscellaneous Symbols", Tiles("ListViewPort"))
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items.Cast(Of ListViewItem).First(Function(i) CStr(i.Tag) = "@00148Circle@\Miscellaneous Symbols").Selected = True
+        Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.EndsWith("Miscellaneous Symbols\dwg\00148Circle.dwg", CStr(Field(LE, "ExternalPortSymbolName")))
+        Assert.Equal({"InsertExtPort"}, RunSent())
+        Invoke(LE, "ListViewPort_SymbolDroped", CStr(Field(LE, "ExternalPortSymbolName")), New Point3d(70, 10, 0))
+        Assert.Equal({"InsertExtPort"}, RunSent())
+        Dim id As ObjectId
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            id = CType(Invoke(LE, "InsertPort"), ObjectId)
+            tr.Commit()
+        End Using
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim br = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+            Assert.Equal(New Point3d(70, 10, 0), br.Position)
+            Assert.Equal("PORT", New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).GetComponentType(br).ToUpperInvariant())
+        End Using
+    End Sub
+    <Fact>
+    Public Sub L6_SubsystemTabInsertsASubsystemAsBlockOrExploded()
+        OpenFolder("TreeViewSubSystem", "TreeViewSubSystem_NodeMouseClick", "General")
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewSusSystem")
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        Assert.Equal("Units@S01@\Symbols", String.Join("@", CStr(lv.Items(0).Tag).Split("@"c).Take(3)))
+        lv.Items(0).Selected = True
+        For Each bExplode In {False, True}
+            Ctl(Of CheckBox)("ChkBxSubSysExplode").Checked = bExplode
+            Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+            Assert.Equal({"InsertSubSys"}, RunSent())
+            Assert.Equal(If(bExplode, "Explode", ""), CStr(Field(LE, "TextSubSystemReplace")))
+            Dim nBefore = ModelSpace().Count
+            AcadStandIn.Host.QueueInput("30,60")
+            Dim id = InsertChosenSymbol(True)
+            Assert.Equal(bExplode, Not TypeOf ModelSpace().Last() Is BlockReference)
+            Assert.True(ModelSpace().Count > nBefore)
+        Next
+        Dim oSettings As Object = GetType(LibraryExplorer).Assembly.GetType("JalmeLia.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Assert.True(CBool(oSettings.IsExplodeSubSys))
+        Ctl(Of CheckBox)("ChkBxSubSysExplode").Checked = False
     End Sub
 End Class

@@ -210,7 +210,7 @@ Partial Public Class LibraryExplorer
         LSviewMenuSymbol.ReplaceSymbol = ChkReplaceByModel.Checked
     End Sub 'ChkReplaceSymbol_CheckedChanged
 
-    Private Sub ChkBxSubSysExplode_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub ChkBxSubSysExplode_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles ChkBxSubSysExplode.CheckedChanged
         ListViewSusSystem.ExplodeSystem = ChkBxSubSysExplode.Checked
         ' Saved to user settings so the choice survives sessions. The search-view checkbox
         ' below is not saved.
