@@ -1,0 +1,344 @@
+Imports System.Data
+Imports System.Reflection
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Microsoft.Win32
+Imports JalmeLia
+
+''' <summary>
+''' A copy of the shipped library, filled by hand with one symbol (V01, Directional Valve, linked to model
+''' DV-100), one subsystem (S01) and the shipped port symbols; the palette built as LoadLibraryExplorer builds
+''' it and filled as its Load handler does after the licence check (which refuses here).
+''' </summary>
+Public Class ExplorerFixture
+    Implements IDisposable
+
+    Private Const Key As String = "Software\HyDrawCAD\Settings"
+    Private ReadOnly Names As String() = {"IsLocalData", "LocalDataPath", "LocalSymbolLibraryPath", "LocalSubSystemDataPath"}
+    Private ReadOnly Saved As New Dictionary(Of String, Object)
+    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "HyDrawLib " & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Doc As Document
+    Public ReadOnly Palette As HyDrawPaletteSet
+    Public ReadOnly Explorer As LibraryExplorer
+
+    Public Sub New()
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(My.Application.Info.DirectoryPath, "Library"), Root)
+        Using k = Registry.CurrentUser.CreateSubKey(Key)
+            For Each n In Names
+                Saved(n) = k.GetValue(n)
+            Next
+            k.SetValue("IsLocalData", "True")
+            k.SetValue("LocalDataPath", Path.Combine(Root, "Data"))
+            k.SetValue("LocalSymbolLibraryPath", Path.Combine(Root, "Symbol Library"))
+            k.SetValue("LocalSubSystemDataPath", Path.Combine(Root, "Subsystems"))
+        End Using
+        AddSymbol(Root, "Hydraulic Symbols", "Valves", "V01", "Directional Valve", 1)
+        AddSymbol(Root, "Subsystems", "Units", "S01", "Power Unit", 1)
+        Dim ds As New DataSet
+        Dim sData = Path.Combine(Root, "Data", "HyDrawData.xml")
+        ds.ReadXml(sData)
+        ds.Tables("Models").Rows.Add(501, "DV-100", "DV", "PN-100", "Acme", 4, 1, "Valve 100", "", False)
+        ds.Tables("ModelSymbols").Rows.Add(501, "V01", 41)
+        ds.WriteXml(sData, XmlWriteMode.WriteSchema)
+
+        AcadStandIn.Host.LoadAssembly(GetType(LibraryExplorer).Assembly.Location)
+        Doc = Application.DocumentManager.Add("")
+        Dim ResMan As New VestLocalization.ResManager
+        Palette = New HyDrawPaletteSet(ResMan.GetString("HyDrawLibraryExplorer"), "LibraryExplorer", New Guid("52E011C5-2801-495E-9085-46097F799F33"))
+        LibraryExplorer.SetResourceManager(ResMan)
+        Explorer = New LibraryExplorer
+        VESTCommands.mypalete = Explorer
+        Palette.Add(ResMan.GetString("HyDrawLibraryExplorer"), Explorer)
+        Palette.Size = New Drawing.Size(550, 800)
+        Palette.Visible = True
+        Explorer.PopulateLibraryExplorer()
+        Explorer.SearchUsingLibrary()
+        Windows.Forms.Application.DoEvents()
+    End Sub
+
+    ''' <summary>A symbol drawing (a circle and a line), its thumbnail and its row in a folder of a library's menu database.</summary>
+    Friend Shared Sub AddSymbol(sRoot As String, sLibrary As String, sFolder As String, sName As String, sType As String, nFolderID As Integer)
+        Dim sLib = If(sLibrary = "Subsystems", Path.Combine(sRoot, "Subsystems"), Path.Combine(sRoot, "Symbol Library", sLibrary))
+        Dim sMenuDb = Path.Combine(sLib, "MenuData", If(sLibrary = "Subsystems", "Subsystems.xml", "HydraulicSymbols.xml"))
+        Dim sDir = Path.Combine(sLib, "Symbols", sFolder)
+        Directory.CreateDirectory(Path.Combine(sDir, sFolder & "dwg"))
+        Directory.CreateDirectory(Path.Combine(sDir, sFolder & "gif"))
+        Using db As New Database(True, True), tr = db.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
+            For Each e As Entity In New Entity() {New Circle(New Point3d(5, 5, 0), Vector3d.ZAxis, 5), New Line(New Point3d(0, 0, 0), New Point3d(10, 10, 0))}
+                ms.AppendEntity(e)
+                tr.AddNewlyCreatedDBObject(e, True)
+            Next
+            tr.Commit()
+            db.SaveAs(Path.Combine(sDir, sFolder & "dwg", sName & ".dwg"), DwgVersion.Current)
+        End Using
+        Using bmp As New Drawing.Bitmap(32, 32)
+            bmp.Save(Path.Combine(sDir, sFolder & "gif", sName & ".gif"), Drawing.Imaging.ImageFormat.Gif)
+        End Using
+        Using oData As New HyDrawCAD_DataInterface.SymbolLibraryData(sMenuDb)
+            oData.AddNewSymbolData(sName, nFolderID, sFolder, sType, "Hydraulic", True)
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Palette.Dispose()
+        Using k = Registry.CurrentUser.CreateSubKey(Key)
+            For Each n In Names
+                If Saved(n) Is Nothing Then k.DeleteValue(n, False) Else k.SetValue(n, Saved(n))
+            Next
+        End Using
+        Directory.Delete(Root, True)
+    End Sub
+End Class
+
+''' <summary>Library Explorer jobs L1-L7 through the explorer's own code, then the rules they rest on.</summary>
+Public Class ExplorerTests
+    Implements IClassFixture(Of ExplorerFixture)
+
+    Private ReadOnly F As ExplorerFixture
+    Private ReadOnly LE As LibraryExplorer
+    Private Const All As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static
+
+    Public Sub New(fixture As ExplorerFixture)
+        F = fixture
+        LE = fixture.Explorer
+    End Sub
+
+    Private Shared Function Invoke(o As Object, sName As String, ParamArray args As Object()) As Object
+        Dim m = o.GetType().GetMethods(All).First(Function(x) x.Name = sName AndAlso x.GetParameters().Length = args.Length)
+        Return m.Invoke(If(m.IsStatic, Nothing, o), args)
+    End Function
+
+    Private Shared Function Field(o As Object, sName As String) As Object
+        Return o.GetType().GetField(sName, All).GetValue(o)
+    End Function
+
+    Private Function Ctl(Of T As Control)(sName As String) As T
+        Return CType(LE.Controls.Find(sName, True)(0), T)
+    End Function
+
+    Private Function Tiles(sList As String) As List(Of String)
+        Dim lv = CType(Ctl(Of HyDrawSymbolListView)(sList).Controls.Find("ListViewExplorer", True)(0), ListView)
+        Return lv.Items.Cast(Of ListViewItem).Select(Function(i) Convert.ToString(i.Tag)).ToList()
+    End Function
+
+    Private Shared Function Flatten(ns As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return ns.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(Flatten(n.Nodes)))
+    End Function
+
+    ''' <summary>Clicks a leaf folder of the component tree as the user does.</summary>
+    Private Sub OpenFolder(sTree As String, sHandler As String, sFolder As String)
+        Dim tv = Ctl(Of TreeView)(sTree)
+        Dim node = Flatten(tv.Nodes).First(Function(n) n.Text = sFolder)
+        tv.SelectedNode = node
+        Invoke(LE, sHandler, tv, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, node.Bounds.X + 40, node.Bounds.Y + 2))
+    End Sub
+
+    ''' <summary>Runs what the explorer sent to the command line (SendStringToExecute) as the host does; returns the commands.</summary>
+    Private Shared Function RunSent() As List(Of String)
+        Dim ran As New List(Of String), t As String = Nothing
+        Do
+            AcadStandIn.Host.ReadAnswer("", t)
+            If t Is Nothing Then Return ran
+            If Not t.Contains(ChrW(3)) AndAlso t.Trim <> "" Then ran.Add(t.Trim) : AcadStandIn.Host.Execute(t)
+        Loop
+    End Function
+
+    Private Function ModelSpace() As List(Of Entity)
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(F.Doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            Return ms.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).ToList()
+        End Using
+    End Function
+
+    ''' <summary>What InsertSymbol (InsertSubSys) does behind its licence check, with the symbol the explorer chose.</summary>
+    Private Function InsertChosenSymbol(Optional bSubsystem As Boolean = False) As ObjectId
+        Dim pm = GetType(LibraryExplorer).Assembly.GetType("JalmeLia.PublicModule")
+        Dim args As Object() = {If(bSubsystem, "Subsystems", Field(LE, "SelectedLibraryName")), "", ""}
+        Dim sDb = CStr(pm.GetMethod(If(bSubsystem, "GetDatabaseNamebyLibraryNameSubSystem", "GetDatabaseNamebyLibraryName"), All).Invoke(Nothing, args))
+        Dim oUtility As New HyDrawCAD2021_Utility.CUtility
+        Dim nd = Activator.CreateInstance(GetType(LibraryExplorer).Assembly.GetType("JalmeLia.CNodeData"), True)
+        Dim sName = Path.GetFileNameWithoutExtension(CStr(Field(LE, "SelectedSymbolName")).Replace("\", "/"))
+        Dim found As Object() = {If(bSubsystem, oUtility.SubSystemDataPath & "\MenuData\" & sDb, oUtility.SymbolLibraryPath & CStr(args(2))), sName, "", "", "", ""}
+        Assert.True(CBool(nd.GetType().GetMethod("GetSymbolDetailsByDrawingName").Invoke(nd, found)))
+        Dim pt = CType(Field(LE, "SymbolInsertionPoint"), Point3d)
+        Dim sFolder = If(bSubsystem, oUtility.SubSystemDataPath & "\Symbols", oUtility.SymbolLibraryPath & CStr(Field(LE, "symbolLibPath")))
+        Dim oSymbol As New HyDrawCAD_InsertSymbol.CInsertSymbol With {
+            .DrawingFolderPath = sFolder & "\" & CStr(found(2)) & "\" & CStr(found(2)) & "dwg", .IsSubSystem = bSubsystem,
+            .DrawingName = sName & ".dwg", .DataLibrary = CStr(args(1)), .ComponentType = CStr(found(4)), .SymbolType = CStr(found(3)),
+            .AskInsertionPoint = CBool(Field(LE, "AskForSymbolInsertionPoint")), .InsertPointX = pt.X, .InsertPointY = pt.Y}
+        Dim id As ObjectId, sMsg As String = ""
+        If bSubsystem AndAlso CStr(Field(LE, "TextSubSystemReplace")) <> "" Then oSymbol.ItemID = CStr(Field(LE, "TextSubSystemReplace"))
+        Using oLock = F.Doc.LockDocument(), tr = F.Doc.Database.TransactionManager.StartTransaction()
+            If bSubsystem AndAlso oSymbol.ItemID <> "" Then
+                Assert.True(oSymbol.InsertExplodedSymbol(id, sMsg, False), sMsg)
+            Else
+                Assert.True(oSymbol.InsertSymbol(id, sMsg), sMsg)
+            End If
+            tr.Commit()
+        End Using
+        Return id
+    End Function
+
+    <Fact>
+    Public Sub L1_CommandRefusesAndPaletteOpensOnTheShippedLibrary()
+        VESTCommands.LoadLibraryExplorer()
+        Assert.Null(VESTCommands.LibraryExplorerPaletteSet)
+        Assert.True(LibraryExplorer.isInitialize)
+        Assert.Equal({"Hydraulic Symbols"}, Ctl(Of ComboBox)("ComLibrary").Items.Cast(Of Object).Select(Function(x) x.ToString()))
+        Assert.Equal("General", Ctl(Of TreeView)("TreeViewComponent").Nodes(0).Text)
+        Assert.Equal("General", Ctl(Of TreeView)("TreeViewSubSystem").Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub L2_FolderShowsItsSymbols()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
+        Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LSviewMenuSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
+    End Sub
+    <Fact>
+    Public Sub L3_DoubleClickAndDropInsertTheSymbol()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol")
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items(0).Selected = True
+        Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.EndsWith("Valvesdwg\V01.dwg", CStr(Field(LE, "SelectedSymbolName")))
+        Assert.True(CBool(Field(LE, "AskForSymbolInsertionPoint")))
+        Dim nBefore = ModelSpace().Count
+        Assert.Equal({"InsertSymbol"}, RunSent())
+        Assert.Equal(nBefore, ModelSpace().Count)
+        Invoke(LE, "LSviewMenuSymbol_SymbolDroped", CStr(Field(LE, "SelectedSymbolName")), New Point3d(40, 20, 0))
+        Assert.Equal({"InsertSymbol"}, RunSent())
+        Dim id = InsertChosenSymbol()
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim br = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+            Assert.Equal(New Point3d(40, 20, 0), br.Position)
+            Assert.True(New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).IsValidSymbol(br))
+        End Using
+    End Sub
+    ''' <summary>Answers the next modal dialog or message box the code opens: types the text, clicks the button.</summary>
+    Private Shared Sub Answer(sButton As String, Optional sText As String = Nothing)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim f = Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                               If f Is Nothing Then Return
+                               t.Stop()
+                               If sText IsNot Nothing Then f.Controls.OfType(Of TextBox).First().Text = sText
+                               f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick()
+                           End Sub
+        t.Start()
+    End Sub
+
+    Private Function Click(sButton As String, Optional o As Object = Nothing) As Object
+        o = If(o, LE)
+        Dim b = CType(o.GetType().GetProperty(sButton, All).GetValue(o), ToolStripItem)
+        b.PerformClick()
+        Return b
+    End Function
+
+    Private Function MenuDb() As DataSet
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))
+        Return ds
+    End Function
+
+    <Fact>
+    Public Sub L7_EditModeAddsRenamesMovesAndDeletesFolders()
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent")
+        Click("BtnEditMode")
+        tv.SelectedNode = Nothing
+        Answer("OK", "Pumps")
+        Click("Btn_AddNewFolder_Component")
+        Dim node = tv.SelectedNode
+        Assert.Equal("Pumps", node.Text)
+        Answer("OK", "Hand pumps")
+        Click("Btn_RenameFolder_Component")
+        Assert.Equal("Hand pumps", node.Text)
+        Assert.Equal(1, MenuDb().Tables("MenuData").Select("NodeName = 'Hand pumps' AND NodeID = " & CInt(node.Tag)).Length)
+        Dim prev = node.PrevNode
+        Click("tsbMoveUp")
+        Assert.Same(prev, node.NextNode)
+        Dim order = MenuDb().Tables("MenuData").Select("ParentID = 0", "SortOrder").Select(Function(r) CStr(r("NodeName"))).ToList()
+        Assert.Equal(order.IndexOf(prev.Text) - 1, order.IndexOf("Hand pumps"))
+        Click("tsbMoveDown")
+        Assert.Same(prev, node.PrevNode)
+        Answer("Yes")
+        Click("Btn_DeleteFolder_Component")
+        Assert.DoesNotContain(node, tv.Nodes.Cast(Of TreeNode))
+        Assert.Empty(MenuDb().Tables("MenuData").Select("NodeID = " & CInt(node.Tag)))
+        Click("BtnEditMode")
+    End Sub
+
+    <Fact>
+    Public Sub L7_FolderMovesIntoAnotherAndItsSymbolIsDeleted()
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent")
+        Dim oData As New HyDrawCAD_DataInterface.SymbolLibraryData(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))
+        Dim nFrom = oData.AddMenuItem(0, "From"), nTo = oData.AddMenuItem(0, "To")
+        ExplorerFixture.AddSymbol(F.Root, "Hydraulic Symbols", "Motors", "M09", "Motor", nFrom)
+        Invoke(LE, "ComLibrary_SelectedIndexChanged", Nothing, EventArgs.Empty)
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "From")
+        Dim target = tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "To")
+        Dim pt = tv.PointToScreen(New Drawing.Point(target.Bounds.X + 5, target.Bounds.Y + 2))
+        Dim drag As New DragEventArgs(New DataObject(tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "From")), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+        Invoke(LE, "TreeViewComponent_DragOver", tv, drag)
+        Answer("Yes")
+        Invoke(LE, "TreeViewComponent_DragDrop", tv, drag)
+        Assert.Equal("From", target.Nodes(0).Text)
+        Assert.Equal(nTo, CInt(MenuDb().Tables("MenuData").Select("NodeID = " & nFrom)(0)("ParentID")))
+        target.Expand()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "From")
+        Dim lv = CType(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items(0).Selected = True
+        Invoke(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol"), "ListViewExplorer_Mouseup", lv, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Answer("Yes")
+        Click("Btn_DeleteSymbol_Component")
+        Assert.Empty(MenuDb().Tables("Symbols").Select("DrawingName = 'M09'"))
+        Assert.False(File.Exists(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols", "Motors", "Motorsdwg", "M09.dwg")))
+        Assert.Empty(lv.Items)
+    End Sub
+    <Fact>
+    Public Sub L5_PortTabInsertsAnExternalPort()
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewPort")
+        Assert.Contains("@00148Circle@\Miscellaneous Symbols", Tiles("ListViewPort"))
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items.Cast(Of ListViewItem).First(Function(i) CStr(i.Tag) = "@00148Circle@\Miscellaneous Symbols").Selected = True
+        Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.EndsWith("Miscellaneous Symbols\dwg\00148Circle.dwg", CStr(Field(LE, "ExternalPortSymbolName")))
+        Assert.Equal({"InsertExtPort"}, RunSent())
+        Invoke(LE, "ListViewPort_SymbolDroped", CStr(Field(LE, "ExternalPortSymbolName")), New Point3d(70, 10, 0))
+        Assert.Equal({"InsertExtPort"}, RunSent())
+        Dim id As ObjectId
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            id = CType(Invoke(LE, "InsertPort"), ObjectId)
+            tr.Commit()
+        End Using
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim br = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+            Assert.Equal(New Point3d(70, 10, 0), br.Position)
+            Assert.Equal("PORT", New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).GetComponentType(br).ToUpperInvariant())
+        End Using
+    End Sub
+    <Fact>
+    Public Sub L6_SubsystemTabInsertsASubsystemAsBlockOrExploded()
+        OpenFolder("TreeViewSubSystem", "TreeViewSubSystem_NodeMouseClick", "General")
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewSusSystem")
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        Assert.Equal("Units@S01@\Symbols", String.Join("@", CStr(lv.Items(0).Tag).Split("@"c).Take(3)))
+        lv.Items(0).Selected = True
+        For Each bExplode In {False, True}
+            Ctl(Of CheckBox)("ChkBxSubSysExplode").Checked = bExplode
+            Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+            Assert.Equal({"InsertSubSys"}, RunSent())
+            Assert.Equal(If(bExplode, "Explode", ""), CStr(Field(LE, "TextSubSystemReplace")))
+            Dim nBefore = ModelSpace().Count
+            AcadStandIn.Host.QueueInput("30,60")
+            Dim id = InsertChosenSymbol(True)
+            Assert.Equal(bExplode, Not TypeOf ModelSpace().Last() Is BlockReference)
+            Assert.True(ModelSpace().Count > nBefore)
+        Next
+        Dim oSettings As Object = GetType(LibraryExplorer).Assembly.GetType("JalmeLia.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Assert.True(CBool(oSettings.IsExplodeSubSys))
+        Ctl(Of CheckBox)("ChkBxSubSysExplode").Checked = False
+    End Sub
+End Class
