@@ -291,6 +291,14 @@ Public Class SymbolFlowTests
         Host.RunQueued()
         Assert.Equal(n - 1, Application.DocumentManager.Count)
         Assert.Equal("ATTDEF,CIRCLE,LINE,LINE", DwgEnts(sDwg))
+        Using db As New Database(False, True)
+            db.ReadDwgFile(sDwg, FileShare.Read, True, "")
+            Using tr = db.TransactionManager.StartTransaction()
+                Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                Dim lens = ms.Cast(Of ObjectId).Select(Function(i) TryCast(tr.GetObject(i, OpenMode.ForRead), Line)).Where(Function(l) l IsNot Nothing).Select(Function(l) Math.Round(l.Length, 2))
+                Assert.Equal({14.14, 14.14}, lens)
+            End Using
+        End Using
         Assert.True(File.Exists(sDwg.Replace("dwg", "gif")))
         Assert.True(CDate(Row(SymDb, "E1")("DateModified")) > dtBefore)
     End Sub

@@ -134,10 +134,10 @@ Public Class EditSymbol
             Else
                 AddUserDataInDoc(oDocMngr.CurrentDocument, "PropManagerVisible", False)
             End If
-            ' Settings are read from the calling drawing before it stops being current. A
-            ' METER unit here changes how the symbol entities are scaled.
+            ' Settings are read from the calling drawing before it stops being current. An
+            ' imperial drawing here has the symbol entities scaled to inches for the edit.
             Dim PrevDrgSettings As Settings = CUtility.ReadData(oDocMngr.CurrentDocument)
-            If (PrevDrgSettings.DrawingUnit = Settings.EnumUnitType.METER) Then
+            If (PrevDrgSettings.DrawingUnit = Settings.EnumUnitType.Imperial) Then
                 IsDrawInMeter = True
             End If
             ' The second argument is forReadOnly, so the drawing opens for writing.

@@ -63,6 +63,34 @@ Namespace AcadStandIn
             Host.AddBuiltin("BEDIT", AddressOf BEdit)
             Host.AddBuiltin("BSAVE", Sub(d) If d.EditedBlock IsNot Nothing Then Backup(d, True) : Console.WriteLine("Block definition " & d.EditedBlock & " saved."))
             Host.AddBuiltin("BCLOSE", AddressOf BClose)
+            Host.AddBuiltin("LINE", AddressOf DrawLine)
+            Host.AddBuiltin("CIRCLE", AddressOf DrawCircle)
+        End Sub
+
+        ''' <summary>LINE: points until Enter, a Line per segment in the current space.</summary>
+        Private Shared Sub DrawLine(d As Document)
+            Dim p = d.Editor.GetPoint(New PromptPointOptions("Specify first point: "))
+            Do While p.Status = PromptStatus.OK
+                Dim q = d.Editor.GetPoint(New PromptPointOptions("Specify next point: ") With {.BasePoint = p.Value, .UseBasePoint = True, .AllowNone = True})
+                If q.Status <> PromptStatus.OK Then Return
+                Append(d, New Line(p.Value, q.Value))
+                p = q
+            Loop
+        End Sub
+        ''' <summary>CIRCLE: center point, then radius.</summary>
+        Private Shared Sub DrawCircle(d As Document)
+            Dim c = d.Editor.GetPoint(New PromptPointOptions("Specify center point for circle: "))
+            If c.Status <> PromptStatus.OK Then Return
+            Dim r As Double
+            If Double.TryParse(Ask("Specify radius of circle: "), NumberStyles.Float, CultureInfo.InvariantCulture, r) AndAlso r > 0 Then Append(d, New Circle(c.Value, Vector3d.ZAxis, r))
+        End Sub
+        Private Shared Sub Append(d As Document, e As Entity)
+            Using tr = d.Database.TransactionManager.StartTransaction()
+                Dim bt = DirectCast(tr.GetObject(d.Database.BlockTableId, OpenMode.ForRead), BlockTable)
+                DirectCast(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord).AppendEntity(e)
+                tr.AddNewlyCreatedDBObject(e, True)
+                tr.Commit()
+            End Using
         End Sub
 
         ''' <summary>The pickfirst set when there is one, else a selection prompt; Nothing when empty or cancelled.</summary>
