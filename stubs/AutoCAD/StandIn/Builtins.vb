@@ -128,10 +128,10 @@ Namespace AcadStandIn
                     Select Case True
                         Case TypeOf en Is BlockReference
                             Dim br = DirectCast(en, BlockReference)
-                            Console.WriteLine("  Block: " & br.Name & "  at " & F(br.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}", br.Rotation))
+                            Console.WriteLine("  Block: " & br.Name & "  at " & F(br.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}  scale X={1:0.####} Y={2:0.####}", br.Rotation * 180 / Math.PI, br.ScaleFactors.X, br.ScaleFactors.Y))
                             For Each aid As ObjectId In br.AttributeCollection
                                 Dim ar = DirectCast(tr.GetObject(aid, OpenMode.ForRead), AttributeReference)
-                                Console.WriteLine("  Attribute " & ar.Tag & " = " & ar.TextString)
+                                Console.WriteLine("  Attribute " & ar.Tag & " = " & ar.TextString & "  at " & F(ar.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}", ar.Rotation * 180 / Math.PI) & If(ar.Invisible, "  invisible", ""))
                             Next
                         Case TypeOf en Is DBText
                             Dim t = DirectCast(en, DBText)
