@@ -104,9 +104,9 @@ Public Class SymbolFlowTests
         End Using
     End Function
 
-    ''' <summary>A library symbol written by hand: a drawing (circle and line) in Symbols\T\Tdwg and its row in folder 1.</summary>
-    Private Function LibrarySymbol(sName As String, Optional iOrder As Integer = 0) As String
-        Dim sDwg = Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols", "T", "Tdwg", sName & ".dwg")
+    ''' <summary>A library symbol (or subsystem) written by hand: a drawing (circle and line) in Symbols\T\Tdwg and its row in folder 1.</summary>
+    Private Function LibrarySymbol(sName As String, Optional iOrder As Integer = 0, Optional bSubsystem As Boolean = False) As String
+        Dim sDwg = Path.Combine(F.Root, If(bSubsystem, "Subsystems", "Symbol Library/Hydraulic Symbols"), "Symbols", "T", "Tdwg", sName & ".dwg")
         Directory.CreateDirectory(Path.GetDirectoryName(sDwg))
         Directory.CreateDirectory(Path.GetDirectoryName(sDwg).Replace("Tdwg", "Tgif"))
         Using db As New Database(True, True), tr = db.TransactionManager.StartTransaction()
@@ -118,7 +118,7 @@ Public Class SymbolFlowTests
             tr.Commit()
             db.SaveAs(sDwg, DwgVersion.Current)
         End Using
-        Using o As New HyDrawCAD_DataInterface.SymbolLibraryData(SymDb)
+        Using o As New HyDrawCAD_DataInterface.SymbolLibraryData(If(bSubsystem, SubDb, SymDb))
             o.AddNewSymbolData(sName, 1, "T", "", "Hydraulic", False)
             o.UpdateDisplayOrder(iOrder, sName)
         End Using
@@ -270,10 +270,10 @@ Public Class SymbolFlowTests
 
     ' ---- L9: edit a library symbol, then save, save as new or discard ----
 
-    Private Function EditMaster(sName As String) As String
+    Private Function EditMaster(sName As String, Optional sType As String = "COMPONENT") As String
         Application.DocumentManager.Add("")
-        Dim sDwg = LibrarySymbol(sName)
-        Dim oEdit As New EditSymbol(sDwg, False) With {.LibraryType = "COMPONENT"}
+        Dim sDwg = LibrarySymbol(sName, 0, sType = "SUBSYSTEM")
+        Dim oEdit As New EditSymbol(sDwg, False) With {.LibraryType = sType}
         oEdit.EditMasterSymbol()
         Host.RunQueued()
         Assert.Equal(1S, Application.GetSystemVariable("BLOCKEDITOR"))
@@ -301,6 +301,18 @@ Public Class SymbolFlowTests
         End Using
         Assert.True(File.Exists(sDwg.Replace("dwg", "gif")))
         Assert.True(CDate(Row(SymDb, "E1")("DateModified")) > dtBefore)
+    End Sub
+
+    <Fact>
+    Public Sub EditedSubsystemIsDatedInTheSubsystemLibrary()
+        Dim sDwg = EditMaster("S1", "SUBSYSTEM")
+        Dim dtBefore = CDate(Row(SubDb, "S1")("DateModified"))
+        Threading.Thread.Sleep(20)
+        Host.RunCommand("SaveChanges")
+        Host.RunQueued()
+        Assert.Equal("ATTDEF,CIRCLE,LINE,LINE", DwgEnts(sDwg))
+        Assert.True(CDate(Row(SubDb, "S1")("DateModified")) > dtBefore)
+        Assert.False(File.Exists(Path.Combine(F.Root, "Subsystems", "MenuData", "HydraulicSymbols.xml")))
     End Sub
 
     <Fact>

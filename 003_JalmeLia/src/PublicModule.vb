@@ -684,7 +684,7 @@ Module PublicModule
                 Dim CompType As String = ""
                 GetApplicationAndComponentType(ApplicationType, CompType, oResManager)
                 Dim obj As HyDrawCAD_DataInterface.HyDrawGenData = New HyDrawCAD_DataInterface.HyDrawGenData()
-                Dim LibList = obj.GetLibraryDetail(LibraryExplorer.oLibraryID)
+                Dim LibList = obj.GetLibraryDetail(If(LibraryTpe.ToUpperInvariant() = "SUBSYSTEM", obj.GetLibraryID("Subsystems"), LibraryExplorer.oLibraryID))
                 obj.Dispose()
                 obj = Nothing
                 Dim CUtility As CUtility = New CUtility()
