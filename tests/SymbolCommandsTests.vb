@@ -330,16 +330,25 @@ Public Class SymbolCommandsTests
         End Using
     End Sub
 
+    ''' <summary>Symbols and connectors wholly inside move along (the connector keeps its shape); the rest stays.</summary>
     <Fact>
-    Public Sub MovedEnvelopeCarriesTheSymbolsInsideItOnly()
+    Public Sub MovedEnvelopeCarriesWhatLiesInsideIt()
         Using d As New SymbolDrawing(F)
-            d.Run("Envelope", "", "-5,-5", "15,10")
-            Dim env = d.Where(AddressOf IsEnvelopeObj).Single().ObjectId
-            d.Preselect(env)
-            d.Run("MoveSymbol", "0,-10")
-            Same(5, -5, d.Block(d.V1).Position)
-            Same(30, 0, d.Block(d.V2).Position)
-            Assert.Equal("15,-2 30,-2 30,3", d.Vertices(d.Con))
+            Using lk = d.Doc.LockDocument(), tr = d.Doc.Database.TransactionManager.StartTransaction()
+                Dim c = Write(CType(tr.GetObject(d.Con, OpenMode.ForRead), Polyline))
+                For Each p In {(15, 3), (15, 8), (25, 8), (25, 3)}
+                    c.AddVertexAt(c.NumberOfVertices - 1, New Point2d(p.Item1, p.Item2), 0, 0, 0)
+                Next
+                tr.Commit()
+            End Using
+            d.Run("Envelope", "", "-5,-5", "45,10")
+            d.Preselect(d.Where(AddressOf IsEnvelopeObj).Single().ObjectId)
+            d.Run("MoveSymbol", "-5,15")
+            Same(0, 20, d.Block(d.V1).Position)
+            Same(30, 20, d.Block(d.V2).Position)
+            Same(3, 27, d.Get(Of Circle)(d.Balloon).Center)
+            Assert.Equal("10,23 15,23 15,28 25,28 25,23 30,23", d.Vertices(d.Con))
+            Same(50, 3, d.Block(d.Port).Position)
         End Using
     End Sub
 

@@ -225,19 +225,18 @@ Namespace HyDrawCAD_CommonFunction
                 FollowPorts(doc, tr, blk, ends)
             ElseIf IsEnvelopeObj(ent) Then
                 Dim ext As Extents3d = ent.GeometricExtents
-                Dim inside = FindAll(ent.Database, tr, Function(e)
-                                                           If e.ObjectId = ent.ObjectId Then Return False
-                                                           Dim p As Point3d = If(TypeOf e Is BlockReference, CType(e, BlockReference).Position, Centre(e))
-                                                           Return (TypeOf e Is BlockReference OrElse IsConnector(e)) AndAlso
-                                                                  p.X >= ext.MinPoint.X AndAlso p.X <= ext.MaxPoint.X AndAlso p.Y >= ext.MinPoint.Y AndAlso p.Y <= ext.MaxPoint.Y
-                                                       End Function)
+                Dim inExt = Function(p As Point3d) p.X >= ext.MinPoint.X AndAlso p.X <= ext.MaxPoint.X AndAlso p.Y >= ext.MinPoint.Y AndAlso p.Y <= ext.MaxPoint.Y
+                ' symbols by insertion point; connectors with both ends inside (moved whole, before the symbols, so they keep their shape)
+                Dim inside = FindAll(ent.Database, tr, Function(e) e.ObjectId <> ent.ObjectId AndAlso
+                                                           If(TypeOf e Is BlockReference, inExt(CType(e, BlockReference).Position),
+                                                              IsConnector(e) AndAlso inExt(CType(e, Polyline).StartPoint) AndAlso inExt(CType(e, Polyline).EndPoint)))
                 Dim texts = FindAll(ent.Database, tr, Function(e) sp.GetEnvHandleOfDisplayText(e) = ent.Handle.Value.ToString())
                 Write(ent).TransformBy(m)
                 For Each t As Entity In texts
                     Write(t).TransformBy(m)
                 Next
                 sp.RelocateBalloons(ent, m, tr, False)
-                For Each e As Entity In inside.Where(Function(x) TypeOf x Is BlockReference)
+                For Each e As Entity In inside.OrderBy(Function(x) TypeOf x Is BlockReference)
                     TransformSymbol(doc, tr, e, m)
                 Next
             Else
