@@ -155,6 +155,14 @@ Public Class SymbolFlowTests
         End Using
     End Sub
 
+    ''' <summary>The one port drawing the action adds to Miscellaneous Symbols\custom\dwg.</summary>
+    Private Function NewPortFile(act As Action) As String
+        Dim sDir = Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "custom", "dwg")
+        Dim before = If(Directory.Exists(sDir), Directory.GetFiles(sDir), New String() {})
+        act()
+        Return Directory.GetFiles(sDir).Except(before).Single()
+    End Function
+
     ''' <summary>Clicks a button of the next modal dialog of type T once it shows (a modal dialog would wait forever here).</summary>
     Private Shared Sub ClickWhenShown(Of T As Form)(sButton As String)
         Dim tm As New Timer With {.Interval = 50}
@@ -207,9 +215,8 @@ Public Class SymbolFlowTests
         PortBlock(d, New Point3d(5, 0, 0))
         Dim before = Rows(SymDb).Length
         Host.QueueInput("ALL") : Host.QueueInput("") : Host.QueueInput("Open")
-        Call New AddSymbol(False).AddPort(False)
-        Dim sDwg = Directory.GetFiles(Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "custom", "dwg"), "*_Open*").Single()
-        Assert.Matches("^Custom_[0-9A-F-]{36}_Open1\.dwg$", Path.GetFileName(sDwg))
+        Dim sDwg = NewPortFile(Sub() Call New AddSymbol(False).AddPort(False))
+        Assert.Matches("^Custom_[0-9A-F-]{36}_Open\d+\.dwg$", Path.GetFileName(sDwg))
         Assert.True(File.Exists(sDwg.Replace("dwg", "gif")))
         Assert.Equal(before, Rows(SymDb).Length)
     End Sub
@@ -266,6 +273,24 @@ Public Class SymbolFlowTests
         Host.RunCommand("SaveChanges")
         Host.RunQueued()
         Assert.Single(Rows(SubDb, LibraryExplorer.mvrSubsystemFolderID))
+    End Sub
+
+    <Fact>
+    Public Sub BuildNewPortThenSaveChangesWritesCustomPortFiles()
+        Application.DocumentManager.Add("")
+        Dim before = Application.DocumentManager.Count
+        Dim oBuild As New BuildSymbol With {.LibraryType = "PORT"}
+        oBuild.BuildNewSymbol()
+        Host.RunQueued()
+        Draw(Doc(), New Circle(New Point3d(5, 5, 0), Vector3d.ZAxis, 5))
+        PortBlock(Doc(), New Point3d(5, 0, 0))
+        Host.QueueInput("Open")
+        Dim sDwg = NewPortFile(Sub()
+                                   Host.RunCommand("SaveChanges")
+                                   Host.RunQueued()
+                               End Sub)
+        Assert.True(File.Exists(sDwg.Replace("dwg", "gif")))
+        Assert.Equal(before, Application.DocumentManager.Count)
     End Sub
 
     ' ---- L9: edit a library symbol, then save, save as new or discard ----
