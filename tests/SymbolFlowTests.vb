@@ -175,6 +175,18 @@ Public Class SymbolFlowTests
         tm.Start()
     End Sub
 
+    ''' <summary>Answers the next modal dialog or message box as a click on the button of that result would.</summary>
+    Private Shared Sub AnswerNextModal(result As DialogResult)
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim frm = Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                                If frm Is Nothing Then Return
+                                tm.Stop() : tm.Dispose()
+                                frm.DialogResult = result
+                            End Sub
+        tm.Start()
+    End Sub
+
     ''' <summary>Palette "Add symbol/subsystem" on a selection that holds no HyDraw symbol: the AddSymbol form opens; OK adds.</summary>
     Private Shared Sub AddThroughForm(bSubsystem As Boolean)
         Draw(Application.DocumentManager.Add(""), Shape())
@@ -291,6 +303,31 @@ Public Class SymbolFlowTests
                                End Sub)
         Assert.True(File.Exists(sDwg.Replace("dwg", "gif")))
         Assert.Equal(before, Application.DocumentManager.Count)
+    End Sub
+
+    <Fact>
+    Public Sub BuildNewSubsystemCancelledAtTheSolenoidQuestionKeepsTheUsersDrawing()
+        Dim prev = Application.DocumentManager.Add("")
+        Dim before = Rows(SubDb).Length
+        Dim oBuild As New BuildSymbol With {.LibraryType = "SUBSYSTEM"}
+        oBuild.BuildNewSymbol()
+        Host.RunQueued()
+        Dim build = Doc()
+        Dim txt As New DBText With {.TextString = "Y1", .Height = 2.5}
+        Draw(build, Shape()(0), Shape()(1), txt)
+        Using tr = build.Database.TransactionManager.StartTransaction()
+            Dim rat = CType(tr.GetObject(build.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
+            Dim ra As New RegAppTableRecord With {.Name = "Solenoid1ID"}
+            rat.Add(ra) : tr.AddNewlyCreatedDBObject(ra, True)
+            CType(tr.GetObject(txt.ObjectId, OpenMode.ForWrite), DBText).XData = New ResultBuffer(New TypedValue(1001, "Solenoid1ID"), New TypedValue(1000, "SOLENOID1"))
+            tr.Commit()
+        End Using
+        AnswerNextModal(DialogResult.Cancel)
+        Host.RunCommand("SaveChanges")
+        Host.RunQueued()
+        Assert.Contains(prev, Application.DocumentManager.Cast(Of Document))
+        Assert.DoesNotContain(build, Application.DocumentManager.Cast(Of Document))
+        Assert.Equal(before, Rows(SubDb).Length)
     End Sub
 
     ' ---- L9: edit a library symbol, then save, save as new or discard ----

@@ -331,7 +331,7 @@ Partial Public Class AddSymbol
 
                 If IsBuildMode Then
                     ' In build mode the source drawing is closed without saving.
-                    oActiveDocument.CloseAndDiscard()
+                    oTargetDocument.CloseAndDiscard()
                 End If
             Catch ex As Exception
                 MsgBox(ex.ToString())
