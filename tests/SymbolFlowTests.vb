@@ -87,6 +87,14 @@ Public Class SymbolFlowTests
         End Using
     End Function
 
+    ''' <summary>The drawing still carries the AddEditType record (SaveChanges/DiscardChanges act on it).</summary>
+    Private Shared Function MarkedForEdit(d As Document) As Boolean
+        Using tr = d.Database.TransactionManager.StartTransaction()
+            Dim nod = tr.GetObject(d.Database.NamedObjectsDictionaryId, OpenMode.ForRead)
+            Return Not nod.ExtensionDictionary.IsNull AndAlso CType(tr.GetObject(nod.ExtensionDictionary, OpenMode.ForRead), DBDictionary).Contains("AddEditType")
+        End Using
+    End Function
+
     ''' <summary>The DXF names of a block record's entities, sorted.</summary>
     Private Shared Function Ents(btrId As ObjectId) As String
         Using tr = btrId.Database.TransactionManager.StartTransaction()
@@ -252,8 +260,25 @@ Public Class SymbolFlowTests
             Assert.Equal(New Point3d(100, 50, 0), br.Position)
             Assert.Equal("ATTDEF,CIRCLE,LINE", Ents(br.BlockTableRecord))
             Assert.NotNull(br.GetXDataForApplication("VESTHyDraw"))
-            Dim nod = tr.GetObject(d.Database.NamedObjectsDictionaryId, OpenMode.ForRead)
-            Assert.False(CType(tr.GetObject(nod.ExtensionDictionary, OpenMode.ForRead), DBDictionary).Contains("AddEditType"))
+        End Using
+        Assert.False(MarkedForEdit(d))
+    End Sub
+
+    <Fact>
+    Public Sub BuildSymbolThenDiscardChangesEndsTheEdit()
+        Dim d = Application.DocumentManager.Add("")
+        Host.RunCommand("BuildSymbol")
+        Host.RunQueued()
+        Draw(d, Shape())
+        ClickWhenShown(Of SaveForm)("Btn_SaveChanges")
+        Host.RunCommand("DiscardChanges")
+        Host.RunQueued()
+        Draw(d, Shape())
+        Host.RunCommand("SaveChanges")
+        Host.QueueInput("0,0")
+        Host.RunQueued()
+        Using tr = d.Database.TransactionManager.StartTransaction()
+            Assert.Equal("CIRCLE,INSERT,LINE", Ents(CType(tr.GetObject(d.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace)))
         End Using
     End Sub
 
@@ -423,6 +448,7 @@ Public Class SymbolFlowTests
         Host.RunQueued()
         Assert.Equal(0S, Application.GetSystemVariable("BLOCKEDITOR"))
         Assert.Equal("CIRCLE,LINE,LINE", Ents(blk))
+        Assert.False(MarkedForEdit(Doc()))
     End Sub
 
     <Fact>
@@ -433,6 +459,7 @@ Public Class SymbolFlowTests
         Host.RunQueued()
         Assert.Equal(0S, Application.GetSystemVariable("BLOCKEDITOR"))
         Assert.Equal("CIRCLE,LINE", Ents(blk))
+        Assert.False(MarkedForEdit(Doc()))
     End Sub
 
     ' ---- rules: file naming and display order ----

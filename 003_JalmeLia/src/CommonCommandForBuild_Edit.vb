@@ -58,6 +58,7 @@ Public Class CommonCommandForBuild_Edit
                     End If
                 Else
                     SendCommand("(command ""_.bclose"" ""_discard"")(princ)", False)
+                    DeleteExtensionData(document)
                     SetParentApplicationAndComponentType(document, EditedSybolNmae)
                 End If
             End If
@@ -107,6 +108,7 @@ Public Class CommonCommandForBuild_Edit
                 UpdateHandlesInSelfXdata(document, EditorID)
             End If
             SendCommand("(command ""_.bclose"" ""_save"")(princ)", False)
+            DeleteExtensionData(document)
             ' A count above one means editing returns to an enclosing symbol, so the panels take
             ' that symbol's types. Otherwise the type and display controls are enabled again.
             If GetNestedBlockListCount(document) > 1 Then
