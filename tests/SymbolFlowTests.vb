@@ -454,6 +454,10 @@ Public Class SymbolFlowTests
     <Fact>
     Public Sub EditPlacedSymbolThenDiscardChangesKeepsItsBlock()
         Dim blk = EditPlaced("P2")
+        ClickWhenShown(Of SaveForm)("Btn_DiscardChanges")
+        Host.RunCommand("DiscardChanges")
+        Host.RunQueued()
+        Assert.Equal(1S, Application.GetSystemVariable("BLOCKEDITOR"))
         ClickWhenShown(Of SaveForm)("Btn_SaveChanges")
         Host.RunCommand("DiscardChanges")
         Host.RunQueued()
