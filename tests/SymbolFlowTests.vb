@@ -223,6 +223,7 @@ Public Class SymbolFlowTests
         AddThroughForm(True)
         Dim r = Rows(SubDb).Last()
         Assert.Equal("001", r("Path"))
+        Assert.Equal(Rows(SubDb).Length, CInt(r("DisplayOrder")))
         Dim sBase = Path.Combine(F.Root, "Subsystems", "Symbols", "001", "001")
         Assert.True(File.Exists(sBase & "dwg/" & CStr(r("DrawingName")) & ".dwg"))
         Assert.True(File.Exists(sBase & "gif/" & CStr(r("DrawingName")) & ".gif"))
