@@ -23,6 +23,11 @@ Public Class ExplorerFixture
     Public ReadOnly Explorer As LibraryExplorer
 
     Public Sub New()
+        ' Mono's settings provider saves settings not read in a session as empty values, which the next session cannot read back.
+        Dim sSettings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Mono development team")
+        For Each d In If(Directory.Exists(sSettings), Directory.GetDirectories(sSettings, "HyDrawCAD.Tests*"), {})
+            Directory.Delete(d, True)
+        Next
         My.Computer.FileSystem.CopyDirectory(Path.Combine(My.Application.Info.DirectoryPath, "Library"), Root)
         Using k = Registry.CurrentUser.CreateSubKey(Key)
             For Each n In Names
@@ -40,6 +45,10 @@ Public Class ExplorerFixture
         ds.ReadXml(sData)
         ds.Tables("Models").Rows.Add(501, "DV-100", "DV", "PN-100", "Acme", 4, 1, "Valve 100", "", False)
         ds.Tables("ModelSymbols").Rows.Add(501, "V01", 41)
+        ds.Tables("Manufacturers").Rows.Add(1, "Acme")
+        Dim prop = ds.Tables("Properties").NewRow()
+        prop("PropertyID") = 30 : prop("InternalName") = "ModelCode" : prop("DisplayName") = "Model Code" : prop("Datatype") = 1
+        ds.Tables("Properties").Rows.Add(prop)
         ds.WriteXml(sData, XmlWriteMode.WriteSchema)
 
         AcadStandIn.Host.LoadAssembly(GetType(LibraryExplorer).Assembly.Location)
@@ -218,8 +227,12 @@ Public Class ExplorerTests
         End Using
     End Sub
     ''' <summary>Answers the next modal dialog or message box the code opens: types the text, clicks the button.</summary>
+    Private Shared Pending As Timer
+
     Private Shared Sub Answer(sButton As String, Optional sText As String = Nothing)
+        If Pending IsNot Nothing Then Pending.Dispose()
         Dim t As New Timer With {.Interval = 50}
+        Pending = t
         AddHandler t.Tick, Sub()
                                Dim f = Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
                                If f Is Nothing Then Return
@@ -340,5 +353,20 @@ Public Class ExplorerTests
         Dim oSettings As Object = GetType(LibraryExplorer).Assembly.GetType("JalmeLia.My.MySettings").GetProperty("Default").GetValue(Nothing)
         Assert.True(CBool(oSettings.IsExplodeSubSys))
         Ctl(Of CheckBox)("ChkBxSubSysExplode").Checked = False
+    End Sub
+    <Fact>
+    Public Sub L4_SearchByTypeFillsResultsAndInsertsTheChosenModel()
+        Ctl(Of ComboBox)("CombCompType").SelectedItem = "Directional Valve"
+        Invoke(LE, "BtnSearch_Click", Nothing, EventArgs.Empty)
+        Dim g = Ctl(Of DataGridView)("DGVBaseModels")
+        Assert.Equal("DV-100", CStr(g.Rows(0).Cells("ModelCode").Value))
+        Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LsSearchedSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
+        g.Rows(0).Selected = True
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("LsSearchedSymbol")
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items(0).Selected = True
+        Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.Equal("DV-100", CStr(Field(LE, "SelectedModelCode")))
+        Assert.Equal({"FindNInsertSymbol"}, RunSent())
     End Sub
 End Class

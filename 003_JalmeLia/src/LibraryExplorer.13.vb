@@ -127,7 +127,7 @@ Partial Public Class LibraryExplorer
                 Next
                 ' The search mode is kept in the first column's Tag.
                 DGVSubSystem.Columns(0).Tag = searchby
-                DGVSubSystem.Columns("componenttypeid").Visible = False
+                DGVSubSystem.Columns("ComponentTypeId").Visible = False
                 If searchby.Trim.StartsWith("Part") Then
                     DGVSubSystem.Columns("PartNumber").DisplayIndex = 0
                     DGVSubSystem.Columns("PartNumber").Frozen = True
@@ -213,7 +213,7 @@ Partial Public Class LibraryExplorer
                 Next
                 DGVBaseModels.Columns(0).Tag = searchby
                 oComponentData.Dispose()
-                DGVBaseModels.Columns("componenttypeid").Visible = False
+                DGVBaseModels.Columns("ComponentTypeId").Visible = False
                 If searchby.Trim.StartsWith("Part") Then
                     If DGVBaseModels.Columns.Contains("PartNumber") Then
                         DGVBaseModels.Columns("PartNumber").DisplayIndex = 0

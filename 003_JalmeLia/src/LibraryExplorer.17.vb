@@ -35,7 +35,7 @@ Partial Public Class LibraryExplorer
         ' Settings are read from the active document each time, so units follow the drawing now
         ' open.
         DrawingSettings = CUtility.ReadData(oActiveDocument)
-        If (IsGuestMode = False) Then
+        If (IsGuestMode = True) Then
             ' The ModelCode cell must hold a value convertible to Integer.
             Dim ModelCode As Integer = DGVBaseModels.SelectedRows(0).Cells("ModelCode").Value
             Dim oDataTable As DataTable = Nothing
