@@ -63,6 +63,34 @@ Namespace AcadStandIn
             Host.AddBuiltin("BEDIT", AddressOf BEdit)
             Host.AddBuiltin("BSAVE", Sub(d) If d.EditedBlock IsNot Nothing Then Backup(d, True) : Console.WriteLine("Block definition " & d.EditedBlock & " saved."))
             Host.AddBuiltin("BCLOSE", AddressOf BClose)
+            Host.AddBuiltin("LINE", AddressOf DrawLine)
+            Host.AddBuiltin("CIRCLE", AddressOf DrawCircle)
+        End Sub
+
+        ''' <summary>LINE: points until Enter, a Line per segment in the current space.</summary>
+        Private Shared Sub DrawLine(d As Document)
+            Dim p = d.Editor.GetPoint(New PromptPointOptions("Specify first point: "))
+            Do While p.Status = PromptStatus.OK
+                Dim q = d.Editor.GetPoint(New PromptPointOptions("Specify next point: ") With {.BasePoint = p.Value, .UseBasePoint = True, .AllowNone = True})
+                If q.Status <> PromptStatus.OK Then Return
+                Append(d, New Line(p.Value, q.Value))
+                p = q
+            Loop
+        End Sub
+        ''' <summary>CIRCLE: center point, then radius.</summary>
+        Private Shared Sub DrawCircle(d As Document)
+            Dim c = d.Editor.GetPoint(New PromptPointOptions("Specify center point for circle: "))
+            If c.Status <> PromptStatus.OK Then Return
+            Dim r As Double
+            If Double.TryParse(Ask("Specify radius of circle: "), NumberStyles.Float, CultureInfo.InvariantCulture, r) AndAlso r > 0 Then Append(d, New Circle(c.Value, Vector3d.ZAxis, r))
+        End Sub
+        Private Shared Sub Append(d As Document, e As Entity)
+            Using tr = d.Database.TransactionManager.StartTransaction()
+                Dim bt = DirectCast(tr.GetObject(d.Database.BlockTableId, OpenMode.ForRead), BlockTable)
+                DirectCast(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord).AppendEntity(e)
+                tr.AddNewlyCreatedDBObject(e, True)
+                tr.Commit()
+            End Using
         End Sub
 
         ''' <summary>The pickfirst set when there is one, else a selection prompt; Nothing when empty or cancelled.</summary>
@@ -128,10 +156,10 @@ Namespace AcadStandIn
                     Select Case True
                         Case TypeOf en Is BlockReference
                             Dim br = DirectCast(en, BlockReference)
-                            Console.WriteLine("  Block: " & br.Name & "  at " & F(br.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}", br.Rotation))
+                            Console.WriteLine("  Block: " & br.Name & "  at " & F(br.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}  scale X={1:0.####} Y={2:0.####}", br.Rotation * 180 / Math.PI, br.ScaleFactors.X, br.ScaleFactors.Y))
                             For Each aid As ObjectId In br.AttributeCollection
                                 Dim ar = DirectCast(tr.GetObject(aid, OpenMode.ForRead), AttributeReference)
-                                Console.WriteLine("  Attribute " & ar.Tag & " = " & ar.TextString)
+                                Console.WriteLine("  Attribute " & ar.Tag & " = " & ar.TextString & "  at " & F(ar.Position) & String.Format(CultureInfo.InvariantCulture, "  rotation {0:0.####}", ar.Rotation * 180 / Math.PI) & If(ar.Invisible, "  invisible", ""))
                             Next
                         Case TypeOf en Is DBText
                             Dim t = DirectCast(en, DBText)
@@ -192,6 +220,9 @@ Namespace AcadStandIn
                 tr.Commit()
             End Using
             d.EditedBlock = name
+            AddHandler db.ObjectAppended, AddressOf Changed
+            AddHandler db.ObjectModified, AddressOf Changed
+            AddHandler db.ObjectErased, AddressOf Changed
             Backup(d, False)
             Console.WriteLine("Block editor: " & name)
         End Sub
@@ -209,6 +240,13 @@ Namespace AcadStandIn
                 CopyEntities(tr, bt(BlockTableRecord.ModelSpace), rec.ObjectId)
                 tr.Commit()
             End Using
+            d.BlockChanged = False
+        End Sub
+        ''' <summary>Marks the edited block changed (BCLOSE asks Save/Discard only then, as AutoCAD does).</summary>
+        Private Shared Sub Changed(sender As Object, e As EventArgs)
+            For Each d As Document In Docs
+                If d.Database Is sender AndAlso d.EditedBlock IsNot Nothing Then d.BlockChanged = True
+            Next
         End Sub
         Private Shared Sub CopyEntities(tr As Transaction, fromId As ObjectId, toId As ObjectId)
             Dim ids As New ObjectIdCollection
@@ -227,10 +265,13 @@ Namespace AcadStandIn
         ''' <summary>BCLOSE: Save keeps the edits, Discard restores the block as it was at BEDIT/BSAVE; names go back.</summary>
         Private Shared Sub BClose(d As Document)
             If d.EditedBlock Is Nothing Then Return
-            Dim o = Ask("Save changes to " & d.EditedBlock & "? [Save/Discard] <Save>: ")
+            Dim o = If(d.BlockChanged, Ask("Save changes to " & d.EditedBlock & "? [Save/Discard] <Save>: "), "")
             If o Is Nothing Then Return
             Dim discard = o.TrimStart("_"c).StartsWith("D", StringComparison.OrdinalIgnoreCase)
             Dim db = d.Database
+            RemoveHandler db.ObjectAppended, AddressOf Changed
+            RemoveHandler db.ObjectModified, AddressOf Changed
+            RemoveHandler db.ObjectErased, AddressOf Changed
             Using tr = db.TransactionManager.StartTransaction()
                 Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
                 Dim blkId = bt(BlockTableRecord.ModelSpace)
