@@ -1,7 +1,9 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.EditorInput
 Imports HyDrawCAD
+Imports HyDrawCAD_InsertSymbol
 
 ''' <summary>The commands of HyDrawCommands, each run by name in the host on a drawing of its own (Host001.vb).</summary>
 Public Class Commands001Tests
@@ -255,6 +257,80 @@ Public Class Commands001Tests
         Dim g = Dialogs.All(f).FirstOrDefault(Function(x) x.Name.StartsWith("Grid"))
         If TypeOf g Is PropertyGrid Then f.Text &= " " & CType(g, PropertyGrid).SelectedObject.GetType().Name
         If TypeOf g Is DataGridView Then f.Text &= " " & g.Name
+    End Sub
+
+    ' ---- start and ribbon (A1, A2) ----
+
+    <Fact>
+    Public Sub InitializeSetsTheSystemVariablesOfTheOpenDrawing()
+        Using c As New Circuit
+            Application.SetSystemVariable("VPCONTROL", 1)
+            Application.SetSystemVariable("NAVVCUBEDISPLAY", 3S)
+            Call New clsRibbonMenu().Initialize()
+            Assert.Equal({1, 0}, {CInt(Application.GetSystemVariable("NAVVCUBEDISPLAY")), CInt(Application.GetSystemVariable("VPCONTROL"))})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RibbonButtonHandsThePickfirstSetToItsCommand()
+        Using c As New Circuit
+            c.Doc.Editor.SetImpliedSelection({c.Sym2, c.Con})
+            Call New AdskCommandHandler().Execute(New Autodesk.Windows.RibbonButton With {.CommandParameter = "DeleteSymbol "})
+            Assert.Equal(PromptStatus.Error, c.Doc.Editor.SelectImplied().Status)
+            RunQueued()
+            Assert.True(c.Sym2.IsErased And c.Con.IsErased)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CustomLineItemDrawsAConnectorOfItsType()
+        Using c As New Circuit
+            AcadStandIn.Host.LoadAssembly(Path.Combine(My.Application.Info.DirectoryPath, "HyDrawCAD Connections.dll"))
+            Dim item As New Autodesk.Windows.RibbonMenuItem With {.Id = "Custom Line 1", .Tag = "CustomLine", .CommandParameter = "CustomLine "}
+            Call New AdskCommandHandlerArx().Execute(item)
+            AcadStandIn.Host.QueueInput("0,-20" & vbLf & "30,-20" & vbLf)
+            RunQueued()
+            Assert.Contains(c.WithXData("VESTHyDraw"), Function(e) XValues(e, "VESTHyDraw").SequenceEqual({"CONNECTOR", "Line1"}))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(True, 0)>
+    <InlineData(False, 1)>
+    Public Sub AutoConnectToggleKeepsItsStateInTheDrawingSettings(checked As Boolean, manual As Integer)
+        Using c As New Circuit
+            Call New AdskCommandHandlerChangeSettings().Execute(New Autodesk.Windows.RibbonToggleButton With {.IsChecked = checked})
+            Assert.Equal(manual, HyDrawCAD900_Utility.CUtility.ReadData(c.Doc).IsManualConnection)
+        End Using
+    End Sub
+
+    ' ---- the preselection the commands take (getActiveSelection) ----
+
+    <Theory>
+    <InlineData(False, False, "S1 E")>
+    <InlineData(True, False, "S1 P E")>
+    <InlineData(False, True, "S1 C E")>
+    Public Sub ActiveSelectionKeepsSymbolsAndEnvelopesAndPortsOrConnectorsWhenAsked(ports As Boolean, cons As Boolean, expected As String)
+        Using c As New Circuit
+            Dim map = {("S1", c.Sym1), ("P", c.ExtPort), ("C", c.Con), ("E", c.Env)}
+            Preselect(c.Sym1, c.ExtPort, c.Con, c.Env, c.Plain, c.T1)
+            Dim got = New HyDrawCommands().getActiveSelection(ports, cons).Cast(Of ObjectId)
+            Assert.Equal(expected, String.Join(" ", map.Where(Function(m) got.Contains(m.Item2)).Select(Function(m) m.Item1)))
+            Assert.Null(VariablesNFunctions.ImpliedSelectedObjIDs)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ActiveSelectionDropsBlocksThatAreNoHyDrawSymbol()
+        Using c As New Circuit
+            Dim def = c.Get(Of BlockReference)(c.Sym1).BlockTableRecord, plain As ObjectId
+            Using lk = c.Doc.LockDocument(), tr = c.Doc.Database.TransactionManager.StartTransaction()
+                plain = AddToModelSpace(New BlockReference(New Point3d(0, 80, 0), def), tr, c.Doc.Database)
+                tr.Commit()
+            End Using
+            Preselect(plain)
+            Assert.Equal(0, New HyDrawCommands().getActiveSelection(True, True).Count)
+        End Using
     End Sub
 
 End Class
