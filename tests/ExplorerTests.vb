@@ -66,7 +66,7 @@ Public Class ExplorerFixture
         Windows.Forms.Application.DoEvents()
     End Sub
 
-    ''' <summary>A symbol drawing (a circle and a line), its thumbnail and its row in a folder of a library's menu database.</summary>
+    ''' <summary>A symbol drawing (a circle, a line, the ITEM# attribute), its thumbnail and its row in a folder of a library's menu database.</summary>
     Friend Shared Sub AddSymbol(sRoot As String, sLibrary As String, sFolder As String, sName As String, sType As String, nFolderID As Integer)
         Dim sLib = If(sLibrary = "Subsystems", Path.Combine(sRoot, "Subsystems"), Path.Combine(sRoot, "Symbol Library", sLibrary))
         Dim sMenuDb = Path.Combine(sLib, "MenuData", If(sLibrary = "Subsystems", "Subsystems.xml", "HydraulicSymbols.xml"))
@@ -75,7 +75,7 @@ Public Class ExplorerFixture
         Directory.CreateDirectory(Path.Combine(sDir, sFolder & "gif"))
         Using db As New Database(True, True), tr = db.TransactionManager.StartTransaction()
             Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
-            For Each e As Entity In New Entity() {New Circle(New Point3d(5, 5, 0), Vector3d.ZAxis, 5), New Line(New Point3d(0, 0, 0), New Point3d(10, 10, 0))}
+            For Each e As Entity In New Entity() {New Circle(New Point3d(5, 5, 0), Vector3d.ZAxis, 5), New Line(New Point3d(0, 0, 0), New Point3d(10, 10, 0)), New AttributeDefinition(New Point3d(0, 12, 0), "?", "ITEM#", "", ObjectId.Null)}
                 ms.AppendEntity(e)
                 tr.AddNewlyCreatedDBObject(e, True)
             Next
@@ -179,8 +179,13 @@ Public Class ExplorerTests
             .AskInsertionPoint = CBool(Field(LE, "AskForSymbolInsertionPoint")), .InsertPointX = pt.X, .InsertPointY = pt.Y}
         Dim id As ObjectId, sMsg As String = ""
         If bSubsystem AndAlso CStr(Field(LE, "TextSubSystemReplace")) <> "" Then oSymbol.ItemID = CStr(Field(LE, "TextSubSystemReplace"))
+        Dim oldPos = CType(Field(LE, "oldPosition"), Point3d)
+        Dim bReplace = Not bSubsystem AndAlso Not String.IsNullOrEmpty(CStr(Field(LE, "TextSymbolReplace")))
+        If bReplace Then oSymbol.ItemID = CStr(Field(LE, "TextSymbolReplace")) : oSymbol.InsertPointX = oldPos.X : oSymbol.InsertPointY = oldPos.Y
         Using oLock = F.Doc.LockDocument(), tr = F.Doc.Database.TransactionManager.StartTransaction()
-            If bSubsystem AndAlso oSymbol.ItemID <> "" Then
+            If bReplace Then
+                Assert.True(oSymbol.InsertSymbol(id, sMsg, True, CType(Field(LE, "ReplaceSymbolObjectId"), ObjectId)), sMsg)
+            ElseIf bSubsystem AndAlso oSymbol.ItemID <> "" Then
                 Assert.True(oSymbol.InsertExplodedSymbol(id, sMsg, False), sMsg)
             Else
                 Assert.True(oSymbol.InsertSymbol(id, sMsg), sMsg)
@@ -217,6 +222,7 @@ Public Class ExplorerTests
         Dim nBefore = ModelSpace().Count
         Assert.Equal({"InsertSymbol"}, RunSent())
         Assert.Equal(nBefore, ModelSpace().Count)
+        Invoke(LE, "LSviewMenuSymbol_StartDrag")
         Invoke(LE, "LSviewMenuSymbol_SymbolDroped", CStr(Field(LE, "SelectedSymbolName")), New Point3d(40, 20, 0))
         Assert.Equal({"InsertSymbol"}, RunSent())
         Dim id = InsertChosenSymbol()
@@ -354,6 +360,32 @@ Public Class ExplorerTests
         Assert.True(CBool(oSettings.IsExplodeSubSys))
         Ctl(Of CheckBox)("ChkBxSubSysExplode").Checked = False
     End Sub
+    <Fact>
+    Public Sub L3_ReplaceTickedSwapsTheSelectedSymbol()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
+        Dim lsv = Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol")
+        Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
+        Invoke(LE, "LSviewMenuSymbol_StartDrag")
+        Invoke(LE, "LSviewMenuSymbol_SymbolDroped", Invoke(lsv, "GetSymbolPath", CStr(lv.Items(0).Tag)), New Point3d(100, 0, 0))
+        RunSent()
+        Dim oldId = InsertChosenSymbol()
+        AcadStandIn.Host.QueueInput(oldId.Handle.ToString() & vbLf)
+        AcadStandIn.Host.RunCommand("SELECT")
+        Dim chk = Ctl(Of CheckBox)("ChkReplaceSymbol")
+        Assert.True(chk.Enabled)
+        chk.Checked = True
+        lv.Items(0).Selected = True
+        Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.Equal({"InsertSymbol"}, RunSent())
+        AcadStandIn.Host.QueueInput("100,0")
+        Dim newId = InsertChosenSymbol()
+        chk.Checked = False
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Assert.True(tr.GetObject(oldId, OpenMode.ForRead, True).IsErased)
+            Assert.Equal(New Point3d(100, 0, 0), CType(tr.GetObject(newId, OpenMode.ForRead), BlockReference).Position)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub L4_SearchByTypeFillsResultsAndInsertsTheChosenModel()
         Ctl(Of ComboBox)("CombCompType").SelectedItem = "Directional Valve"

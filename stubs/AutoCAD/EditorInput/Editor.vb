@@ -51,7 +51,7 @@ Namespace Autodesk.AutoCAD.EditorInput
             Implied = If(selectedObjects Is Nothing, New List(Of ObjectId), selectedObjects.ToList())
             If removed.Count > 0 Then RaiseEvent SelectionRemoved(Me, New SelectionRemovedEventArgs(New SelectionSet(Implied), New SelectionSet(removed)))
             If Implied.Count > 0 Then
-                Dim e As New SelectionAddedEventArgs(New SelectionSet(Implied), New SelectionSet(Implied.ToList()), SelectionFlags.PickfirstSet)
+                Dim e As New SelectionAddedEventArgs(New SelectionSet(New List(Of ObjectId)), New SelectionSet(Implied.ToList()), SelectionFlags.PickfirstSet) ' Selection = the set before the addition
                 RaiseEvent SelectionAdded(Me, e)
                 Implied = e.Kept()
             End If
