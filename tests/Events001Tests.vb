@@ -94,13 +94,15 @@ Public Class Events001Tests
     End Sub
 
     <Fact>
-    Public Sub MoveTakesTheSymbolsBalloonAlong()
+    Public Sub MoveTakesTheSymbolsBalloonAndDesignNoteAlong()
         Using c As New Circuit
             DrawBalloon(c, c.Sym1)
-            Dim before = Balloons(c)(0).Center
+            Run("ShowHideDesignNotes")
+            Dim before = Balloons(c)(0).Center, note = CType(c.WithXData("HyDrawDesignNote").Single(), DBText).Position
             c.Doc.Editor.SetImpliedSelection({c.Sym1})
             Run("MOVE", "0,0", "100,0")
             Assert.Equal(before + New Vector3d(100, 0, 0), Balloons(c)(0).Center)
+            Assert.Equal(note + New Vector3d(100, 0, 0), CType(c.WithXData("HyDrawDesignNote").Single(), DBText).Position)
         End Using
     End Sub
 
