@@ -145,6 +145,12 @@ Friend Module Host001
         If Not Loaded Then
             Loaded = True
             AcadStandIn.Host.LoadAssembly(GetType(HyDrawCommands).Assembly.Location)
+            ' AutoCAD loads 003 after 001 (LoadSettings), so 003's EditSymbol is the one that runs: keep that order
+            ' when other tests loaded 003 first.
+            Dim asm003 = GetType(JalmeLia.VESTCommands).Assembly
+            If Autodesk.AutoCAD.Runtime.ExtensionLoader.IsLoaded(asm003.Location) Then
+                GetType(AcadStandIn.Host).GetMethod("RegisterCommands", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {asm003})
+            End If
         End If
         RunQueued()
         VariablesNFunctions.ImpliedSelectedObjIDs = Nothing
