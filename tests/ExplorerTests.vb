@@ -400,5 +400,10 @@ Public Class ExplorerTests
         Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
         Assert.Equal("DV-100", CStr(Field(LE, "SelectedModelCode")))
         Assert.Equal({"FindNInsertSymbol"}, RunSent())
+        Invoke(LE, "BtnShowLinkedModel_Click1", Nothing, EventArgs.Empty)
+        Assert.Equal("DV-100", CStr(Ctl(Of DataGridView)("DGVLinkedSymbol").Rows(0).Cells("ModelCode").Value))
+        Dim cbo = Ctl(Of ComboBox)("CheckedComboBoxManufacturer")
+        Invoke(LE, "CheckedComboBoxManufacturer_KeyPress", cbo, New KeyPressEventArgs("x"c))
+        Assert.Equal("All", cbo.Text)
     End Sub
 End Class

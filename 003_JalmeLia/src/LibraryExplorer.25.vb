@@ -27,7 +27,7 @@ Partial Public Class LibraryExplorer
     Inherits UserControl
 
     Private Sub CheckedComboBoxManufacturer_KeyPress(sender As Object, e As EventArgs) Handles CheckedComboBoxManufacturer.KeyPress
-        CheckedComboBoxManufacturer.Text = sender.windowText
+        CheckedComboBoxManufacturer.Text = sender.Text
     End Sub
 
     Private Sub CombStackManufacturer_KeyUp(sender As Object, e As KeyEventArgs) Handles CombStackManufacturer.KeyUp
@@ -59,7 +59,7 @@ Partial Public Class LibraryExplorer
     End Sub
 
     Private Sub CombStackManufacturer_KeyPress(sender As Object, e As KeyPressEventArgs) Handles CombStackManufacturer.KeyPress
-        CombStackManufacturer.Text = sender.windowText
+        CombStackManufacturer.Text = sender.Text
     End Sub
 
     Private Sub CombStackManufacturer_TextChanged(sender As Object, e As EventArgs) Handles CombStackManufacturer.TextChanged
