@@ -209,6 +209,10 @@ Public Class ExplorerTests
     Public Sub L2_FolderShowsItsSymbols()
         OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
         Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LSviewMenuSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
+        ' An add or edit ending (shared EditCommandEnded) refreshes the open folder.
+        Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").ClearDisplayedItems()
+        CType(Field(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol"), "EditCommandEndedEvent"), [Delegate]).DynamicInvoke(True, "V01", "COMPONENT", False)
+        Assert.Single(Tiles("LSviewMenuSymbol"))
     End Sub
     <Fact>
     Public Sub L3_DoubleClickAndDropInsertTheSymbol()
