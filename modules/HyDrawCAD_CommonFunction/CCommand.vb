@@ -171,7 +171,7 @@ Namespace HyDrawCAD_CommonFunction
 #End Region
 
 #Region "Transforms"
-        Private Shared Sub Run(ByVal doc As Document, ByVal work As Action(Of Transaction))
+        Friend Shared Sub Run(ByVal doc As Document, ByVal work As Action(Of Transaction))
             Dim tm = doc.Database.TransactionManager
             If tm.TopTransaction IsNot Nothing Then
                 work(tm.TopTransaction)

@@ -65,17 +65,7 @@ Namespace HyDrawCAD_InsertSymbol
         End Function
 
         Private Sub Run(ByVal work As Action(Of Transaction))
-            Dim tm = Doc.Database.TransactionManager
-            If tm.TopTransaction IsNot Nothing Then
-                work(tm.TopTransaction)
-                Return
-            End If
-            Using lk As DocumentLock = Doc.LockDocument()
-                Using tr As Transaction = tm.StartTransaction()
-                    work(tr)
-                    tr.Commit()
-                End Using
-            End Using
+            HyDrawCAD_CommonFunction.CCommand.Run(Doc, work)
         End Sub
 
         ''' <summary>Creates the reference with its attributes (ITEM# = ItemID) and the HyDraw data.</summary>

@@ -398,17 +398,7 @@ Namespace HyDrawCAD_InsertSymbol
 
         ''' <summary>Runs work in the top transaction, or in a new one that is committed.</summary>
         Friend Sub InTransaction(ByVal work As Action(Of Transaction))
-            Dim tm = mDoc.Database.TransactionManager
-            If tm.TopTransaction IsNot Nothing Then
-                work(tm.TopTransaction)
-                Return
-            End If
-            Using lk As DocumentLock = mDoc.LockDocument()
-                Using tr As Transaction = tm.StartTransaction()
-                    work(tr)
-                    tr.Commit()
-                End Using
-            End Using
+            HyDrawCAD_CommonFunction.CCommand.Run(mDoc, work)
         End Sub
     End Class
 
