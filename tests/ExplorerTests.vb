@@ -209,6 +209,10 @@ Public Class ExplorerTests
     Public Sub L2_FolderShowsItsSymbols()
         OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
         Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LSviewMenuSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
+        ' An add or edit ending (shared EditCommandEnded) refreshes the open folder.
+        Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").ClearDisplayedItems()
+        CType(Field(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol"), "EditCommandEndedEvent"), [Delegate]).DynamicInvoke(True, "V01", "COMPONENT", False)
+        Assert.Single(Tiles("LSviewMenuSymbol"))
     End Sub
     <Fact>
     Public Sub L3_DoubleClickAndDropInsertTheSymbol()
@@ -400,5 +404,10 @@ Public Class ExplorerTests
         Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
         Assert.Equal("DV-100", CStr(Field(LE, "SelectedModelCode")))
         Assert.Equal({"FindNInsertSymbol"}, RunSent())
+        Invoke(LE, "BtnShowLinkedModel_Click1", Nothing, EventArgs.Empty)
+        Assert.Equal("DV-100", CStr(Ctl(Of DataGridView)("DGVLinkedSymbol").Rows(0).Cells("ModelCode").Value))
+        Dim cbo = Ctl(Of ComboBox)("CheckedComboBoxManufacturer")
+        Invoke(LE, "CheckedComboBoxManufacturer_KeyPress", cbo, New KeyPressEventArgs("x"c))
+        Assert.Equal("All", cbo.Text)
     End Sub
 End Class
