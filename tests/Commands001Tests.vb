@@ -5,53 +5,8 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports HyDrawCAD
 Imports HyDrawCAD_InsertSymbol
 
-''' <summary>The commands of HyDrawCommands, each run by name in the host on a drawing of its own (Host001.vb).</summary>
+''' <summary>The commands of HyDrawCommands, each run by name in the host on a drawing of its own (Host001.vb); the symbol-editing ones are in SymbolCommandsTests.vb.</summary>
 Public Class Commands001Tests
-
-    <Fact>
-    Public Sub MoveSymbolMovesThePreselectedSymbolToTheGivenPoint()
-        Using c As New Circuit
-            Preselect(c.Sym1)
-            Run("MoveSymbol", "100,50")
-            Assert.Equal(New Point3d(100, 50, 0), c.Get(Of BlockReference)(c.Sym1).Position)
-        End Using
-    End Sub
-
-    <Theory>
-    <InlineData("RotateLeft", 90)>
-    <InlineData("RotateRight", 270)>
-    Public Sub RotateCommandsTurnThePreselectedSymbols(cmd As String, degrees As Integer)
-        Using c As New Circuit
-            Preselect(c.Sym1, c.Sym2)
-            Run(cmd)
-            For Each id In {c.Sym1, c.Sym2}
-                Assert.Equal(degrees * Math.PI / 180, c.Get(Of BlockReference)(id).Rotation, 6)
-            Next
-        End Using
-    End Sub
-
-    <Theory>
-    <InlineData("FlipHorizontal", -1, 1)>
-    <InlineData("FlipVertical", 1, -1)>
-    Public Sub FlipCommandsMirrorTheSymbolsPickedAtThePrompt(cmd As String, x As Integer, y As Integer)
-        Using c As New Circuit
-            Run(cmd, c.Answer("{S1}"), "")
-            Dim m = c.Get(Of BlockReference)(c.Sym1).BlockTransform
-            Assert.True(Circuit.Near(New Vector3d(x, 0, 0), Vector3d.XAxis.TransformBy(m)))
-            Assert.True(Circuit.Near(New Vector3d(0, y, 0), Vector3d.YAxis.TransformBy(m)))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub DeleteSymbolErasesThePreselectedSymbolAndConnector()
-        Using c As New Circuit
-            Preselect(c.Sym2, c.Con)
-            Run("DeleteSymbol")
-            Assert.True(c.Sym2.IsErased)
-            Assert.True(c.Con.IsErased)
-            Assert.False(c.Sym1.IsErased)
-        End Using
-    End Sub
 
     ''' <summary>
     ''' Commands that hand over to a product module (stand-ins where the module is not this product's); each answer
@@ -99,16 +54,6 @@ Public Class Commands001Tests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub InsertSymPortAddsANamedPortToThePreselectedSymbolsDefinition()
-        Using c As New Circuit
-            Preselect(c.Sym1)
-            Run("InsertSymPort", "10,5", "X")
-            Dim def = c.Get(Of BlockTableRecord)(c.Get(Of BlockReference)(c.Sym1).BlockTableRecord)
-            Assert.Equal(3, def.Cast(Of ObjectId).Count(Function(i) TypeOf c.Get(Of DBObject)(i) Is BlockReference))
-        End Using
-    End Sub
-
     ''' <summary>Called on 001's own HyDrawCommands: EditSymbol is also 003's command, and the host runs the one loaded last.</summary>
     <Fact>
     Public Sub EditSymbolOpensThePreselectedSymbolsBlockInTheBlockEditor()
@@ -124,32 +69,6 @@ Public Class Commands001Tests
             End Try
             Assert.Contains("Block editor: SOLVALVE", out.ToString())
             Run("BCLOSE", "Discard")
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ShowHidePortNameHidesThePortNamesOfThePreselectedSymbol()
-        Using c As New Circuit
-            Preselect(c.Sym1)
-            Run("ShowHidePortName", "Hide")
-            Assert.False(New HyDrawCAD_CommonFunction.CCommand(c.Doc).IsPortNameVisible(c.Sym1))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub InsertTerminatorPutsATerminatorOnTheNearestConnectorEnd()
-        Using c As New Circuit
-            Run("InsertTerminator", "6,11")
-            Dim t = Assert.Single(c.WithXData("VESTHyDraw").OfType(Of BlockReference).Where(Function(b) HyDrawCAD_InsertSymbol.Kind(b) = "TERMINATOR"))
-            Assert.Equal(New Point3d(5, 10, 0), t.Position)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub EnvelopeDrawsAnEnvelopeRoundTheSymbolsPicked()
-        Using c As New Circuit
-            Run("Envelope", c.Answer("{S2}"), "")
-            Assert.Equal(2, c.WithXData("VESTHyDrawEnv").Count)
         End Using
     End Sub
 
@@ -306,20 +225,6 @@ Public Class Commands001Tests
 
     ' ---- the preselection the commands take (getActiveSelection) ----
 
-    <Theory>
-    <InlineData(False, False, "S1 E")>
-    <InlineData(True, False, "S1 P E")>
-    <InlineData(False, True, "S1 C E")>
-    Public Sub ActiveSelectionKeepsSymbolsAndEnvelopesAndPortsOrConnectorsWhenAsked(ports As Boolean, cons As Boolean, expected As String)
-        Using c As New Circuit
-            Dim map = {("S1", c.Sym1), ("P", c.ExtPort), ("C", c.Con), ("E", c.Env)}
-            Preselect(c.Sym1, c.ExtPort, c.Con, c.Env, c.Plain, c.T1)
-            Dim got = New HyDrawCommands().getActiveSelection(ports, cons).Cast(Of ObjectId)
-            Assert.Equal(expected, String.Join(" ", map.Where(Function(m) got.Contains(m.Item2)).Select(Function(m) m.Item1)))
-            Assert.Null(VariablesNFunctions.ImpliedSelectedObjIDs)
-        End Using
-    End Sub
-
     <Fact>
     Public Sub ActiveSelectionDropsBlocksThatAreNoHyDrawSymbol()
         Using c As New Circuit
@@ -328,8 +233,9 @@ Public Class Commands001Tests
                 plain = AddToModelSpace(New BlockReference(New Point3d(0, 80, 0), def), tr, c.Doc.Database)
                 tr.Commit()
             End Using
-            Preselect(plain)
-            Assert.Equal(0, New HyDrawCommands().getActiveSelection(True, True).Count)
+            Preselect(plain, c.Sym1)
+            Assert.Equal({c.Sym1}, New HyDrawCommands().getActiveSelection(True, True).Cast(Of ObjectId))
+            Assert.Null(VariablesNFunctions.ImpliedSelectedObjIDs)
         End Using
     End Sub
 
