@@ -409,5 +409,17 @@ Public Class ExplorerTests
         Dim cbo = Ctl(Of ComboBox)("CheckedComboBoxManufacturer")
         Invoke(LE, "CheckedComboBoxManufacturer_KeyPress", cbo, New KeyPressEventArgs("x"c))
         Assert.Equal("All", cbo.Text)
+        ' View Model Properties (the grid shown, so Mono has made its handle) opens DShowData on the chosen model's data.
+        Dim sShown As String = Nothing, tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                               Dim d = Windows.Forms.Application.OpenForms.OfType(Of DShowData)().FirstOrDefault()
+                               If d Is Nothing Then Return
+                               tm.Dispose()
+                               sShown = String.Join(";", CType(d.Controls.Find("DataGridView1", True)(0), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value & "=" & r.Cells(1).Value))
+                               d.Close()
+                           End Sub
+        tm.Start()
+        Click("ViewModelPropToolStripViewData")
+        Assert.StartsWith("Model Code=DV-100;", sShown)
     End Sub
 End Class

@@ -203,6 +203,8 @@ Partial Public Class LibraryExplorer
                 RemoveBlankColumn(BaseSearchDataTable)
 
                 Dim ubindingsource As BindingSource = New BindingSource(BaseSearchDataTable, Nothing)
+                ' The grid's handle is made before binding: Mono rebinds on handle creation, which regenerates the columns set up below.
+                If Not DGVBaseModels.IsHandleCreated Then DGVBaseModels.Handle.ToString()
                 DGVBaseModels.DataSource = ubindingsource
                 Dim oComponentData As New ComponentData
                 For Each dgvcolumn As DataGridViewColumn In DGVBaseModels.Columns
