@@ -213,6 +213,13 @@ Public Class ExplorerTests
         Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").ClearDisplayedItems()
         CType(Field(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol"), "EditCommandEndedEvent"), [Delegate]).DynamicInvoke(True, "V01", "COMPONENT", False)
         Assert.Single(Tiles("LSviewMenuSymbol"))
+        ' The root folder is drawn (Mono lays root nodes out at X 0).
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent")
+        Using bmp As New Drawing.Bitmap(200, 16), g = Drawing.Graphics.FromImage(bmp)
+            g.Clear(Drawing.Color.White)
+            Invoke(LE, "TreeViewComponent_DrawNode", tv, New DrawTreeNodeEventArgs(g, tv.Nodes(0), tv.Nodes(0).Bounds, TreeNodeStates.Default))
+            Assert.True(Enumerable.Range(0, 200 * 16).Any(Function(i) bmp.GetPixel(i Mod 200, i \ 200).R < 128))
+        End Using
     End Sub
     <Fact>
     Public Sub L3_DoubleClickAndDropInsertTheSymbol()

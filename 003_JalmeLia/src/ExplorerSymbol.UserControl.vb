@@ -443,9 +443,9 @@ Partial Public Class LibraryExplorer
             Dim myPoint As New Point(bound.Location.X - ChangeDimValueAccordingToDPI(1, Me), bound.Location.Y + ChangeDimValueAccordingToDPI(2, Me))
             Dim myImage As Image = Nothing
 
-            ' The Integer is compared with the string "0" through VB conversion. Nodes whose
-            ' bounds start at X 0 get no icons and no text at all.
-            If Not e.Node.Bounds.X = "0" Then
+            ' Nodes with empty bounds (not laid out) get no icons and no text at all; a root
+            ' node may start at X 0 (Mono, no root lines).
+            If Not e.Node.Bounds.IsEmpty Then
                 If e.Node.IsExpanded OrElse e.Node.Nodes.Count < 1 Then
                     myImage = My.Resources.collapse_16
                 Else
@@ -488,7 +488,7 @@ Partial Public Class LibraryExplorer
             End If
         Else
 
-            If Not e.Node.Bounds.X = "0" Then
+            If Not e.Node.Bounds.IsEmpty Then
                 ' Leaf nodes get no expander glyph, but the folder icon keeps the same +17
                 ' offset so leaves line up with folders that have children.
                 Dim myPoint As New Point(bound.Location.X + ChangeDimValueAccordingToDPI(17, Me), bound.Location.Y + ChangeDimValueAccordingToDPI(2, Me))
