@@ -328,6 +328,24 @@ Public Class ExplorerTests
         Assert.Empty(lv.Items)
     End Sub
     <Fact>
+    Public Sub L7_SymbolTileDroppedOnAnotherFolderMovesThere()
+        Dim oData As New HyDrawCAD_DataInterface.SymbolLibraryData(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))
+        Dim nFrom = oData.AddMenuItem(0, "Tiles"), nTo = oData.AddMenuItem(0, "Target")
+        ExplorerFixture.AddSymbol(F.Root, "Hydraulic Symbols", "Pumps", "P07", "Pump", nFrom)
+        Invoke(LE, "ComLibrary_SelectedIndexChanged", Nothing, EventArgs.Empty)
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "Tiles")
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent"), target = tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Target")
+        Dim lv = CType(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").Controls.Find("ListViewExplorer", True)(0), ListView)
+        Dim pt = tv.PointToScreen(New Drawing.Point(target.Bounds.X + 5, target.Bounds.Y + 2))
+        Dim drag As New DragEventArgs(New DataObject(lv.Items(0)), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+        Invoke(LE, "TreeViewComponent_DragOver", tv, drag)
+        Invoke(LE, "TreeViewComponent_DragDrop", tv, drag)
+        Assert.Equal(nTo, CInt(MenuDb().Tables("Symbols").Select("DrawingName = 'P07'")(0)("FolderID")))
+        Assert.Empty(lv.Items)
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "Target")
+        Assert.Equal("P07", Tiles("LSviewMenuSymbol").Single().Split("@"c)(1))
+    End Sub
+    <Fact>
     Public Sub L5_PortTabInsertsAnExternalPort()
         Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewPort")
         Assert.Contains("@00148Circle@\Miscellaneous Symbols", Tiles("ListViewPort"))

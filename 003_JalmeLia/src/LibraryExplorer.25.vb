@@ -418,10 +418,10 @@ Partial Public Class LibraryExplorer
             Dim db = New SymbolLibraryData(oUtility.SymbolLibraryPath & libDBPath)
             If Not objItem Is Nothing Then
                 ' Dropping a symbol on the folder already shown does nothing. Otherwise the symbol
-                ' is moved by its drawing name, the file name without extension taken from the
-                ' item Tag, and removed from the current list.
+                ' is moved by its drawing name, the second "@" field of the item Tag (without
+                ' extension), and removed from the current list.
                 If (Not TreeViewComponent.SelectedNode.Tag = ParentNode.Tag) Then
-                    SymboldrawingName = oUtility.GetFileName(objItem.Tag)
+                    SymboldrawingName = oUtility.GetFileName(CStr(objItem.Tag).Split("@"c)(1))
                     SymboldrawingName = oUtility.GetFileNameWithOutExt(SymboldrawingName)
                     db.UpdateSymbolFolder(SymboldrawingName, ParentFolderId)
                     LSviewMenuSymbol.ListViewExplorer.Items.Remove(objItem)
