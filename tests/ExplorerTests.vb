@@ -23,7 +23,7 @@ Public Class ExplorerFixture
     Public ReadOnly Explorer As LibraryExplorer
 
     Public Sub New()
-        ' Mono's settings provider saves settings not read in a session as empty values, which the next session cannot read back.
+        ' Each run starts from the default My.Settings (one user.config is shared by every test run in this HOME; an unreadable one makes each settings read throw).
         Dim sSettings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Mono development team")
         For Each d In If(Directory.Exists(sSettings), Directory.GetDirectories(sSettings, "HyDrawCAD.Tests*"), {})
             Directory.Delete(d, True)
