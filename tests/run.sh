@@ -11,10 +11,13 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 1
 fi
 cd bin
-timeout 1800 mono xunit.console.exe HyDrawCAD.Tests.dll -noshadow -parallel none | tee /tmp/hydraw-tests.log
+# A home of its own: the Mono registry and the settings files the tests write start empty on every run.
+home=$(mktemp -d)
+HOME="$home" timeout 1800 mono xunit.console.exe HyDrawCAD.Tests.dll -noshadow -parallel none | tee "$home/tests.log"
 rc=$?
 [ -n "${xvfb:-}" ] && kill "$xvfb"
-line=$(grep -E 'Total: [0-9]+' /tmp/hydraw-tests.log | tail -1)
+line=$(grep -E 'Total: [0-9]+' "$home/tests.log" | tail -1)
+rm -rf "$home"
 total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line")
 errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
 failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line")
