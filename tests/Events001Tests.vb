@@ -43,22 +43,36 @@ End Class
 Public Class Events001Tests
     Implements IClassFixture(Of EventHandlerFixture)
 
+    Private ReadOnly F As EventHandlerFixture
+
     Public Sub New(f As EventHandlerFixture)
+        Me.F = f
+    End Sub
+
+    ' Starts behind the licence check: the handler's check is taken off the drawing and only what it does after a
+    ' granted licence (the command is marked active) is kept.
+    Private Sub BehindTheLicenceCheck(c As Circuit)
+        RemoveHandler c.Doc.CommandWillStart, CType([Delegate].CreateDelegate(GetType(CommandEventHandler), F.Handler, "OnCommandWillStart"), CommandEventHandler)
+        AddHandler c.Doc.CommandWillStart, Sub(sender, e) VariablesNFunctions.mvarIsCommandActive = True
     End Sub
 
     <Fact>
-    Public Sub EveryCommandIsCheckedForALicenceAndTheRefusalQueuesItsCancel()
+    Public Sub EveryCommandIsCheckedForALicenceAndTheRefusalCancelsIt()
         Using c As New Circuit
             Dim out As New StringWriter, old = Console.Out, t As String = Nothing
             Console.SetOut(out)
             Try
-                AcadStandIn.Host.RunCommand("NetList")
+                AcadStandIn.Host.QueueInput("0,0")
+                AcadStandIn.Host.RunCommand("InsertTerminator")
                 AcadStandIn.Host.ReadAnswer("", t)
             Finally
                 Console.SetOut(old)
             End Try
             Assert.Equal(ChrW(3), t)
             Assert.Contains("No valid HyDraw licence", out.ToString())
+            Assert.Contains("*Cancel*", out.ToString())
+            AcadStandIn.Host.ReadAnswer("", t)
+            Assert.Equal("0,0", t)
         End Using
     End Sub
 
@@ -85,6 +99,7 @@ Public Class Events001Tests
     <Fact>
     Public Sub CopyDrawsTheBalloonOfTheCopiedSymbol()
         Using c As New Circuit
+            BehindTheLicenceCheck(c)
             c.Doc.Editor.SetImpliedSelection({c.Sym1})
             Run("COPY", "0,0", "0,60")
             Dim b = Assert.Single(Balloons(c))
@@ -96,6 +111,7 @@ Public Class Events001Tests
     <Fact>
     Public Sub MoveTakesTheSymbolsBalloonAndDesignNoteAlong()
         Using c As New Circuit
+            BehindTheLicenceCheck(c)
             DrawBalloon(c, c.Sym1)
             Run("ShowHideDesignNotes")
             Dim before = Balloons(c)(0).Center, note = CType(c.WithXData("HyDrawDesignNote").Single(), DBText).Position
@@ -109,6 +125,7 @@ Public Class Events001Tests
     <Fact>
     Public Sub EraseRemovesTheBalloonOfTheErasedSymbolOnly()
         Using c As New Circuit
+            BehindTheLicenceCheck(c)
             DrawBalloon(c, c.Sym1)
             DrawBalloon(c, c.Sym2)
             c.Doc.Editor.SetImpliedSelection({c.Sym2})
@@ -120,6 +137,7 @@ Public Class Events001Tests
     <Fact>
     Public Sub CopyOfAnEnvelopeGivesTheCopyANewItemIdAndBalloon()
         Using c As New Circuit
+            BehindTheLicenceCheck(c)
             c.Doc.Editor.SetImpliedSelection({c.Env})
             Run("COPY", "0,0", "0,100")
             Dim copy = c.WithXData("VESTHyDrawEnv").Single(Function(e) e.ObjectId <> c.Env)

@@ -52,10 +52,12 @@ Namespace AcadStandIn
             End SyncLock
         End Sub
         ''' <summary>Text as AutoCAD takes it from a script: Enter, Return and space end a token; a (lisp) form is one token.</summary>
+        ' True while CommandWillStart is raised: text sent then (a cancel) reaches the starting command's own prompts.
+        Private Shared Starting As Boolean
         Public Shared Sub SendText(text As String)
             Dim tokens = Tokenize(text)
             SyncLock Sent
-                If Running > 0 Then Posted.AddRange(tokens) Else Sent.AddRange(tokens)
+                If Running > 0 AndAlso Not Starting Then Posted.AddRange(tokens) Else Sent.AddRange(tokens)
             End SyncLock
         End Sub
         Friend Shared Function Tokenize(text As String) As List(Of String)
@@ -181,7 +183,11 @@ Namespace AcadStandIn
             Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim failed = False
             Running += 1 : _ActiveCommand = entry.Name
-            If doc IsNot Nothing Then doc.SetCommand(entry.Name) : doc.RaiseCommandWillStart(entry.Name)
+            If doc IsNot Nothing Then
+                doc.SetCommand(entry.Name)
+                Starting = True
+                Try : doc.RaiseCommandWillStart(entry.Name) : Finally : Starting = False : End Try
+            End If
             Try
                 If entry.Builtin IsNot Nothing Then
                     entry.Builtin(doc)
