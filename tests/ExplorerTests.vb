@@ -12,12 +12,8 @@ Imports JalmeLia
 ''' it and filled as its Load handler does after the licence check (which refuses here).
 ''' </summary>
 Public Class ExplorerFixture
-    Implements IDisposable
+    Inherits SymbolLibraryFixture
 
-    Private Const Key As String = "Software\HyDrawCAD\Settings"
-    Private ReadOnly Names As String() = {"IsLocalData", "LocalDataPath", "LocalSymbolLibraryPath", "LocalSubSystemDataPath"}
-    Private ReadOnly Saved As New Dictionary(Of String, Object)
-    Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "HyDrawLib " & Guid.NewGuid().ToString("N"))
     Public ReadOnly Doc As Document
     Public ReadOnly Palette As HyDrawPaletteSet
     Public ReadOnly Explorer As LibraryExplorer
@@ -28,16 +24,6 @@ Public Class ExplorerFixture
         For Each d In If(Directory.Exists(sSettings), Directory.GetDirectories(sSettings, "HyDrawCAD.Tests*"), {})
             Directory.Delete(d, True)
         Next
-        My.Computer.FileSystem.CopyDirectory(Path.Combine(My.Application.Info.DirectoryPath, "Library"), Root)
-        Using k = Registry.CurrentUser.CreateSubKey(Key)
-            For Each n In Names
-                Saved(n) = k.GetValue(n)
-            Next
-            k.SetValue("IsLocalData", "True")
-            k.SetValue("LocalDataPath", Path.Combine(Root, "Data"))
-            k.SetValue("LocalSymbolLibraryPath", Path.Combine(Root, "Symbol Library"))
-            k.SetValue("LocalSubSystemDataPath", Path.Combine(Root, "Subsystems"))
-        End Using
         AddSymbol(Root, "Hydraulic Symbols", "Valves", "V01", "Directional Valve", 1)
         AddSymbol(Root, "Subsystems", "Units", "S01", "Power Unit", 1)
         Dim ds As New DataSet
@@ -51,7 +37,6 @@ Public Class ExplorerFixture
         ds.Tables("Properties").Rows.Add(prop)
         ds.WriteXml(sData, XmlWriteMode.WriteSchema)
 
-        AcadStandIn.Host.LoadAssembly(GetType(LibraryExplorer).Assembly.Location)
         Doc = Application.DocumentManager.Add("")
         Dim ResMan As New VestLocalization.ResManager
         Palette = New HyDrawPaletteSet(ResMan.GetString("HyDrawLibraryExplorer"), "LibraryExplorer", New Guid("52E011C5-2801-495E-9085-46097F799F33"))
@@ -90,14 +75,9 @@ Public Class ExplorerFixture
         End Using
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         Palette.Dispose()
-        Using k = Registry.CurrentUser.CreateSubKey(Key)
-            For Each n In Names
-                If Saved(n) Is Nothing Then k.DeleteValue(n, False) Else k.SetValue(n, Saved(n))
-            Next
-        End Using
-        Directory.Delete(Root, True)
+        MyBase.Dispose()
     End Sub
 End Class
 

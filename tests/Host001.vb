@@ -68,17 +68,10 @@ Friend Class Circuit
     End Sub
 
     Private Shared Function Pl(closed As Boolean, ParamArray xy As Double()) As Polyline
-        Dim p As New Polyline
-        For i = 0 To xy.Length - 1 Step 2
-            p.AddVertexAt(i \ 2, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
-        Next
-        p.Closed = closed
-        Return p
+        Return SymbolDrawing.Pl(closed, xy)
     End Function
     Private Shared Function Add(tr As Transaction, owner As BlockTableRecord, e As Entity) As ObjectId
-        owner.AppendEntity(e)
-        tr.AddNewlyCreatedDBObject(e, True)
-        Return e.ObjectId
+        Return SymbolCommandsFixture.Add(tr, owner, e)
     End Function
     Private Shared Function AttDef(tr As Transaction, def As ObjectId) As AttributeDefinition
         Return CType(tr.GetObject(def, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Select(Function(i) TryCast(tr.GetObject(i, OpenMode.ForRead), AttributeDefinition)).First(Function(a) a IsNot Nothing)

@@ -30,7 +30,7 @@ Public Class SymbolLibraryFixture
         Host.LoadAssembly(GetType(LibraryExplorer).Assembly.Location)
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         Using k = Registry.CurrentUser.CreateSubKey(Key)
             For Each n In Names
                 If Saved(n) Is Nothing Then k.DeleteValue(n, False) Else k.SetValue(n, Saved(n))
