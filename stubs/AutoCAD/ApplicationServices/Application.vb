@@ -62,20 +62,8 @@ Namespace Autodesk.AutoCAD.ApplicationServices.Core
         Public Shared Function ShowModalDialog(formToShow As Form) As DialogResult
             Return formToShow.ShowDialog()
         End Function
-        Public Shared Function ShowModalDialog(owner As IWin32Window, formToShow As Form) As DialogResult
-            Return formToShow.ShowDialog(owner)
-        End Function
-        Public Shared Function ShowModalDialog(owner As IWin32Window, formToShow As Form, persist As Boolean) As DialogResult
-            Return formToShow.ShowDialog(owner)
-        End Function
         Public Shared Sub ShowModelessDialog(formToShow As Form)
             formToShow.Show()
-        End Sub
-        Public Shared Sub ShowModelessDialog(owner As IWin32Window, formToShow As Form)
-            formToShow.Show(owner)
-        End Sub
-        Public Shared Sub ShowAlertDialog(message As String)
-            MessageBox.Show(message, "AutoCAD stand-in")
         End Sub
 
         ''' <summary>Starts a WinForms drag from the control; a drop anywhere is handed to the target.</summary>

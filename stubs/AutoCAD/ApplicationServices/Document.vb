@@ -218,9 +218,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             Return AddDocument(db, Nothing, False)
         End Function
 
-        Public Function Open(fileName As String) As Document
-            Return Open(fileName, False, "")
-        End Function
         Public Function Open(fileName As String, forReadOnly As Boolean) As Document
             Return Open(fileName, forReadOnly, "")
         End Function

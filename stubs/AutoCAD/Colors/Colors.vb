@@ -51,11 +51,6 @@ Namespace Autodesk.AutoCAD.Colors
                 Return ColorMethod = ColorMethod.ByBlock
             End Get
         End Property
-        Public ReadOnly Property IsByAci As Boolean
-            Get
-                Return ColorMethod = ColorMethod.ByAci OrElse (ColorMethod = ColorMethod.ByColor AndAlso AciToRgb(ColorIndex) = ((CInt(Red) << 16) Or (CInt(Green) << 8) Or Blue))
-            End Get
-        End Property
         Public ReadOnly Property ColorNameForDisplay As String
             Get
                 If IsByLayer Then Return "ByLayer"
@@ -111,10 +106,4 @@ Namespace Autodesk.AutoCAD.Colors
         End Function
     End Class
 
-    Public Structure EntityColor
-        Public ReadOnly Property ColorIndex As Short
-        Public Sub New(index As Short)
-            ColorIndex = index
-        End Sub
-    End Structure
 End Namespace

@@ -26,12 +26,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         AC1032 = 33
         Newest = 33
     End Enum
-    Public Enum FileOpenMode
-        OpenForReadAndReadShare = 1
-        OpenForReadAndWriteNoShare = 2
-        OpenForReadAndAllShare = 3
-        OpenTryForReadShare = 4
-    End Enum
     Public Enum Intersect
         OnBothOperands = 0
         ExtendThis = 1
@@ -164,12 +158,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New(value As Long)
             Me.Value = value
         End Sub
-        Public Shared Operator =(a As Handle, b As Handle) As Boolean
-            Return a.Value = b.Value
-        End Operator
-        Public Shared Operator <>(a As Handle, b As Handle) As Boolean
-            Return a.Value <> b.Value
-        End Operator
         Public Overrides Function Equals(obj As Object) As Boolean
             Return TypeOf obj Is Handle AndAlso DirectCast(obj, Handle).Value = Value
         End Function
@@ -197,19 +185,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return Obj Is Nothing
             End Get
         End Property
-        Public ReadOnly Property IsValid As Boolean
-            Get
-                Return Obj IsNot Nothing AndAlso Obj.Db IsNot Nothing
-            End Get
-        End Property
         Public ReadOnly Property IsErased As Boolean
             Get
                 Return Obj IsNot Nothing AndAlso Obj.ErasedFlag
-            End Get
-        End Property
-        Public ReadOnly Property IsEffectivelyErased As Boolean
-            Get
-                Return IsErased OrElse (Obj IsNot Nothing AndAlso Obj.Db Is Nothing)
             End Get
         End Property
         Public ReadOnly Property Handle As Handle
@@ -229,9 +207,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         Public Function GetObject(mode As OpenMode) As DBObject
             Return GetObject(mode, False, False)
-        End Function
-        Public Function GetObject(mode As OpenMode, openErased As Boolean) As DBObject
-            Return GetObject(mode, openErased, False)
         End Function
         Public Function GetObject(mode As OpenMode, openErased As Boolean, forceOpenOnLockedLayer As Boolean) As DBObject
             If Obj Is Nothing Then Throw New Runtime.Exception(ErrorStatus.NullObjectId)
@@ -286,23 +261,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             items.Add(id)
             Return items.Count - 1
         End Function
-        Public Sub Insert(i As Integer, id As ObjectId)
-            items.Insert(i, id)
-        End Sub
         Public Function Contains(id As ObjectId) As Boolean
             Return items.Contains(id)
-        End Function
-        Public Function IndexOf(id As ObjectId) As Integer
-            Return items.IndexOf(id)
         End Function
         Public Sub Remove(id As ObjectId)
             items.Remove(id)
         End Sub
         Public Sub RemoveAt(i As Integer)
             items.RemoveAt(i)
-        End Sub
-        Public Sub Clear()
-            items.Clear()
         End Sub
         Public Sub CopyTo(array As ObjectId(), index As Integer)
             items.CopyTo(array, index)
@@ -326,25 +292,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits RXObject
         Implements IEnumerable(Of DBObject)
         Private ReadOnly items As New List(Of DBObject)
-        Public ReadOnly Property Count As Integer
-            Get
-                Return items.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(i As Integer) As DBObject
-            Get
-                Return items(i)
-            End Get
-        End Property
         Public Function Add(o As DBObject) As Integer
             items.Add(o)
             Return items.Count - 1
-        End Function
-        Public Sub Remove(o As DBObject)
-            items.Remove(o)
-        End Sub
-        Public Function Contains(o As DBObject) As Boolean
-            Return items.Contains(o)
         End Function
         Public Function GetEnumerator() As IEnumerator(Of DBObject) Implements IEnumerable(Of DBObject).GetEnumerator
             Return items.ToList().GetEnumerator()
@@ -357,9 +307,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Structure TypedValue
         Public ReadOnly Property TypeCode As Short
         Public ReadOnly Property Value As Object
-        Public Sub New(typeCode As Integer)
-            Me.TypeCode = CShort(typeCode)
-        End Sub
         Public Sub New(typeCode As Integer, value As Object)
             Me.TypeCode = CShort(typeCode) : Me.Value = value
         End Sub
@@ -409,9 +356,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New(min As Point3d, max As Point3d)
             _MinPoint = min : _MaxPoint = max
         End Sub
-        Public Sub [Set](min As Point3d, max As Point3d)
-            _MinPoint = min : _MaxPoint = max
-        End Sub
         Public Sub AddPoint(p As Point3d)
             _MinPoint = New Point3d(Math.Min(MinPoint.X, p.X), Math.Min(MinPoint.Y, p.Y), Math.Min(MinPoint.Z, p.Z))
             _MaxPoint = New Point3d(Math.Max(MaxPoint.X, p.X), Math.Max(MaxPoint.Y, p.Y), Math.Max(MaxPoint.Z, p.Z))
@@ -448,7 +392,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property Value As ObjectId
         Public ReadOnly Property IsCloned As Boolean
         Public ReadOnly Property IsPrimary As Boolean
-        Public ReadOnly Property IsOwnerXlated As Boolean = True
         Public Sub New(key As ObjectId, value As ObjectId, isCloned As Boolean, isPrimary As Boolean)
             Me.Key = key : Me.Value = value : Me.IsCloned = isCloned : Me.IsPrimary = isPrimary
         End Sub
@@ -459,21 +402,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Implements IEnumerable(Of IdPair)
         Friend ReadOnly Map As New Dictionary(Of ObjectId, IdPair)
         Public Property DestinationDatabase As Database
-        Public ReadOnly Property OriginalDatabase As Database
-            Get
-                Return Map.Keys.Select(Function(k) k.Database).FirstOrDefault()
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(key As ObjectId) As IdPair
-            Get
-                Return Map(key)
-            End Get
-        End Property
         Public Function Contains(key As ObjectId) As Boolean
             Return Map.ContainsKey(key)
-        End Function
-        Public Function Lookup(key As ObjectId) As IdPair
-            Return Map(key)
         End Function
         Public Sub Add(pair As IdPair)
             Map(pair.Key) = pair

@@ -43,19 +43,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return ErasedFlag
             End Get
         End Property
-        Public ReadOnly Property IsNewObject As Boolean
-            Get
-                Return Db Is Nothing
-            End Get
-        End Property
         Public ReadOnly Property IsWriteEnabled As Boolean
             Get
                 Return Mode = OpenMode.ForWrite
-            End Get
-        End Property
-        Public ReadOnly Property IsReadEnabled As Boolean
-            Get
-                Return True
             End Get
         End Property
         Public ReadOnly Property ExtensionDictionary As ObjectId
@@ -139,11 +129,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim d As New DBDictionary()
             ExtDict = Db.AddObject(d, ObjectId)
         End Sub
-        Public Sub ReleaseExtensionDictionary()
-            WillModify()
-            If Not ExtDict.IsNull Then ExtDict.Obj.Erase()
-            ExtDict = ObjectId.Null
-        End Sub
 
         Friend Overridable Function OwnedIds() As IEnumerable(Of ObjectId)
             Return If(ExtDict.IsNull, New ObjectId() {}, {ExtDict})
@@ -158,10 +143,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
         Friend Overridable Sub ClearOwned()
         End Sub
-
-        Public Function DeepClone(ownerObject As DBObject, idMap As IdMapping, isPrimary As Boolean) As DBObject
-            Return Cloner.CloneObject(Me, If(ownerObject?.Db, Db), idMap, If(ownerObject Is Nothing, ObjectId.Null, ownerObject.ObjectId), DuplicateRecordCloning.Ignore)
-        End Function
 
         Public Overrides Sub Dispose()
         End Sub

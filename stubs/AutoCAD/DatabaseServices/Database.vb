@@ -16,13 +16,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Event ObjectAppended As ObjectEventHandler
         Public Event ObjectModified As ObjectEventHandler
         Public Event ObjectReappended As ObjectEventHandler
-        Public Event ObjectUnappended As ObjectEventHandler
-        Public Event ObjectOpenedForModify As ObjectEventHandler
         Public Event ObjectErased As ObjectErasedEventHandler
 
-        Public Sub New()
-            Me.New(True, False)
-        End Sub
         Public Sub New(buildDefaultDrawing As Boolean, noDocument As Boolean)
             tm = New TransactionManager(Me)
             Header("Ltscale") = 1.0 : Header("Pdmode") = 0 : Header("Pdsize") = 0.0 : Header("Insbase") = Point3d.Origin
@@ -81,34 +76,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return LtId
             End Get
         End Property
-        Public ReadOnly Property TextStyleTableId As ObjectId
-            Get
-                Return TsId
-            End Get
-        End Property
         Public ReadOnly Property RegAppTableId As ObjectId
             Get
                 Return RaId
             End Get
         End Property
-        Public ReadOnly Property DimStyleTableId As ObjectId
-            Get
-                Return DsId
-            End Get
-        End Property
         Public ReadOnly Property ViewportTableId As ObjectId
             Get
                 Return VpId
-            End Get
-        End Property
-        Public ReadOnly Property ViewTableId As ObjectId
-            Get
-                Return VwId
-            End Get
-        End Property
-        Public ReadOnly Property UcsTableId As ObjectId
-            Get
-                Return UcsId
             End Get
         End Property
         Public ReadOnly Property NamedObjectsDictionaryId As ObjectId
@@ -124,16 +99,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend ReadOnly Property ModelSpaceId As ObjectId
             Get
                 Return Table(BtId).Find(BlockTableRecord.ModelSpace)
-            End Get
-        End Property
-        Public ReadOnly Property ByLayerLinetype As ObjectId
-            Get
-                Return LinetypeId("ByLayer")
-            End Get
-        End Property
-        Public ReadOnly Property ContinuousLinetype As ObjectId
-            Get
-                Return LinetypeId("Continuous")
             End Get
         End Property
         Friend Function SymbolId(Of T As SymbolTable)(name As String) As ObjectId
@@ -170,22 +135,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
             Set(value As Double)
                 Header("Pdsize") = value
-            End Set
-        End Property
-        Public Property Textsize As Double
-            Get
-                Return HeaderValue(Of Double)("Textsize")
-            End Get
-            Set(value As Double)
-                Header("Textsize") = value
-            End Set
-        End Property
-        Public Property Insunits As Integer
-            Get
-                Return HeaderValue(Of Integer)("Insunits")
-            End Get
-            Set(value As Integer)
-                Header("Insunits") = value
             End Set
         End Property
         Public Property Insbase As Point3d
@@ -241,14 +190,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return CStr(Header("Clayer"))
             End Get
         End Property
-        Public Property Clayer As ObjectId
-            Get
-                Return SymbolId(Of LayerTable)(ClayerName)
-            End Get
-            Set(value As ObjectId)
-                Header("Clayer") = DirectCast(value.Obj, SymbolTableRecord).Name
-            End Set
-        End Property
         Public Property Textstyle As ObjectId
             Get
                 Return SymbolId(Of TextStyleTable)("Standard")
@@ -257,12 +198,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Set
         End Property
         Public Property SecurityParameters As SecurityParameters
-        Public Property Filename As String = ""
-        Public ReadOnly Property OriginalFileName As String
-            Get
-                Return Filename
-            End Get
-        End Property
 
         Public Sub UpdateExt(doBestFit As Boolean)
             Dim ms = DirectCast(ModelSpaceId.Obj, BlockTableRecord)
@@ -304,18 +239,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If Objects.TryGetValue(objHandle.Value, o) Then Return o.ObjectId
             Throw New Runtime.Exception(ErrorStatus.UnknownHandle)
         End Function
-        Public Function TryGetObjectId(objHandle As Handle, ByRef id As ObjectId) As Boolean
-            Dim o As DBObject = Nothing
-            If Not Objects.TryGetValue(objHandle.Value, o) Then Return False
-            id = o.ObjectId
-            Return True
-        End Function
 
-        Friend ReadOnly Property AllObjects As IEnumerable(Of DBObject)
-            Get
-                Return Objects.Values.ToList()
-            End Get
-        End Property
         Friend Function AddObject(o As DBObject, owner As ObjectId, Optional raise As Boolean = True) As ObjectId
             o.Db = Me : o.H = NextHandle : NextHandle += 1
             Objects(o.H) = o
@@ -342,9 +266,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub DeepCloneObjects(identifiers As ObjectIdCollection, id As ObjectId, mapping As IdMapping, deferXlation As Boolean)
             CloneInto(identifiers, id, mapping, DuplicateRecordCloning.Ignore)
         End Sub
-        Public Sub WblockCloneObjects(identifiers As ObjectIdCollection, id As ObjectId, mapping As IdMapping, cloning As DuplicateRecordCloning, deferTranslation As Boolean)
-            CloneInto(identifiers, id, mapping, cloning)
-        End Sub
         Private Shared Sub CloneInto(ids As ObjectIdCollection, ownerId As ObjectId, map As IdMapping, drc As DuplicateRecordCloning)
             Dim target = ownerId.Database
             map.DestinationDatabase = target
@@ -370,23 +291,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             CloneInto(outObjIds, outputDatabase.ModelSpaceId, New IdMapping(), cloning)
             outputDatabase.Insbase = basePoint
         End Sub
-        Public Function Wblock(outObjIds As ObjectIdCollection, basePoint As Point3d) As Database
-            Dim db As New Database(True, True)
-            Wblock(db, outObjIds, basePoint, DuplicateRecordCloning.Ignore)
-            Return db
-        End Function
-        Public Function Wblock() As Database
-            Dim db As New Database(True, True)
-            Dim ids As New ObjectIdCollection(DirectCast(ModelSpaceId.Obj, BlockTableRecord).LiveIds.ToArray())
-            Wblock(db, ids, Insbase, DuplicateRecordCloning.Ignore)
-            Return db
-        End Function
-        Public Function Wblock(blockId As ObjectId) As Database
-            Dim db As New Database(True, True)
-            Dim btr = DirectCast(blockId.Obj, BlockTableRecord)
-            Wblock(db, New ObjectIdCollection(btr.LiveIds.ToArray()), btr.Origin, DuplicateRecordCloning.Ignore)
-            Return db
-        End Function
 
         Public Function Insert(blockName As String, dataBase As Database, preserveSourceDatabase As Boolean) As ObjectId
             Dim bt = Table(BtId)
@@ -408,15 +312,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Cloner.Refill(btr, DirectCast(dataBase.ModelSpaceId.Obj, BlockTableRecord), New IdMapping(), DuplicateRecordCloning.Ignore)
             Return btr.ObjectId
         End Function
-        Public Sub Insert(transform As Matrix3d, dataBase As Database, preserveSourceDatabase As Boolean)
-            Dim ms = DirectCast(ModelSpaceId.Obj, BlockTableRecord)
-            Dim map As New IdMapping()
-            For Each id In DirectCast(dataBase.ModelSpaceId.Obj, BlockTableRecord).LiveIds.ToList()
-                Dim c = DirectCast(Cloner.CloneObject(id.Obj, Me, map, ms.ObjectId, DuplicateRecordCloning.Ignore, True), Entity)
-                ms.Adopt(c.ObjectId)
-                c.TransformBy(transform)
-            Next
-        End Sub
 
         Public Overrides Sub Dispose()
             If HostApplicationServices.WorkingDatabase Is Me Then HostApplicationServices.WorkingDatabase = Nothing

@@ -19,11 +19,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub ReadDwgFile(fileName As String, mode As IO.FileShare, allowCPConversion As Boolean, password As String)
             ReadFile(fileName)
         End Sub
-        Public Sub ReadDwgFile(fileName As String, mode As FileOpenMode, allowCPConversion As Boolean, password As String)
-            ReadFile(fileName)
-        End Sub
-        Public Sub CloseInput(closeFile As Boolean)
-        End Sub
 
         Private Sub WriteFile(fileName As String)
             Dim sb As New StringBuilder()

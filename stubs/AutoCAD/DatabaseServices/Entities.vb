@@ -22,36 +22,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : LayerName = value
             End Set
         End Property
-        Public Property LayerId As ObjectId
-            Get
-                Return If(Db, HostApplicationServices.WorkingDatabase)?.SymbolId(Of LayerTable)(LayerName)
-            End Get
-            Set(value As ObjectId)
-                Layer = DirectCast(value.Obj, SymbolTableRecord).Name
-            End Set
-        End Property
         Public Property Linetype As String
             Get
                 Return LtName
             End Get
             Set(value As String)
                 WillModify() : LtName = value
-            End Set
-        End Property
-        Public Property LinetypeId As ObjectId
-            Get
-                Return If(Db, HostApplicationServices.WorkingDatabase)?.LinetypeId(LtName)
-            End Get
-            Set(value As ObjectId)
-                Linetype = DirectCast(value.Obj, SymbolTableRecord).Name
-            End Set
-        End Property
-        Public Property LinetypeScale As Double
-            Get
-                Return LtScale
-            End Get
-            Set(value As Double)
-                WillModify() : LtScale = value
             End Set
         End Property
         Public Property Color As Color
@@ -68,14 +44,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
             Set(value As Integer)
                 Color = Color.FromColorIndex(ColorMethod.ByAci, CShort(value))
-            End Set
-        End Property
-        Public Property LineWeight As LineWeight
-            Get
-                Return Lw
-            End Get
-            Set(value As LineWeight)
-                WillModify() : Lw = value
             End Set
         End Property
         Public Property Visible As Boolean
@@ -97,11 +65,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return If(b Is Nothing, "", b.Name)
             End Get
         End Property
-        Public ReadOnly Property IsHighlighted As Boolean
-            Get
-                Return Highlighted
-            End Get
-        End Property
         Public Sub Highlight()
             Highlighted = True
         End Sub
@@ -109,8 +72,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Highlighted = False
         End Sub
         Public Sub RecordGraphicsModified(setModified As Boolean)
-        End Sub
-        Public Sub Draw()
         End Sub
         Public Sub SetDatabaseDefaults()
             SetDatabaseDefaults(HostApplicationServices.WorkingDatabase)
@@ -142,9 +103,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
         Public Function GeometryExtentsBestFit() As Extents3d
             Return GeometricExtents
-        End Function
-        Public Function GeometryExtentsBestFit(parentXform As Matrix3d) As Extents3d
-            Return Extents3d.FromPoints(ExtentPoints().Select(Function(p) p.TransformBy(parentXform)))
         End Function
         Friend MustOverride Function ExtentPoints() As IEnumerable(Of Point3d)
 
@@ -186,14 +144,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Entity
         Public MustOverride Property StartPoint As Point3d
         Public MustOverride Property EndPoint As Point3d
-        Public ReadOnly Property Closed As Boolean
-            Get
-                Return ClosedCore()
-            End Get
-        End Property
-        Friend Overridable Function ClosedCore() As Boolean
-            Return False
-        End Function
     End Class
 
     Public Class Line
@@ -223,16 +173,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property Length As Double
             Get
                 Return P1.DistanceTo(P2)
-            End Get
-        End Property
-        Public ReadOnly Property Angle As Double
-            Get
-                Return Entity.Angle(P1.GetVectorTo(P2))
-            End Get
-        End Property
-        Public ReadOnly Property Delta As Vector3d
-            Get
-                Return P1.GetVectorTo(P2)
             End Get
         End Property
         Friend Overrides Sub DoTransform(m As Matrix3d)
@@ -272,22 +212,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : R = value
             End Set
         End Property
-        Public Property Normal As Vector3d
-            Get
-                Return N
-            End Get
-            Set(value As Vector3d)
-                WillModify() : N = value
-            End Set
-        End Property
-        Public Property Diameter As Double
-            Get
-                Return 2 * R
-            End Get
-            Set(value As Double)
-                Radius = value / 2
-            End Set
-        End Property
         Public Overrides Property StartPoint As Point3d
             Get
                 Return New Point3d(C.X + R, C.Y, C.Z)
@@ -302,9 +226,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Set(value As Point3d)
             End Set
         End Property
-        Friend Overrides Function ClosedCore() As Boolean
-            Return True
-        End Function
         Friend Overrides Sub DoTransform(m As Matrix3d)
             C = C.TransformBy(m) : R *= ScaleOf(m) : N = N.TransformBy(m).GetNormal()
         End Sub
@@ -317,15 +238,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Curve
         Friend C As Point3d
         Friend R, A1, A2 As Double
-        Friend N As Vector3d = Vector3d.ZAxis
         Public Sub New()
-        End Sub
-        Public Sub New(center As Point3d, radius As Double, startAngle As Double, endAngle As Double)
-            C = center : R = radius : A1 = startAngle : A2 = endAngle
-        End Sub
-        Public Sub New(center As Point3d, normal As Vector3d, radius As Double, startAngle As Double, endAngle As Double)
-            Me.New(center, radius, startAngle, endAngle)
-            N = normal
         End Sub
         Public Property Center As Point3d
             Get
@@ -357,14 +270,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
             Set(value As Double)
                 WillModify() : A2 = value
-            End Set
-        End Property
-        Public Property Normal As Vector3d
-            Get
-                Return N
-            End Get
-            Set(value As Vector3d)
-                WillModify() : N = value
             End Set
         End Property
         Private Function PointAt(a As Double) As Point3d
@@ -421,24 +326,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend N As Vector3d = Vector3d.ZAxis
         Public Sub New()
         End Sub
-        Public Sub New(center As Point3d, unitNormal As Vector3d, majorAxis As Vector3d, radiusRatio As Double, startAngle As Double, endAngle As Double)
-            C = center : N = unitNormal : Major = majorAxis : Ratio = radiusRatio
-        End Sub
-        Public ReadOnly Property Center As Point3d
-            Get
-                Return C
-            End Get
-        End Property
-        Public ReadOnly Property MajorAxis As Vector3d
-            Get
-                Return Major
-            End Get
-        End Property
-        Public ReadOnly Property RadiusRatio As Double
-            Get
-                Return Ratio
-            End Get
-        End Property
         Public Overrides Property StartPoint As Point3d
             Get
                 Return C + Major
@@ -473,8 +360,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend ConstWidth As Double
         Public Sub New()
         End Sub
-        Public Sub New(vertices As Integer)
-        End Sub
         Public ReadOnly Property NumberOfVertices As Integer
             Get
                 Return Pts.Count
@@ -483,10 +368,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub AddVertexAt(index As Integer, pt As Point2d, bulge As Double, startWidth As Double, endWidth As Double)
             WillModify()
             Pts.Insert(index, pt) : Bulges.Insert(index, bulge) : SWidths.Insert(index, startWidth) : EWidths.Insert(index, endWidth)
-        End Sub
-        Public Sub RemoveVertexAt(index As Integer)
-            WillModify()
-            Pts.RemoveAt(index) : Bulges.RemoveAt(index) : SWidths.RemoveAt(index) : EWidths.RemoveAt(index)
         End Sub
         Public Function GetPoint2dAt(i As Integer) As Point2d
             Return Pts(i)
@@ -497,24 +378,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub SetPointAt(i As Integer, pt As Point2d)
             WillModify() : Pts(i) = pt
         End Sub
-        Public Function GetBulgeAt(i As Integer) As Double
-            Return Bulges(i)
-        End Function
-        Public Sub SetBulgeAt(i As Integer, bulge As Double)
-            WillModify() : Bulges(i) = bulge
-        End Sub
-        Public Function GetStartWidthAt(i As Integer) As Double
-            Return SWidths(i)
-        End Function
-        Public Function GetEndWidthAt(i As Integer) As Double
-            Return EWidths(i)
-        End Function
-        Public Sub SetStartWidthAt(i As Integer, w As Double)
-            WillModify() : SWidths(i) = w
-        End Sub
-        Public Sub SetEndWidthAt(i As Integer, w As Double)
-            WillModify() : EWidths(i) = w
-        End Sub
         Public Shadows Property Closed As Boolean
             Get
                 Return IsClosed
@@ -522,31 +385,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Set(value As Boolean)
                 WillModify() : IsClosed = value
             End Set
-        End Property
-        Friend Overrides Function ClosedCore() As Boolean
-            Return IsClosed
-        End Function
-        Public Property ConstantWidth As Double
-            Get
-                Return ConstWidth
-            End Get
-            Set(value As Double)
-                WillModify() : ConstWidth = value
-                For i = 0 To Pts.Count - 1 : SWidths(i) = value : EWidths(i) = value : Next
-            End Set
-        End Property
-        Public Property Elevation As Double
-            Get
-                Return Elev
-            End Get
-            Set(value As Double)
-                WillModify() : Elev = value
-            End Set
-        End Property
-        Public ReadOnly Property Length As Double
-            Get
-                Return Segments().Sum(Function(s) s(0).DistanceTo(s(1)))
-            End Get
         End Property
         Public Overrides Property StartPoint As Point3d
             Get
@@ -604,32 +442,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Next
             Return res
         End Function
-        Public Overrides Sub Explode(entitySet As DBObjectCollection)
-            Dim last = If(IsClosed, Pts.Count - 1, Pts.Count - 2)
-            For i = 0 To last
-                Dim a = GetPoint3dAt(i), b = GetPoint3dAt((i + 1) Mod Pts.Count)
-                Dim e As Entity
-                If Bulges(i) = 0 Then
-                    e = New Line(a, b)
-                Else
-                    Dim sp = SegmentPoints(i).ToList(), mid = sp(8)
-                    Dim th = 4 * Math.Atan(Bulges(i)), chord = a.DistanceTo(b), r = Math.Abs(chord / (2 * Math.Sin(th / 2)))
-                    Dim dm = New Point3d((a.X + b.X) / 2, (a.Y + b.Y) / 2, Elev)
-                    Dim ctr = mid + mid.GetVectorTo(dm).GetNormal() * r
-                    If mid.DistanceTo(dm) = 0 Then ctr = dm
-                    Dim s = If(th > 0, a, b), en = If(th > 0, b, a)
-                    e = New Arc(ctr, r, Angle(ctr.GetVectorTo(s)), Angle(ctr.GetVectorTo(en)))
-                End If
-                e.SetPropertiesFrom(Me)
-                entitySet.Add(e)
-            Next
-        End Sub
     End Class
 
     Public Class Polyline2d
-        Inherits Polyline
-    End Class
-    Public Class Polyline3d
         Inherits Polyline
     End Class
 
@@ -637,9 +452,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Entity
         Friend P As Point3d
         Public Sub New()
-        End Sub
-        Public Sub New(position As Point3d)
-            P = position
         End Sub
         Public Property Position As Point3d
             Get
@@ -700,64 +512,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : Rot = value
             End Set
         End Property
-        Public Property Oblique As Double
-            Get
-                Return Oblq
-            End Get
-            Set(value As Double)
-                WillModify() : Oblq = value
-            End Set
-        End Property
-        Public Property WidthFactor As Double
-            Get
-                Return WFactor
-            End Get
-            Set(value As Double)
-                WillModify() : WFactor = value
-            End Set
-        End Property
         Public Property TextString As String
             Get
                 Return Txt
             End Get
             Set(value As String)
                 WillModify() : Txt = If(value, "")
-            End Set
-        End Property
-        Public Property HorizontalMode As TextHorizontalMode
-            Get
-                Return HMode
-            End Get
-            Set(value As TextHorizontalMode)
-                WillModify() : HMode = value
-            End Set
-        End Property
-        Public Property VerticalMode As TextVerticalMode
-            Get
-                Return VMode
-            End Get
-            Set(value As TextVerticalMode)
-                WillModify() : VMode = value
-            End Set
-        End Property
-        Public Property Justify As AttachmentPoint
-            Get
-                If VMode <> TextVerticalMode.TextBase Then Return CType((3 - CInt(VMode)) * 3 + Math.Min(CInt(HMode), 2) + 1, AttachmentPoint)
-                Return {AttachmentPoint.BaseLeft, AttachmentPoint.BaseCenter, AttachmentPoint.BaseRight, AttachmentPoint.BaseAlign, AttachmentPoint.BaseMid, AttachmentPoint.BaseFit}(HMode)
-            End Get
-            Set(value As AttachmentPoint)
-                WillModify()
-                Select Case value
-                    Case AttachmentPoint.TopLeft To AttachmentPoint.BottomRight
-                        Dim k = CInt(value) - 1
-                        HMode = CType(k Mod 3, TextHorizontalMode) : VMode = CType(3 - k \ 3, TextVerticalMode)
-                    Case AttachmentPoint.BaseLeft To AttachmentPoint.BaseRight
-                        HMode = CType(CInt(value) - 10, TextHorizontalMode) : VMode = TextVerticalMode.TextBase
-                    Case AttachmentPoint.BaseAlign : HMode = TextHorizontalMode.TextAlign : VMode = TextVerticalMode.TextBase
-                    Case AttachmentPoint.BaseFit : HMode = TextHorizontalMode.TextFit : VMode = TextVerticalMode.TextBase
-                    Case AttachmentPoint.BaseMid : HMode = TextHorizontalMode.TextMid : VMode = TextVerticalMode.TextBase
-                    Case Else : HMode = TextHorizontalMode.TextCenter : VMode = TextVerticalMode.TextVerticalMid
-                End Select
             End Set
         End Property
         Public Property IsMirroredInX As Boolean
@@ -776,21 +536,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : MirY = value
             End Set
         End Property
-        Public Property TextStyleId As ObjectId
-            Get
-                Return StyleId
-            End Get
-            Set(value As ObjectId)
-                WillModify() : StyleId = value
-            End Set
-        End Property
-        Public ReadOnly Property TextStyleName As String
-            Get
-                Return If(StyleId.IsNull, "Standard", DirectCast(StyleId.Obj, SymbolTableRecord).Name)
-            End Get
-        End Property
-        Public Sub AdjustAlignment(db As Database)
-        End Sub
         Friend Overrides Sub DoTransform(m As Matrix3d)
             Dim xv = New Vector3d(Math.Cos(Rot), Math.Sin(Rot), 0).TransformBy(m)
             Dim yv = New Vector3d(-Math.Sin(Rot), Math.Cos(Rot), 0).TransformBy(m)
@@ -819,7 +564,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits DBText
         Friend TagName As String = ""
         Friend PromptText As String = ""
-        Friend IsInvisible, IsConstant, IsPreset, IsVerifiable As Boolean
+        Friend IsInvisible, IsConstant As Boolean
         Public Sub New()
         End Sub
         Public Sub New(position As Point3d, text As String, tag As String, prompt As String, style As ObjectId)
@@ -833,22 +578,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : TagName = value
             End Set
         End Property
-        Public Property Prompt As String
-            Get
-                Return PromptText
-            End Get
-            Set(value As String)
-                WillModify() : PromptText = value
-            End Set
-        End Property
-        Public Property Invisible As Boolean
-            Get
-                Return IsInvisible
-            End Get
-            Set(value As Boolean)
-                WillModify() : IsInvisible = value
-            End Set
-        End Property
         Public Property Constant As Boolean
             Get
                 Return IsConstant
@@ -856,27 +585,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Set(value As Boolean)
                 WillModify() : IsConstant = value
             End Set
-        End Property
-        Public Property Preset As Boolean
-            Get
-                Return IsPreset
-            End Get
-            Set(value As Boolean)
-                WillModify() : IsPreset = value
-            End Set
-        End Property
-        Public Property Verifiable As Boolean
-            Get
-                Return IsVerifiable
-            End Get
-            Set(value As Boolean)
-                WillModify() : IsVerifiable = value
-            End Set
-        End Property
-        Public ReadOnly Property IsMTextAttributeDefinition As Boolean
-            Get
-                Return False
-            End Get
         End Property
     End Class
 
@@ -905,25 +613,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : IsInvisible = value
             End Set
         End Property
-        Public ReadOnly Property IsConstant As Boolean
-            Get
-                Return IsConst
-            End Get
-        End Property
-        Public ReadOnly Property IsMTextAttribute As Boolean
-            Get
-                Return False
-            End Get
-        End Property
         Public Sub SetAttributeFromBlock(attDef As AttributeDefinition, blockTransform As Matrix3d)
             WillModify()
             SetPropertiesFrom(attDef)
             Pos = attDef.Pos : AlignPt = attDef.AlignPt : H = attDef.H : Rot = attDef.Rot : Oblq = attDef.Oblq : WFactor = attDef.WFactor
             HMode = attDef.HMode : VMode = attDef.VMode : MirX = attDef.MirX : MirY = attDef.MirY : StyleId = attDef.StyleId
             TagName = attDef.TagName : Txt = attDef.Txt : IsInvisible = attDef.IsInvisible : IsConst = attDef.IsConstant
-            DoTransform(blockTransform)
-        End Sub
-        Public Sub SetAttributeFromBlock(blockTransform As Matrix3d)
             DoTransform(blockTransform)
         End Sub
     End Class
@@ -935,15 +630,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend H As Double = 0.2
         Friend W, Rot As Double
         Friend Attach As AttachmentPoint = AttachmentPoint.TopLeft
-        Friend StyleId As ObjectId
-        Public Property Location As Point3d
-            Get
-                Return Loc
-            End Get
-            Set(value As Point3d)
-                WillModify() : Loc = value
-            End Set
-        End Property
         Public Property Contents As String
             Get
                 Return Cont
@@ -961,46 +647,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim r = Global.System.Text.RegularExpressions.Regex.Replace(s, "\\[A-Za-z][^;\\{}]*;|[{}]", "")
             Return r.Replace("\P", vbCrLf)
         End Function
-        Public Property TextHeight As Double
-            Get
-                Return H
-            End Get
-            Set(value As Double)
-                WillModify() : H = value
-            End Set
-        End Property
-        Public Property Width As Double
-            Get
-                Return W
-            End Get
-            Set(value As Double)
-                WillModify() : W = value
-            End Set
-        End Property
-        Public Property Rotation As Double
-            Get
-                Return Rot
-            End Get
-            Set(value As Double)
-                WillModify() : Rot = value
-            End Set
-        End Property
-        Public Property Attachment As AttachmentPoint
-            Get
-                Return Attach
-            End Get
-            Set(value As AttachmentPoint)
-                WillModify() : Attach = value
-            End Set
-        End Property
-        Public Property TextStyleId As ObjectId
-            Get
-                Return StyleId
-            End Get
-            Set(value As ObjectId)
-                WillModify() : StyleId = value
-            End Set
-        End Property
         Friend Overrides Sub DoTransform(m As Matrix3d)
             Dim xv = New Vector3d(Math.Cos(Rot), Math.Sin(Rot), 0).TransformBy(m)
             Dim f = ScaleOf(m)
@@ -1059,7 +705,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Scl As Scale3d = New Scale3d(1)
         Friend BtrId As ObjectId
         Friend Atts As New List(Of ObjectId)
-        Friend N As Vector3d = Vector3d.ZAxis
         <Transient> Friend ExplodedFrom As Tuple(Of BlockReference, Matrix3d)
         Public Sub New()
         End Sub
@@ -1090,14 +735,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : Scl = value
             End Set
         End Property
-        Public Property Normal As Vector3d
-            Get
-                Return N
-            End Get
-            Set(value As Vector3d)
-                WillModify() : N = value
-            End Set
-        End Property
         Public Property BlockTableRecord As ObjectId
             Get
                 Return BtrId
@@ -1105,21 +742,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Set(value As ObjectId)
                 WillModify() : BtrId = value
             End Set
-        End Property
-        Public ReadOnly Property DynamicBlockTableRecord As ObjectId
-            Get
-                Return BtrId
-            End Get
-        End Property
-        Public ReadOnly Property AnonymousBlockTableRecord As ObjectId
-            Get
-                Return ObjectId.Null
-            End Get
-        End Property
-        Public ReadOnly Property IsDynamicBlock As Boolean
-            Get
-                Return False
-            End Get
         End Property
         Public ReadOnly Property Name As String
             Get
@@ -1229,15 +851,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Entity
         Friend Corners As New List(Of Point3d) From {Point3d.Origin, Point3d.Origin, Point3d.Origin, Point3d.Origin}
         Public Sub New()
-        End Sub
-        Public Sub New(p0 As Point3d, p1 As Point3d, p2 As Point3d, p3 As Point3d)
-            Corners = New List(Of Point3d) From {p0, p1, p2, p3}
-        End Sub
-        Public Function GetPointAt(i As Short) As Point3d
-            Return Corners(i)
-        End Function
-        Public Sub SetPointAt(i As Short, p As Point3d)
-            WillModify() : Corners(i) = p
         End Sub
         Friend Overrides Sub DoTransform(m As Matrix3d)
             For i = 0 To 3 : Corners(i) = Corners(i).TransformBy(m) : Next

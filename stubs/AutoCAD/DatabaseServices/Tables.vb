@@ -137,11 +137,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 RecName = value
             End Set
         End Property
-        Public ReadOnly Property IsDependent As Boolean
-            Get
-                Return RecName.Contains("|")
-            End Get
-        End Property
     End Class
 
     Public Class BlockTableRecord
@@ -151,8 +146,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Const PaperSpace As String = "*Paper_Space"
         Friend Entities As New List(Of ObjectId)
         Friend OriginPt As Point3d
-        Friend CommentText As String = ""
-        Friend ExplodableFlag As Boolean = True
         Public Property Origin As Point3d
             Get
                 Return OriginPt
@@ -162,47 +155,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 OriginPt = value
             End Set
         End Property
-        Public Property Comments As String
-            Get
-                Return CommentText
-            End Get
-            Set(value As String)
-                WillModify()
-                CommentText = value
-            End Set
-        End Property
-        Public Property Explodable As Boolean
-            Get
-                Return ExplodableFlag
-            End Get
-            Set(value As Boolean)
-                WillModify()
-                ExplodableFlag = value
-            End Set
-        End Property
-        Public ReadOnly Property IsAnonymous As Boolean
-            Get
-                Return RecName.StartsWith("*") AndAlso Not IsLayout
-            End Get
-        End Property
         Public ReadOnly Property IsLayout As Boolean
             Get
                 Return RecName.StartsWith("*Model_Space", StringComparison.OrdinalIgnoreCase) OrElse RecName.StartsWith("*Paper_Space", StringComparison.OrdinalIgnoreCase)
-            End Get
-        End Property
-        Public ReadOnly Property IsDynamicBlock As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-        Public ReadOnly Property IsFromExternalReference As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-        Public ReadOnly Property HasAttributeDefinitions As Boolean
-            Get
-                Return LiveIds.Any(Function(i) TypeOf i.Obj Is AttributeDefinition)
             End Get
         End Property
         Public Function AppendEntity(ent As Entity) As ObjectId
@@ -230,15 +185,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private Function GetEnumerator2() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
         End Function
-        Public Function GetBlockReferenceIds(directOnly As Boolean, forceValidity As Boolean) As ObjectIdCollection
-            Dim res As New ObjectIdCollection()
-            If Db Is Nothing Then Return res
-            For Each o In Db.AllObjects
-                Dim br = TryCast(o, BlockReference)
-                If br IsNot Nothing AndAlso Not br.ErasedFlag AndAlso br.BtrId.Obj Is Me Then res.Add(br.ObjectId)
-            Next
-            Return res
-        End Function
         Friend Overrides Function OwnedIds() As IEnumerable(Of ObjectId)
             Return MyBase.OwnedIds().Concat(Entities)
         End Function
@@ -252,9 +198,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend LayerColor As Color = Color.FromColorIndex(ColorMethod.ByAci, 7)
         Friend LtId As ObjectId
         Friend Lw As LineWeight = LineWeight.ByLineWeightDefault
-        Friend Off, Frozen, Locked As Boolean
-        Friend Plottable As Boolean = True
-        Friend Desc As String = ""
+        Friend Off As Boolean
         Public Property Color As Color
             Get
                 Return LayerColor
@@ -288,96 +232,25 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : Off = value
             End Set
         End Property
-        Public Property IsFrozen As Boolean
-            Get
-                Return Frozen
-            End Get
-            Set(value As Boolean)
-                WillModify() : Frozen = value
-            End Set
-        End Property
-        Public Property IsLocked As Boolean
-            Get
-                Return Locked
-            End Get
-            Set(value As Boolean)
-                WillModify() : Locked = value
-            End Set
-        End Property
-        Public Property IsPlottable As Boolean
-            Get
-                Return Plottable
-            End Get
-            Set(value As Boolean)
-                WillModify() : Plottable = value
-            End Set
-        End Property
-        Public Property Description As String
-            Get
-                Return Desc
-            End Get
-            Set(value As String)
-                WillModify() : Desc = value
-            End Set
-        End Property
     End Class
 
     Public Class LinetypeTableRecord
         Inherits SymbolTableRecord
         Friend Dashes As Double() = {}
         Friend Ascii As String = ""
-        Public Property AsciiDescription As String
-            Get
-                Return Ascii
-            End Get
-            Set(value As String)
-                WillModify() : Ascii = value
-            End Set
-        End Property
-        Public Property Comments As String
-            Get
-                Return Ascii
-            End Get
-            Set(value As String)
-                WillModify() : Ascii = value
-            End Set
-        End Property
-        Public Property NumDashes As Integer
-            Get
-                Return Dashes.Length
-            End Get
-            Set(value As Integer)
-                WillModify() : Array.Resize(Dashes, value)
-            End Set
-        End Property
-        Public ReadOnly Property PatternLength As Double
-            Get
-                Return Dashes.Sum(Function(d) Math.Abs(d))
-            End Get
-        End Property
         Public Function DashLengthAt(i As Integer) As Double
             Return Dashes(i)
         End Function
-        Public Sub SetDashLengthAt(i As Integer, value As Double)
-            WillModify() : Dashes(i) = value
-        End Sub
     End Class
 
     Public Class TextStyleTableRecord
         Inherits SymbolTableRecord
-        Public Property FileName As String = "txt.shx"
-        Public Property TextSize As Double
-        Public Property XScale As Double = 1
-        Public Property ObliquingAngle As Double
     End Class
 
     Public Class RegAppTableRecord
         Inherits SymbolTableRecord
     End Class
     Public Class DimStyleTableRecord
-        Inherits SymbolTableRecord
-    End Class
-    Public Class UcsTableRecord
         Inherits SymbolTableRecord
     End Class
 
@@ -392,10 +265,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
     Public Class ViewportTableRecord
         Inherits AbstractViewTableRecord
-        Public Property GridIncrements As Point2d = New Point2d(0.5, 0.5)
-        Public Property SnapIncrements As Point2d = New Point2d(0.5, 0.5)
-        Public Property GridEnabled As Boolean
-        Public Property SnapEnabled As Boolean
     End Class
     Public Class ViewTableRecord
         Inherits AbstractViewTableRecord
@@ -407,11 +276,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New(key As String, value As ObjectId)
             Me.Key = key : Me.Value = value
         End Sub
-        Public ReadOnly Property m_value As ObjectId
-            Get
-                Return Value
-            End Get
-        End Property
     End Structure
 
     Public Class DBDictionary
@@ -425,31 +289,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Next
             Return -1
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Ids.Where(Function(i) Not i.IsErased).Count()
-            End Get
-        End Property
         Public Function Contains(key As String) As Boolean
             Return IndexOf(key) >= 0
-        End Function
-        Public Function Contains(id As ObjectId) As Boolean
-            Return Ids.Contains(id) AndAlso Not id.IsErased
         End Function
         Public Function GetAt(key As String) As ObjectId
             Dim i = IndexOf(key)
             If i < 0 Then Throw New Runtime.Exception(ErrorStatus.KeyNotFound)
             Return Ids(i)
-        End Function
-        Default Public ReadOnly Property Item(key As String) As ObjectId
-            Get
-                Return GetAt(key)
-            End Get
-        End Property
-        Public Function NameAt(id As ObjectId) As String
-            Dim i = Ids.IndexOf(id)
-            If i < 0 Then Throw New Runtime.Exception(ErrorStatus.KeyNotFound)
-            Return Keys(i)
         End Function
         Public Function SetAt(key As String, value As DBObject) As ObjectId
             If Db Is Nothing Then Throw New Runtime.Exception(ErrorStatus.NotInDatabase)
@@ -460,14 +306,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim id = If(value.Db Is Nothing, Db.AddObject(value, ObjectId), value.ObjectId)
             value.Owner = ObjectId
             Keys.Add(key) : Ids.Add(id)
-            Return id
-        End Function
-        Public Function Remove(key As String) As ObjectId
-            Dim i = IndexOf(key)
-            If i < 0 Then Throw New Runtime.Exception(ErrorStatus.KeyNotFound)
-            WillModify()
-            Dim id = Ids(i)
-            Keys.RemoveAt(i) : Ids.RemoveAt(i)
             Return id
         End Function
         Public Sub Remove(id As ObjectId)
@@ -510,6 +348,5 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Values = If(value Is Nothing, Nothing, value.AsArray())
             End Set
         End Property
-        Public Property XlateReferences As Boolean = True
     End Class
 End Namespace

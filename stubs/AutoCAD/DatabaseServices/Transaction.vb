@@ -22,25 +22,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return If(Stack.Count = 0, Nothing, Stack(Stack.Count - 1))
             End Get
         End Property
-        Public ReadOnly Property NumberOfActiveTransactions As Integer
-            Get
-                Return Stack.Count
-            End Get
-        End Property
-        Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
-            Return GetObject(id, mode, False)
-        End Function
-        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
-            If TopTransaction Is Nothing Then Throw New Runtime.Exception(ErrorStatus.NoActiveTransactions)
-            Return TopTransaction.GetObject(id, mode, openErased)
-        End Function
-        Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
-            TopTransaction?.AddNewlyCreatedDBObject(obj, add)
-        End Sub
-        Public Sub QueueForGraphicsFlush()
-        End Sub
-        Public Sub FlushGraphics()
-        End Sub
         Friend Sub Pop(t As Transaction)
             Stack.Remove(t)
         End Sub
@@ -55,11 +36,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Sub New(tm As TransactionManager)
             Me.tm = tm
         End Sub
-        Public ReadOnly Property TransactionManager As TransactionManager
-            Get
-                Return tm
-            End Get
-        End Property
         Public Overridable Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
             Return GetObject(id, mode, False, False)
         End Function
@@ -139,20 +115,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 _working = value
             End Set
         End Property
-        Public Shared ReadOnly Property Current As New HostApplicationServices()
-        Public Function FindFile(fileName As String, db As Database, hint As Integer) As String
-            If IO.File.Exists(fileName) Then Return IO.Path.GetFullPath(fileName)
-            Dim p = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, IO.Path.GetFileName(fileName))
-            If IO.File.Exists(p) Then Return p
-            Throw New Runtime.Exception(ErrorStatus.FileNotFound)
-        End Function
     End Class
 
-    Public NotInheritable Class SymbolUtilityServices
-        Public Shared Function ValidateSymbolName(name As String, allowVerticalBar As Boolean) As Boolean
-            If String.IsNullOrEmpty(name) OrElse name.IndexOfAny("<>/\"":;?*,=`".ToCharArray()) >= 0 OrElse (Not allowVerticalBar AndAlso name.Contains("|")) Then Throw New Runtime.Exception(ErrorStatus.InvalidInput)
-            Return True
-        End Function
-        Public Shared ReadOnly Property BlockModelSpaceName As String = "*Model_Space"
-    End Class
 End Namespace

@@ -114,9 +114,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Function
 
         ' ---- point / keyword / string prompts ----
-        Public Function GetPoint(message As String) As PromptPointResult
-            Return GetPoint(New PromptPointOptions(message))
-        End Function
         ''' <summary>Answer: x,y[,z], @dx,dy[,dz] from the base point, or a keyword.</summary>
         Public Function GetPoint(options As PromptPointOptions) As PromptPointResult
             Do

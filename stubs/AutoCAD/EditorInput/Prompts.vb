@@ -47,9 +47,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Overloads Sub Add(globalName As String)
             Add(globalName, globalName, globalName)
         End Sub
-        Public Overloads Sub Add(globalName As String, localName As String)
-            Add(globalName, localName, localName)
-        End Sub
         Public Overloads Sub Add(globalName As String, localName As String, displayName As String)
             MyBase.Add(New Keyword With {.GlobalName = globalName, .LocalName = localName, .DisplayName = displayName})
         End Sub
@@ -93,7 +90,6 @@ Namespace Autodesk.AutoCAD.EditorInput
     End Class
     Public Class PromptSelectionOptions
         Public Property MessageForAdding As String
-        Public Property MessageForRemoval As String
         Public Property AllowDuplicates As Boolean
         Public Property SingleOnly As Boolean
     End Class
@@ -176,9 +172,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Sub New(value As TypedValue())
             Values = value
         End Sub
-        Public Function GetFilter() As TypedValue()
-            Return Values
-        End Function
         Friend Function Passes(en As Entity) As Boolean
             For Each tv In Values
                 Dim pattern = CStr(tv.Value).ToUpperInvariant()

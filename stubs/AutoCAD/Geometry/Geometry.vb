@@ -22,42 +22,12 @@ Namespace Autodesk.AutoCAD.Geometry
                 Return New Point2d(0, 0)
             End Get
         End Property
-        Public Function GetDistanceTo(p As Point2d) As Double
-            Return Math.Sqrt((p.X - X) ^ 2 + (p.Y - Y) ^ 2)
-        End Function
-        Public Function GetVectorTo(p As Point2d) As Vector2d
-            Return New Vector2d(p.X - X, p.Y - Y)
-        End Function
-        Public Function IsEqualTo(p As Point2d) As Boolean
-            Return GetDistanceTo(p) <= Tolerance.Global.EqualPoint
-        End Function
-        Public Function IsEqualTo(p As Point2d, tol As Tolerance) As Boolean
-            Return GetDistanceTo(p) <= tol.EqualPoint
-        End Function
         Public Shared Operator +(p As Point2d, v As Vector2d) As Point2d
             Return New Point2d(p.X + v.X, p.Y + v.Y)
-        End Operator
-        Public Shared Operator -(p As Point2d, v As Vector2d) As Point2d
-            Return New Point2d(p.X - v.X, p.Y - v.Y)
         End Operator
         Public Shared Operator -(p As Point2d, q As Point2d) As Vector2d
             Return New Vector2d(p.X - q.X, p.Y - q.Y)
         End Operator
-        Public Shared Operator *(p As Point2d, f As Double) As Point2d
-            Return New Point2d(p.X * f, p.Y * f)
-        End Operator
-        Public Shared Operator /(p As Point2d, f As Double) As Point2d
-            Return New Point2d(p.X / f, p.Y / f)
-        End Operator
-        Public Shared Operator =(a As Point2d, b As Point2d) As Boolean
-            Return a.X = b.X AndAlso a.Y = b.Y
-        End Operator
-        Public Shared Operator <>(a As Point2d, b As Point2d) As Boolean
-            Return Not a = b
-        End Operator
-        Public Function ToArray() As Double()
-            Return {X, Y}
-        End Function
         Public Overrides Function ToString() As String
             Return String.Format(CultureInfo.InvariantCulture, "({0},{1})", X, Y)
         End Function
@@ -69,26 +39,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Sub New(x As Double, y As Double)
             Me.X = x : Me.Y = y
         End Sub
-        Public ReadOnly Property Length As Double
-            Get
-                Return Math.Sqrt(X * X + Y * Y)
-            End Get
-        End Property
-        Public ReadOnly Property Angle As Double
-            Get
-                Dim a = Math.Atan2(Y, X)
-                Return If(a < 0, a + 2 * Math.PI, a)
-            End Get
-        End Property
-        Public Shared Operator +(a As Vector2d, b As Vector2d) As Vector2d
-            Return New Vector2d(a.X + b.X, a.Y + b.Y)
-        End Operator
-        Public Shared Operator -(a As Vector2d, b As Vector2d) As Vector2d
-            Return New Vector2d(a.X - b.X, a.Y - b.Y)
-        End Operator
-        Public Shared Operator *(a As Vector2d, f As Double) As Vector2d
-            Return New Vector2d(a.X * f, a.Y * f)
-        End Operator
         Public Shared Operator /(a As Vector2d, f As Double) As Vector2d
             Return New Vector2d(a.X / f, a.Y / f)
         End Operator
@@ -104,17 +54,9 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Sub New(x As Double, y As Double, z As Double)
             Me.X = x : Me.Y = y : Me.Z = z
         End Sub
-        Public Sub New(xyz As Double())
-            Me.New(xyz(0), xyz(1), If(xyz.Length > 2, xyz(2), 0))
-        End Sub
         Public Shared ReadOnly Property Origin As Point3d
             Get
                 Return New Point3d(0, 0, 0)
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(i As Integer) As Double
-            Get
-                Return If(i = 0, X, If(i = 1, Y, Z))
             End Get
         End Property
         Public Function DistanceTo(p As Point3d) As Double
@@ -129,41 +71,17 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function TransformBy(m As Matrix3d) As Point3d
             Return m.Apply(X, Y, Z, 1)
         End Function
-        Public Function Add(v As Vector3d) As Point3d
-            Return Me + v
-        End Function
-        Public Function Subtract(v As Vector3d) As Point3d
-            Return Me - v
-        End Function
         Public Function IsEqualTo(p As Point3d) As Boolean
             Return DistanceTo(p) <= Tolerance.Global.EqualPoint
         End Function
-        Public Function IsEqualTo(p As Point3d, tol As Tolerance) As Boolean
-            Return DistanceTo(p) <= tol.EqualPoint
-        End Function
-        Public Function Convert2d() As Point2d
-            Return New Point2d(X, Y)
-        End Function
-        Public Function ToArray() As Double()
-            Return {X, Y, Z}
-        End Function
         Public Shared Operator +(p As Point3d, v As Vector3d) As Point3d
             Return New Point3d(p.X + v.X, p.Y + v.Y, p.Z + v.Z)
-        End Operator
-        Public Shared Operator -(p As Point3d, v As Vector3d) As Point3d
-            Return New Point3d(p.X - v.X, p.Y - v.Y, p.Z - v.Z)
         End Operator
         Public Shared Operator -(p As Point3d, q As Point3d) As Vector3d
             Return New Vector3d(p.X - q.X, p.Y - q.Y, p.Z - q.Z)
         End Operator
         Public Shared Operator *(p As Point3d, f As Double) As Point3d
             Return New Point3d(p.X * f, p.Y * f, p.Z * f)
-        End Operator
-        Public Shared Operator *(f As Double, p As Point3d) As Point3d
-            Return p * f
-        End Operator
-        Public Shared Operator *(m As Matrix3d, p As Point3d) As Point3d
-            Return p.TransformBy(m)
         End Operator
         Public Shared Operator /(p As Point3d, f As Double) As Point3d
             Return New Point3d(p.X / f, p.Y / f, p.Z / f)
@@ -210,11 +128,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function CrossProduct(v As Vector3d) As Vector3d
             Return New Vector3d(Y * v.Z - Z * v.Y, Z * v.X - X * v.Z, X * v.Y - Y * v.X)
         End Function
-        Public Function GetAngleTo(v As Vector3d) As Double
-            Dim d = Length * v.Length
-            If d = 0 Then Return 0
-            Return Math.Acos(Math.Max(-1, Math.Min(1, DotProduct(v) / d)))
-        End Function
         Public Function GetPerpendicularVector() As Vector3d
             Return If(Math.Abs(X) < 0.015625 AndAlso Math.Abs(Y) < 0.015625, YAxis.CrossProduct(Me), ZAxis.CrossProduct(Me)).GetNormal()
         End Function
@@ -228,9 +141,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function Negate() As Vector3d
             Return New Vector3d(-X, -Y, -Z)
         End Function
-        Public Shared Operator +(a As Vector3d, b As Vector3d) As Vector3d
-            Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
-        End Operator
         Public Shared Operator -(a As Vector3d, b As Vector3d) As Vector3d
             Return New Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z)
         End Operator
@@ -240,17 +150,8 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Shared Operator *(a As Vector3d, f As Double) As Vector3d
             Return New Vector3d(a.X * f, a.Y * f, a.Z * f)
         End Operator
-        Public Shared Operator *(f As Double, a As Vector3d) As Vector3d
-            Return a * f
-        End Operator
         Public Shared Operator /(a As Vector3d, f As Double) As Vector3d
             Return New Vector3d(a.X / f, a.Y / f, a.Z / f)
-        End Operator
-        Public Shared Operator =(a As Vector3d, b As Vector3d) As Boolean
-            Return a.X = b.X AndAlso a.Y = b.Y AndAlso a.Z = b.Z
-        End Operator
-        Public Shared Operator <>(a As Vector3d, b As Vector3d) As Boolean
-            Return Not a = b
         End Operator
         Public Overrides Function ToString() As String
             Return String.Format(CultureInfo.InvariantCulture, "({0},{1},{2})", X, Y, Z)
@@ -267,15 +168,9 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Sub New(x As Double, y As Double, z As Double)
             Me.X = x : Me.Y = y : Me.Z = z
         End Sub
-        Public Shared ReadOnly Property Identity As New Scale3d(1)
         Public Function Coordinate(i As Integer) As Double
             Return If(i = 0, X, If(i = 1, Y, Z))
         End Function
-        Default Public ReadOnly Property Item(i As Integer) As Double
-            Get
-                Return Coordinate(i)
-            End Get
-        End Property
         Public Overrides Function ToString() As String
             Return String.Format(CultureInfo.InvariantCulture, "({0},{1},{2})", X, Y, Z)
         End Function
@@ -292,38 +187,12 @@ Namespace Autodesk.AutoCAD.Geometry
                 Return StartPoint.GetVectorTo(EndPoint).GetNormal()
             End Get
         End Property
-        Public ReadOnly Property PointOnLine As Point3d
-            Get
-                Return StartPoint
-            End Get
-        End Property
-    End Class
-
-    Public Class Plane
-        Public ReadOnly Property PointOnPlane As Point3d
-        Public ReadOnly Property Normal As Vector3d
-        Public Sub New()
-            Me.New(Point3d.Origin, Vector3d.ZAxis)
-        End Sub
-        Public Sub New(origin As Point3d, normal As Vector3d)
-            PointOnPlane = origin : Me.Normal = normal.GetNormal()
-        End Sub
     End Class
 
     Public Class Point3dCollection
         Inherits System.Collections.ObjectModel.Collection(Of Point3d)
         Public Sub New()
         End Sub
-        Public Sub New(pts As Point3d())
-            For Each p In pts : Add(p) : Next
-        End Sub
-        Public Function ToArray() As Point3d()
-            Return Me.ToList().ToArray()
-        End Function
-    End Class
-
-    Public Class Point2dCollection
-        Inherits System.Collections.ObjectModel.Collection(Of Point2d)
     End Class
 
     Public Structure Matrix3d
@@ -339,24 +208,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Shared ReadOnly Property Identity As Matrix3d
             Get
                 Return New Matrix3d({1.0, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1})
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(row As Integer, col As Integer) As Double
-            Get
-                Return M(row * 4 + col)
-            End Get
-        End Property
-        Public Function ToArray() As Double()
-            Return DirectCast(M.Clone(), Double())
-        End Function
-        Public ReadOnly Property Translation As Vector3d
-            Get
-                Return New Vector3d(M(3), M(7), M(11))
-            End Get
-        End Property
-        Public ReadOnly Property IsUniscaledOrtho As Boolean
-            Get
-                Return True
             End Get
         End Property
         Friend Function Apply(x As Double, y As Double, z As Double, w As Double) As Point3d
@@ -380,12 +231,6 @@ Namespace Autodesk.AutoCAD.Geometry
             Next
             Return New Matrix3d(r)
         End Operator
-        Public Function PreMultiplyBy(left As Matrix3d) As Matrix3d
-            Return left * Me
-        End Function
-        Public Function PostMultiplyBy(right As Matrix3d) As Matrix3d
-            Return Me * right
-        End Function
         Public Function Inverse() As Matrix3d
             Dim a = M, n = 4, aug(3, 7) As Double
             For i = 0 To 3
@@ -442,30 +287,12 @@ Namespace Autodesk.AutoCAD.Geometry
             If n.Length = 0 Then n = d.GetPerpendicularVector()
             Return Reflect(line.StartPoint, n)
         End Function
-        Public Shared Function Mirroring(p As Plane) As Matrix3d
-            Return Reflect(p.PointOnPlane, p.Normal)
-        End Function
-        Public Shared Function Mirroring(p As Point3d) As Matrix3d
-            Return Scaling(-1, p)
-        End Function
         Public Shared Function PlaneToWorld(normal As Vector3d) As Matrix3d
             Dim z = normal.GetNormal()
             Dim x = If(Math.Abs(z.X) < 0.015625 AndAlso Math.Abs(z.Y) < 0.015625, Vector3d.YAxis.CrossProduct(z), Vector3d.ZAxis.CrossProduct(z)).GetNormal()
             Dim y = z.CrossProduct(x).GetNormal()
             Return New Matrix3d({x.X, y.X, z.X, 0, x.Y, y.Y, z.Y, 0, x.Z, y.Z, z.Z, 0, 0, 0, 0, 1})
         End Function
-        Public Shared Function PlaneToWorld(p As Plane) As Matrix3d
-            Return Displacement(p.PointOnPlane.GetAsVector()) * PlaneToWorld(p.Normal)
-        End Function
-        Public Shared Function WorldToPlane(normal As Vector3d) As Matrix3d
-            Return PlaneToWorld(normal).Inverse()
-        End Function
-        Public Shared Operator =(a As Matrix3d, b As Matrix3d) As Boolean
-            Return a.M.SequenceEqual(b.M)
-        End Operator
-        Public Shared Operator <>(a As Matrix3d, b As Matrix3d) As Boolean
-            Return Not a = b
-        End Operator
         Public Overrides Function ToString() As String
             Return "(" & String.Join(",", M.Select(Function(v) v.ToString("R", CultureInfo.InvariantCulture))) & ")"
         End Function

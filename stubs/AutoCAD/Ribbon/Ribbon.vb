@@ -30,10 +30,6 @@ Namespace Autodesk.Windows
 
     Public Class RibbonItemEventArgs
         Inherits EventArgs
-        Public ReadOnly Property Item As RibbonItem
-        Public Sub New(item As RibbonItem)
-            Me.Item = item
-        End Sub
     End Class
 
     ''' <summary>The ribbon exists from the start, as in AutoCAD once its UI is up.</summary>
@@ -66,7 +62,6 @@ Namespace Autodesk.Windows
         Public Property Name As String
         Public Property KeyTip As String
         Public Property IsActive As Boolean
-        Public Property IsVisible As Boolean = True
         Public ReadOnly Property Panels As New ObservableCollection(Of RibbonPanel)
         Public Function FindPanel(id As String) As RibbonPanel
             Return Panels.FirstOrDefault(Function(p) p.Source IsNot Nothing AndAlso p.Source.Id = id)

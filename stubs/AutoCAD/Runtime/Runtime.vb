@@ -31,33 +31,11 @@ Namespace Autodesk.AutoCAD.Runtime
         Inherits Attribute
         Public ReadOnly Property GlobalName As String
         Public ReadOnly Property Flags As CommandFlags
-        Public ReadOnly Property GroupName As String
         Public Sub New(globalName As String)
             Me.GlobalName = globalName
         End Sub
         Public Sub New(globalName As String, flags As CommandFlags)
             Me.GlobalName = globalName : Me.Flags = flags
-        End Sub
-        Public Sub New(groupName As String, globalName As String, localizedNameId As String, flags As CommandFlags)
-            Me.GroupName = groupName : Me.GlobalName = globalName : Me.Flags = flags
-        End Sub
-    End Class
-
-    <AttributeUsage(AttributeTargets.Assembly, AllowMultiple:=True)>
-    Public Class CommandClassAttribute
-        Inherits Attribute
-        Public ReadOnly Property Type As Type
-        Public Sub New(t As Type)
-            Type = t
-        End Sub
-    End Class
-
-    <AttributeUsage(AttributeTargets.Assembly)>
-    Public Class ExtensionApplicationAttribute
-        Inherits Attribute
-        Public ReadOnly Property Type As Type
-        Public Sub New(t As Type)
-            Type = t
         End Sub
     End Class
 
@@ -93,9 +71,6 @@ Namespace Autodesk.AutoCAD.Runtime
     Public Class Exception
         Inherits System.Exception
         Public ReadOnly Property ErrorStatus As ErrorStatus
-        Public Sub New()
-            MyBase.New("eGeneralModelingFailure")
-        End Sub
         Public Sub New(status As ErrorStatus)
             MyBase.New("e" & status.ToString())
             ErrorStatus = status
@@ -113,11 +88,6 @@ Namespace Autodesk.AutoCAD.Runtime
         End Function
         Public Overridable Sub Dispose() Implements IDisposable.Dispose
         End Sub
-        Public ReadOnly Property IsDisposed As Boolean
-            Get
-                Return False
-            End Get
-        End Property
     End Class
 
     Public Class RXClass
@@ -156,30 +126,19 @@ Namespace Autodesk.AutoCAD.Runtime
         Public Shared Function IsLoaded(path As String) As Boolean
             Return loaded.ContainsKey(FullPath(path))
         End Function
-        Public Shared ReadOnly Property LoadedAssemblies As IEnumerable(Of Assembly)
-            Get
-                Return loaded.Values.ToList()
-            End Get
-        End Property
         Public Shared Sub Load(path As String)
             Dim full = FullPath(path)
             If loaded.ContainsKey(full) Then Return
             If Not IO.File.Exists(full) Then Throw New Exception(ErrorStatus.FileNotFound, "eFileNotFound: " & path)
             Dim asm = Assembly.LoadFrom(full)
             loaded(full) = asm
-            Dim appTypes As New List(Of Type)
-            For Each a As ExtensionApplicationAttribute In asm.GetCustomAttributes(GetType(ExtensionApplicationAttribute), False)
-                If a.Type IsNot Nothing Then appTypes.Add(a.Type)
-            Next
-            If appTypes.Count = 0 Then
-                Dim types As Type()
-                Try
-                    types = asm.GetTypes()
-                Catch ex As ReflectionTypeLoadException
-                    types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
-                End Try
-                appTypes.AddRange(types.Where(Function(t) t.IsClass AndAlso Not t.IsAbstract AndAlso GetType(IExtensionApplication).IsAssignableFrom(t)))
-            End If
+            Dim types As Type()
+            Try
+                types = asm.GetTypes()
+            Catch ex As ReflectionTypeLoadException
+                types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
+            End Try
+            Dim appTypes = types.Where(Function(t) t.IsClass AndAlso Not t.IsAbstract AndAlso GetType(IExtensionApplication).IsAssignableFrom(t)).ToList()
             RaiseEvent AssemblyLoaded(asm)
             For Each t In appTypes
                 Dim app = DirectCast(Activator.CreateInstance(t), IExtensionApplication)

@@ -54,11 +54,6 @@ Namespace Autodesk.AutoCAD.Windows
     Public Delegate Sub PaletteSetStateEventHandler(sender As Object, e As PaletteSetStateEventArgs)
     Public Class PaletteSetSizeEventArgs
         Inherits EventArgs
-        Public ReadOnly Property Width As Double
-        Public ReadOnly Property Height As Double
-        Public Sub New(w As Double, h As Double)
-            Width = w : Height = h
-        End Sub
     End Class
 
     ''' <summary>A tool window holding the added controls, one tab each; closing it hides it (raises StateChanged Hide).</summary>
@@ -73,9 +68,6 @@ Namespace Autodesk.AutoCAD.Windows
             Text = name : Me.Name = name
             FormBorderStyle = FormBorderStyle.SizableToolWindow : ShowInTaskbar = False
             Controls.Add(Tabs)
-        End Sub
-        Public Sub New(name As String, toolId As Guid)
-            Me.New(name)
         End Sub
         Public Sub New(name As String, cmd As String, toolId As Guid)
             Me.New(name)
@@ -129,9 +121,6 @@ Namespace Autodesk.AutoCAD.Windows
         Public Event Click As EventHandler
         Public Sub New(value As String)
             Text = value
-        End Sub
-        Public Sub New(value As String, icon As Icon)
-            Text = value : Me.Icon = icon
         End Sub
         Public Sub PerformClick()
             RaiseEvent Click(Me, EventArgs.Empty)
