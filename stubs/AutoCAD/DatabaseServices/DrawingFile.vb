@@ -44,7 +44,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim dir = IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName.Replace("\"c, IO.Path.DirectorySeparatorChar)))
             If Not IO.Directory.Exists(dir) Then IO.Directory.CreateDirectory(dir)
             IO.File.WriteAllText(fileName, sb.ToString(), New UTF8Encoding(False))
-            Filename = fileName
         End Sub
 
         Private Sub ReadFile(fileName As String)
@@ -108,7 +107,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             TsId = RootId(Of TextStyleTable)(roots) : RaId = RootId(Of RegAppTable)(roots) : DsId = RootId(Of DimStyleTable)(roots)
             VpId = RootId(Of ViewportTable)(roots) : VwId = RootId(Of ViewTable)(roots) : UcsId = RootId(Of UcsTable)(roots)
             NodId = RootId(Of DBDictionary)(roots)
-            Filename = fileName
         End Sub
         Private Shared Function RootId(Of T As DBObject)(roots As List(Of DBObject)) As ObjectId
             Dim o = roots.OfType(Of T)().FirstOrDefault()

@@ -186,16 +186,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    Public Class Circle
+    ' What Circle and Arc share: a centre and a radius.
+    Public MustInherit Class CircularCurve
         Inherits Curve
         Friend C As Point3d
         Friend R As Double
-        Friend N As Vector3d = Vector3d.ZAxis
-        Public Sub New()
-        End Sub
-        Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
-            C = center : N = normal : R = radius
-        End Sub
         Public Property Center As Point3d
             Get
                 Return C
@@ -212,6 +207,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 WillModify() : R = value
             End Set
         End Property
+    End Class
+
+    Public Class Circle
+        Inherits CircularCurve
+        Friend N As Vector3d = Vector3d.ZAxis
+        Public Sub New()
+        End Sub
+        Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
+            C = center : N = normal : R = radius
+        End Sub
         Public Overrides Property StartPoint As Point3d
             Get
                 Return New Point3d(C.X + R, C.Y, C.Z)
@@ -235,27 +240,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
     Public Class Arc
-        Inherits Curve
-        Friend C As Point3d
-        Friend R, A1, A2 As Double
+        Inherits CircularCurve
+        Friend A1, A2 As Double
         Public Sub New()
         End Sub
-        Public Property Center As Point3d
-            Get
-                Return C
-            End Get
-            Set(value As Point3d)
-                WillModify() : C = value
-            End Set
-        End Property
-        Public Property Radius As Double
-            Get
-                Return R
-            End Get
-            Set(value As Double)
-                WillModify() : R = value
-            End Set
-        End Property
         Public Property StartAngle As Double
             Get
                 Return A1
@@ -357,7 +345,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend EWidths As New List(Of Double)
         Friend IsClosed As Boolean
         Friend Elev As Double
-        Friend ConstWidth As Double
         Public Sub New()
         End Sub
         Public ReadOnly Property NumberOfVertices As Integer
@@ -412,7 +399,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 If m.Determinant3 < 0 Then Bulges(i) = -Bulges(i)
             Next
             If Pts.Count > 0 Then Elev = New Point3d(0, 0, Elev).TransformBy(m).Z
-            ConstWidth *= f
         End Sub
         Private Function SegmentPoints(i As Integer) As IEnumerable(Of Point3d)
             Dim a = GetPoint3dAt(i), b = GetPoint3dAt((i + 1) Mod Pts.Count), bu = Bulges(i)
@@ -473,7 +459,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Entity
         Friend Pos, AlignPt As Point3d
         Friend H As Double = 0.2
-        Friend Rot, Oblq As Double
+        Friend Rot As Double
         Friend WFactor As Double = 1
         Friend Txt As String = ""
         Friend HMode As TextHorizontalMode = TextHorizontalMode.TextLeft
@@ -616,7 +602,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub SetAttributeFromBlock(attDef As AttributeDefinition, blockTransform As Matrix3d)
             WillModify()
             SetPropertiesFrom(attDef)
-            Pos = attDef.Pos : AlignPt = attDef.AlignPt : H = attDef.H : Rot = attDef.Rot : Oblq = attDef.Oblq : WFactor = attDef.WFactor
+            Pos = attDef.Pos : AlignPt = attDef.AlignPt : H = attDef.H : Rot = attDef.Rot : WFactor = attDef.WFactor
             HMode = attDef.HMode : VMode = attDef.VMode : MirX = attDef.MirX : MirY = attDef.MirY : StyleId = attDef.StyleId
             TagName = attDef.TagName : Txt = attDef.Txt : IsInvisible = attDef.IsInvisible : IsConst = attDef.IsConstant
             DoTransform(blockTransform)
