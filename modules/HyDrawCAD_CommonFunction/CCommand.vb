@@ -105,7 +105,7 @@ Namespace HyDrawCAD_CommonFunction
 
 #Region "Connections"
         ''' <summary>Connector ends lying on the symbol's ports: (polyline id, start end?, port index).</summary>
-        Friend Shared Function ConnectedEnds(ByVal tr As Transaction, ByVal blk As BlockReference) As List(Of Tuple(Of ObjectId, Boolean, Integer))
+        Private Shared Function ConnectedEnds(ByVal tr As Transaction, ByVal blk As BlockReference) As List(Of Tuple(Of ObjectId, Boolean, Integer))
             Dim res As New List(Of Tuple(Of ObjectId, Boolean, Integer))
             Dim ports = DrawingData.Ports(blk, tr)
             If ports.Count = 0 Then Return res
@@ -207,7 +207,7 @@ Namespace HyDrawCAD_CommonFunction
         ''' Transforms a symbol with its texts (upright), balloons and connection ends; an envelope with what
         ''' lies inside it; any other entity alone.
         ''' </summary>
-        Friend Shared Sub TransformSymbol(ByVal doc As Document, ByVal tr As Transaction, ByVal ent As Entity, ByVal m As Matrix3d)
+        Private Shared Sub TransformSymbol(ByVal doc As Document, ByVal tr As Transaction, ByVal ent As Entity, ByVal m As Matrix3d)
             Dim sp As New SymbolProperty(doc)
             If TypeOf ent Is BlockReference Then
                 Dim blk As BlockReference = ent

@@ -102,14 +102,10 @@ Namespace HyDrawSystem
         Public Enum EnumUnitType
             Metric = 0
             MetricUnit = 0
-            METER = 0
             Imperial = 1
             ImperialUnit = 1
             ImperialUnitType = 1
             English = 1
-            UnitEnglish = 1
-            US = 1
-            [IN] = 1
         End Enum
     End Namespace
 
