@@ -22,7 +22,6 @@ Public Class Commands001Tests
     <InlineData("RotatePropText", "{T1}||90", "1 texts turned to 90 degrees")>
     <InlineData("ChangeTextHeight", "{T1} {T2}||5", "2 texts set to 5")>
     <InlineData("PartsList", "0,100", "Parts list: 2 parts, 2 symbols")>
-    <InlineData("InsertFromPartsList", "1|100,100", "SOLVALVE inserted as item 3")>
     <InlineData("HosesList", "0,150", "Hose list: 1 hoses, total length 60")>
     <InlineData("DesignNoteList", "0,200", "Design note list: 1 notes")>
     <InlineData("PortsList", "0,250", "Port list: 2 ports")>
@@ -30,9 +29,8 @@ Public Class Commands001Tests
     <InlineData("SolenoidList", "0,300", "Solenoid actuation chart: 2 solenoid symbols")>
     <InlineData("AssignItemID", "5", "Assign item ID: 2 symbols numbered")>
     <InlineData("AssignHoseID", "H", "1 connectors numbered H1 to H1")>
-    <InlineData("UpdateBalloon", "", "Update balloons:")>
     <InlineData("AlignSymPorts", "{P} {P2}||", "Align: 1 objects aligned horizontal")>
-    <InlineData("AlignExtPortNames", "{T1} {T2}||", "Align: 1 objects aligned vertical")>
+    <InlineData("AlignExtPortNames", "{P} {P2}||", "Align: 1 objects aligned vertical")>
     <InlineData("AlignSymbols", "Horizontal|{S1} {S2}||", "Align: 1 objects aligned horizontal")>
     <InlineData("CreateStack", "{S1} {S2}||30", "Stack: 2 symbols stacked")>
     <InlineData("InsertTitleBlock", "0,-100|Pump unit", "Title block")>
@@ -51,6 +49,30 @@ Public Class Commands001Tests
         Using c As New Circuit
             Dim out = Run(cmd, c.Answer(answers).Replace("{TMP}", Path.GetTempPath().TrimEnd("/"c)).Split("|"c))
             Assert.Contains(expected, out)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InsertFromPartsListCopiesThePartWithItsPropertiesAndBalloon()
+        Using c As New Circuit
+            Assert.Contains("SOLVALVE inserted as item 3", Run("InsertFromPartsList", "2", "100,100"))
+            Assert.Contains("Parts list: 2 parts, 3 symbols", Run("PartsList", "0,100"))
+            Dim b = Assert.Single(c.WithXData("HyDrawBalloon"))
+            Assert.Equal("12.5", New SymbolProperty(c.Doc).GetPropertyValueFromInternalName(FromHandle(c.Doc.Database, XValues(b, "HyDrawBalloon")(0)), "Price", "InternalProperties"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateBalloonRedrawsTheBalloonsOfSymbolsAndPortsAndErasesThoseOfErasedSymbols()
+        Using c As New Circuit
+            Using lk = c.Doc.LockDocument(), tr = c.Doc.Database.TransactionManager.StartTransaction()
+                Call New SymbolProperty(c.Doc).DrawBalloon(tr, tr.GetObject(c.Sym2, OpenMode.ForRead), Nothing)
+                tr.GetObject(c.Sym2, OpenMode.ForWrite).Erase()
+                tr.Commit()
+            End Using
+            Run("UpdateBalloon")
+            Dim owners = c.WithXData("HyDrawBalloon").Select(Function(b) XValues(b, "HyDrawBalloon")(0))
+            Assert.Equal({c.Sym1, c.ExtPort, c.ExtPort2}.Select(Function(i) i.Handle.ToString()).OrderBy(Function(h) h), owners.OrderBy(Function(h) h))
         End Using
     End Sub
 
@@ -153,7 +175,6 @@ Public Class Commands001Tests
     <InlineData("CC4", "OK", "Version: R1")>
     <InlineData("LicenseInfo", "OK", "None")>
     <InlineData("HyDrawOptions", "OK", "Settings")>
-    <InlineData("ConfigCon", "OK", "GridConnections")>
     <InlineData("ERPSetting", "Cancel", "ERPSettings")>
     <InlineData("InternetSettings", "Cancel", "QMSettings")>
     <InlineData("FPTDataSetting", "OK", "Component data access")>
@@ -172,10 +193,21 @@ Public Class Commands001Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ConfigConSavesNoBlankTypeForTheGridsNewRow()
+        Using c As New Circuit, d As New Dialogs("OK", Sub(f)
+                                                         Dim g = CType(Dialogs.All(f).First(Function(x) x.Name = "GridConnections"), DataGridView)
+                                                         g.CurrentCell = g.Rows(g.NewRowIndex).Cells(0)
+                                                     End Sub)
+            Run("ConfigCon")
+            Assert.Single(d.Seen)
+            Assert.DoesNotContain(New HyDrawCAD900_Utility.ConnectionConfig().ConnectionLines.ConnectionTypes, Function(t) String.IsNullOrEmpty(t.InternalName))
+        End Using
+    End Sub
+
     Private Shared Sub Page(f As Form)
         Dim g = Dialogs.All(f).FirstOrDefault(Function(x) x.Name.StartsWith("Grid"))
         If TypeOf g Is PropertyGrid Then f.Text &= " " & CType(g, PropertyGrid).SelectedObject.GetType().Name
-        If TypeOf g Is DataGridView Then f.Text &= " " & g.Name
     End Sub
 
     ' ---- start and ribbon (A1, A2) ----

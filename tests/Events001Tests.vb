@@ -62,8 +62,7 @@ Public Class Events001Tests
             Dim out As New StringWriter, old = Console.Out, t As String = Nothing
             Console.SetOut(out)
             Try
-                AcadStandIn.Host.QueueInput("0,0")
-                AcadStandIn.Host.RunCommand("InsertTerminator")
+                AcadStandIn.Host.Execute("InsertTerminator 0,0")
                 AcadStandIn.Host.ReadAnswer("", t)
             Finally
                 Console.SetOut(old)

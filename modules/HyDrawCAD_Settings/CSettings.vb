@@ -24,7 +24,10 @@ Namespace HyDrawCAD_Settings
                         Dim lines As ConnectionConfig.Connections = New ConnectionConfig().ConnectionLines
                         Dim list As New BindingList(Of ConnectionConfig.LineType)(lines.ConnectionTypes)
                         page = New DataGridView With {.DataSource = list, .AllowUserToDeleteRows = False, .Name = "GridConnections"}
-                        save = Sub() Call New ConnectionConfig().SaveConnectionLines(lines)
+                        save = Sub()
+                                   lines.ConnectionTypes.RemoveAll(Function(t) String.IsNullOrEmpty(t.InternalName))
+                                   Call New ConnectionConfig().SaveConnectionLines(lines)
+                               End Sub
                     Case ESettingFormSection.ERPDataSetting
                         Dim erp As New ERPSettings
                         page = New PropertyGrid With {.SelectedObject = erp, .Name = "GridSettings"}

@@ -1,5 +1,5 @@
 ' Plain stand-in for the product module HyDrawCAD_AlignSymbols: lines up the selected symbols, port symbols or
-' port-name texts with the first one selected.
+' external port names (the ITEM# attributes of port symbols) with the first one selected.
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports HyDrawStubModules
@@ -22,7 +22,7 @@ Namespace HyDrawCAD_AlignSymbols
         ' Horizontal: same Y as the first; Vertical: same X as the first.
         Private Sub Align(message As String, kind As String, dir As String)
             InDrawing(Function(tr)
-                          Dim objs = If(kind = "T", Pick(tr, message, "").OfType(Of DBText)().Cast(Of Entity)().ToList(), Pick(tr, message, kind))
+                          Dim objs = If(kind = "T", Pick(tr, message, "P").Select(Function(b) CType(Attr(b, "ITEM#", OpenMode.ForWrite), Entity)).Where(Function(a) a IsNot Nothing).ToList(), Pick(tr, message, kind))
                           If objs.Count < 2 Then Say("Align: select two objects or more.") : Return False
                           Dim p0 = Pos(objs(0))
                           For Each e In objs.Skip(1)

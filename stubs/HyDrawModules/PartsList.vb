@@ -1,5 +1,6 @@
 ' Plain stand-in for the product module HyDrawCAD_PartsList (bill of materials; insert from it): the parts list is
-' the drawing's symbols grouped by block and model code, written as a table; insert places a copy of a listed part.
+' the drawing's symbols grouped by block and model code, written as a table; insert places a copy of a listed part
+' with its properties and item-ID balloon.
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports HyDrawStubModules
@@ -51,7 +52,10 @@ Namespace HyDrawCAD_PartsList
                               tr.AddNewlyCreatedDBObject(c, True)
                           Next
                           Dim used = Entities(tr, "S").Select(Function(e) ItemID(e)).Where(Function(s) IsNumeric(s)).Select(Function(s) CInt(s)).DefaultIfEmpty(0).Max()
+                          Dim sp As New HyDrawCAD_InsertSymbol.SymbolProperty(Doc())
+                          For Each g In PropGroups : sp.SaveSymbolProperties(br, sp.ReadSymbolProperties(src, g), g) : Next
                           SetItemID(br, CStr(used + 1))
+                          sp.DrawBalloon(tr, br, Nothing)
                           Say(String.Format("Insert from parts list: {0} inserted as item {1}.", br.Name, used + 1))
                           Return True
                       End Function)

@@ -1,6 +1,7 @@
 ' Plain stand-in for the product module HyDrawCAD_ReAssignItemID: renumbers the symbols' item IDs in reading order
-' (top to bottom, left to right) from a number the user gives, and rewrites the balloons from their owners' values.
+' (top to bottom, left to right) from a number the user gives, and redraws the balloons.
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports HyDrawCAD_InsertSymbol
 Imports HyDrawStubModules
 
 Namespace HyDrawCAD_ReAssignItemID
@@ -21,23 +22,14 @@ Namespace HyDrawCAD_ReAssignItemID
             UpdateItemIDBalloon()
         End Sub
 
-        ' A balloon carries XData "HyDrawBalloon": owner handle (hex), property internal name.
+        ' Redraws the item-ID balloon of every symbol and port and erases the balloons whose owner is gone.
         Public Sub UpdateItemIDBalloon()
             InDrawing(Function(tr)
-                          Dim all = Entities(tr, "")
-                          Dim byHandle = all.ToDictionary(Function(e) e.Handle.ToString().ToUpperInvariant())
-                          Dim n = 0, orphans = 0
-                          For Each t In all.OfType(Of DBText)()
-                              Dim rb = t.GetXDataForApplication("HyDrawBalloon")
-                              If rb Is Nothing Then Continue For
-                              Dim v = rb.AsArray()
-                              Dim owner As Entity = Nothing
-                              If Not byHandle.TryGetValue(CStr(v(1).Value).ToUpperInvariant(), owner) Then orphans += 1 : Continue For
-                              Dim name = If(v.Length > 2, CStr(v(2).Value), "ItemID")
-                              Dim value = StandIn.Value(owner, name)
-                              If t.TextString <> value Then t.UpgradeOpen() : t.TextString = value : n += 1
-                          Next
-                          Say(String.Format("Update balloons: {0} balloons rewritten, {1} without their symbol.", n, orphans))
+                          Dim sp As New SymbolProperty(Doc())
+                          Dim syms = Entities(tr, "").Where(AddressOf sp.IsValidSymbol).Cast(Of BlockReference)().ToList()
+                          For Each b In syms : sp.ReDrawSymbolsBalloons(tr, b, False) : Next
+                          sp.DeleteAllUnUsedBalloons(tr)
+                          Say(String.Format("Update balloons: balloons of {0} symbols redrawn.", syms.Count))
                           Return True
                       End Function)
         End Sub

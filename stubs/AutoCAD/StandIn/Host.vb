@@ -52,12 +52,13 @@ Namespace AcadStandIn
             End SyncLock
         End Sub
         ''' <summary>Text as AutoCAD takes it from a script: Enter, Return and space end a token; a (lisp) form is one token.</summary>
-        ' True while CommandWillStart is raised: text sent then (a cancel) reaches the starting command's own prompts.
+        ' True while CommandWillStart is raised: text sent then (a cancel) goes ahead of the answers typed after the
+        ' command name and reaches the starting command's first prompt.
         Private Shared Starting As Boolean
         Public Shared Sub SendText(text As String)
             Dim tokens = Tokenize(text)
             SyncLock Sent
-                If Running > 0 AndAlso Not Starting Then Posted.AddRange(tokens) Else Sent.AddRange(tokens)
+                If Starting Then Sent.InsertRange(0, tokens) Else If Running > 0 Then Posted.AddRange(tokens) Else Sent.AddRange(tokens)
             End SyncLock
         End Sub
         Friend Shared Function Tokenize(text As String) As List(Of String)
