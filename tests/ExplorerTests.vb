@@ -32,9 +32,7 @@ Public Class ExplorerFixture
         ds.Tables("Models").Rows.Add(501, "DV-100", "DV", "PN-100", "Acme", 4, 1, "Valve 100", "", False)
         ds.Tables("ModelSymbols").Rows.Add(501, "V01", 41)
         ds.Tables("Manufacturers").Rows.Add(1, "Acme")
-        Dim prop = ds.Tables("Properties").NewRow()
-        prop("PropertyID") = 30 : prop("InternalName") = "ModelCode" : prop("DisplayName") = "Model Code" : prop("Datatype") = 1
-        ds.Tables("Properties").Rows.Add(prop)
+        ds.Tables("ModelPropertyValues").Rows.Add(501, "RatedPressure", "210")
         ds.WriteXml(sData, XmlWriteMode.WriteSchema)
 
         Doc = Application.DocumentManager.Add("")
@@ -156,7 +154,7 @@ Public Class ExplorerTests
         Dim oSymbol As New HyDrawCAD_InsertSymbol.CInsertSymbol With {
             .DrawingFolderPath = sFolder & "\" & CStr(found(2)) & "\" & CStr(found(2)) & "dwg", .IsSubSystem = bSubsystem,
             .DrawingName = sName & ".dwg", .DataLibrary = CStr(args(1)), .ComponentType = CStr(found(4)), .SymbolType = CStr(found(3)),
-            .AskInsertionPoint = CBool(Field(LE, "AskForSymbolInsertionPoint")), .InsertPointX = pt.X, .InsertPointY = pt.Y}
+            .AskInsertionPoint = CBool(Field(LE, "AskForSymbolInsertionPoint")), .InsertPointX = pt.X, .InsertPointY = pt.Y, .ModelCode = CStr(Field(LE, "SelectedModelCode"))}
         Dim id As ObjectId, sMsg As String = ""
         If bSubsystem AndAlso CStr(Field(LE, "TextSubSystemReplace")) <> "" Then oSymbol.ItemID = CStr(Field(LE, "TextSubSystemReplace"))
         Dim oldPos = CType(Field(LE, "oldPosition"), Point3d)
@@ -326,7 +324,13 @@ Public Class ExplorerTests
         Assert.Equal("P07", Tiles("LSviewMenuSymbol").Single().Split("@"c)(1))
     End Sub
     <Fact>
-    Public Sub L5_PortTabInsertsAnExternalPort()
+    Public Sub L5_PortTabInsertsAnExternalPortWithTheGridsData()
+        ' The port type chosen, then pressure and flow typed into the ports grid pick the port size.
+        Ctl(Of ComboBox)("ComboPortType").SelectedItem = "SAE Flange"
+        Dim grid = Ctl(Of DataGridView)("DataGridPort")
+        grid.Rows(0).Cells(1).Value = "200"
+        grid.Rows(1).Cells(1).Value = "100"
+        Assert.Equal("3/4", CStr(grid.Rows(3).Cells(1).Value))
         Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewPort")
         Assert.Contains("@00148Circle@\Miscellaneous Symbols", Tiles("ListViewPort"))
         Dim lv = CType(lsv.Controls.Find("ListViewExplorer", True)(0), ListView)
@@ -344,7 +348,11 @@ Public Class ExplorerTests
         Using tr = F.Doc.Database.TransactionManager.StartTransaction()
             Dim br = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)
             Assert.Equal(New Point3d(70, 10, 0), br.Position)
-            Assert.Equal("PORT", New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).GetComponentType(br).ToUpperInvariant())
+            Dim sp As New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc)
+            Assert.Equal("PORT", sp.GetComponentType(br).ToUpperInvariant())
+            Assert.Equal("3/4", CStr(sp.ReadSymbolProperties(br, "ModelData")("PortSize").Value))
+            Assert.Equal("200", CStr(sp.ReadSymbolProperties(br, "DesignData")("DesignPressure").Value))
+            Assert.Equal("100", CStr(sp.ReadSymbolProperties(br, "DesignData")("DesignFlow").Value))
         End Using
     End Sub
     <Fact>
@@ -409,6 +417,13 @@ Public Class ExplorerTests
         Invoke(lsv, "ListViewExplorer_MouseDoubleClick", lv, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
         Assert.Equal("DV-100", CStr(Field(LE, "SelectedModelCode")))
         Assert.Equal({"FindNInsertSymbol"}, RunSent())
+        AcadStandIn.Host.QueueInput("0,100")
+        Dim id = InsertChosenSymbol()
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim oModel = New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).ReadSymbolProperties(CType(tr.GetObject(id, OpenMode.ForRead), BlockReference), "ModelData")
+            Assert.Equal("DV-100", CStr(oModel("ModelCode").Value))
+            Assert.Equal("210", CStr(oModel("RatedPressure").Value))
+        End Using
         Invoke(LE, "BtnShowLinkedModel_Click1", Nothing, EventArgs.Empty)
         Assert.Equal("DV-100", CStr(Ctl(Of DataGridView)("DGVLinkedSymbol").Rows(0).Cells("ModelCode").Value))
         Dim cbo = Ctl(Of ComboBox)("CheckedComboBoxManufacturer")

@@ -90,6 +90,16 @@ Namespace HyDrawCAD_InsertSymbol
             Next
             Dim sp As New SymbolProperty(Doc)
             sp.SaveSymbolProperties(blk, props, "InternalProperties")
+            ' The component type's properties (with the model's values) in the drawing's unit; those linked to a model property are design data.
+            Dim oSettings As HyDrawCAD900_Utility.Settings = HyDrawCAD900_Utility.CUtility.ReadData(Doc)
+            Dim data As New Properties, design As New Properties
+            Using comp As New HyDrawCAD_DataInterface.ComponentData, gen As New HyDrawCAD_DataInterface.HyDrawGenData
+                For Each spec As PropertySpec In comp.GetPropertiesInsertSymbol(ComponentType, gen.GetApplicationID(oSettings.Application), oSettings.DrawingUnit, ModelCode)
+                    If comp.GetDesignPropLinkedModelPropertyID(spec.InternalName) > 0 Then design.AddProperty(spec) Else data.AddProperty(spec)
+                Next
+            End Using
+            sp.SaveSymbolProperties(blk, data, "ModelData")
+            sp.SaveSymbolProperties(blk, design, "DesignData")
             If flipHorz OrElse flipVert OrElse angleR <> 0 Then CAD2021FlipRotate(flipHorz, flipVert, angleR, tr, blk, blk.ObjectId)
             Return blk
         End Function
