@@ -126,19 +126,21 @@ Namespace Autodesk.AutoCAD.Runtime
         Public Shared Function IsLoaded(path As String) As Boolean
             Return loaded.ContainsKey(FullPath(path))
         End Function
+        ' The types of an assembly that load (those whose dependencies are missing are left out).
+        Friend Shared Function LoadableTypes(asm As Assembly) As Type()
+            Try
+                Return asm.GetTypes()
+            Catch ex As ReflectionTypeLoadException
+                Return ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
+            End Try
+        End Function
         Public Shared Sub Load(path As String)
             Dim full = FullPath(path)
             If loaded.ContainsKey(full) Then Return
             If Not IO.File.Exists(full) Then Throw New Exception(ErrorStatus.FileNotFound, "eFileNotFound: " & path)
             Dim asm = Assembly.LoadFrom(full)
             loaded(full) = asm
-            Dim types As Type()
-            Try
-                types = asm.GetTypes()
-            Catch ex As ReflectionTypeLoadException
-                types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
-            End Try
-            Dim appTypes = types.Where(Function(t) t.IsClass AndAlso Not t.IsAbstract AndAlso GetType(IExtensionApplication).IsAssignableFrom(t)).ToList()
+            Dim appTypes = LoadableTypes(asm).Where(Function(t) t.IsClass AndAlso Not t.IsAbstract AndAlso GetType(IExtensionApplication).IsAssignableFrom(t)).ToList()
             RaiseEvent AssemblyLoaded(asm)
             For Each t In appTypes
                 Dim app = DirectCast(Activator.CreateInstance(t), IExtensionApplication)

@@ -138,14 +138,8 @@ Namespace AcadStandIn
         End Sub
         ''' <summary>Registers the [CommandMethod]s of a loaded assembly; a later assembly takes over a name (said on stdout).</summary>
         Private Shared Sub RegisterCommands(asm As Assembly)
-            Dim types As Type()
-            Try
-                types = asm.GetTypes()
-            Catch ex As ReflectionTypeLoadException
-                types = ex.Types.Where(Function(t) t IsNot Nothing).ToArray()
-            End Try
             Dim src = asm.GetName().Name
-            For Each t In types
+            For Each t In ExtensionLoader.LoadableTypes(asm)
                 Dim methods As MethodInfo()
                 Try
                     methods = t.GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
