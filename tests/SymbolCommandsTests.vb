@@ -111,11 +111,6 @@ Public Class SymbolDrawing
         Return out.ToString()
     End Function
 
-    ''' <summary>Hands objects to the next command as the selection event, ribbon and context menu do.</summary>
-    Public Sub Preselect(ParamArray ids As ObjectId())
-        VariablesNFunctions.ImpliedSelectedObjIDs = ids
-    End Sub
-
     Public Function [Get](Of T As DBObject)(id As ObjectId) As T
         Return CType(AsObject(id), T)
     End Function
@@ -171,7 +166,7 @@ Public Class SymbolCommandsTests
     <Fact>
     Public Sub RotateLeftTurnsThePreselectedSymbolAboutItsInsertionPoint()
         Using d As New SymbolDrawing(F)
-            d.Preselect(d.V1)
+            Preselect(d.V1)
             d.Run("RotateLeft")
             Assert.Equal(Math.PI / 2, d.Block(d.V1).Rotation, 6)
             Same(0, 0, d.Block(d.V1).Position)
@@ -204,7 +199,7 @@ Public Class SymbolCommandsTests
     <Fact>
     Public Sub FlipVerticalMirrorsThePreselectedSymbolTopToBottom()
         Using d As New SymbolDrawing(F)
-            d.Preselect(d.V2)
+            Preselect(d.V2)
             d.Run("FlipVertical")
             Dim m = d.Block(d.V2).BlockTransform
             Assert.True(Vector3d.XAxis.TransformBy(m).IsEqualTo(Vector3d.XAxis) AndAlso Vector3d.YAxis.TransformBy(m).IsEqualTo(-Vector3d.YAxis))
@@ -236,7 +231,7 @@ Public Class SymbolCommandsTests
     <Fact>
     Public Sub InsertSymPortAddsANamedPortToThePreselectedSymbolsDefinition()
         Using d As New SymbolDrawing(F)
-            d.Preselect(d.V2)
+            Preselect(d.V2)
             d.Run("InsertSymPort", "35,6", "")
             Using tr = d.Doc.Database.TransactionManager.StartTransaction()
                 Dim pts = Ports(d.Block(d.V2), tr)
@@ -284,7 +279,7 @@ Public Class SymbolCommandsTests
             d.Run("Envelope", "", "-5,-5", "45,10")
             Dim env = d.Where(AddressOf IsEnvelopeObj).Single().ObjectId
             Dim names As New Dictionary(Of ObjectId, String) From {{d.V1, "V1"}, {d.Port, "P"}, {d.Con, "C"}, {env, "E"}, {d.Plain, "L"}, {d.Balloon, "B"}}
-            d.Preselect(names.Keys.ToArray())
+            Preselect(names.Keys.ToArray())
             Dim cmds As New HyDrawCommands
             Assert.Equal(expected, String.Join(" ", cmds.getActiveSelection(ports, cons).Cast(Of ObjectId).Select(Function(i) names(i))))
             Assert.Empty(cmds.getActiveSelection(ports, cons).Cast(Of ObjectId))
@@ -342,7 +337,7 @@ Public Class SymbolCommandsTests
                 tr.Commit()
             End Using
             d.Run("Envelope", "", "-5,-5", "45,10")
-            d.Preselect(d.Where(AddressOf IsEnvelopeObj).Single().ObjectId)
+            Preselect(d.Where(AddressOf IsEnvelopeObj).Single().ObjectId)
             d.Run("MoveSymbol", "-5,15")
             Same(0, 20, d.Block(d.V1).Position)
             Same(30, 20, d.Block(d.V2).Position)
@@ -374,7 +369,7 @@ Public Class SymbolCommandsTests
     Public Sub DeletedConnectorTakesItsTerminatorAlong()
         Using d As New SymbolDrawing(F)
             d.Run("InsertTerminator", "30,3")
-            d.Preselect(d.Con)
+            Preselect(d.Con)
             d.Run("DeleteSymbol")
             Assert.True(d.Con.IsErased)
             Assert.Empty(d.Where(Function(e) Kind(e) = "TERMINATOR"))
