@@ -194,14 +194,16 @@ Public Class Commands001Tests
     End Sub
 
     <Fact>
-    Public Sub ConfigConSavesNoBlankTypeForTheGridsNewRow()
+    Public Sub ConfigConSavesATypeTypedIntoTheGridsNewRow()
+        ' A click on the grid's new-row line, then a type typed cell by cell.
         Using c As New Circuit, d As New Dialogs("OK", Sub(f)
                                                          Dim g = CType(Dialogs.All(f).First(Function(x) x.Name = "GridConnections"), DataGridView)
                                                          g.CurrentCell = g.Rows(g.NewRowIndex).Cells(0)
-                                                     End Sub)
+                                                     End Sub, "Line3{ENTER}{UP}{RIGHT}Custom 3{TAB}BYLAYER{TAB}CONTINUOUS{TAB}0{ENTER}")
             Run("ConfigCon")
             Assert.Single(d.Seen)
-            Assert.DoesNotContain(New HyDrawCAD900_Utility.ConnectionConfig().ConnectionLines.ConnectionTypes, Function(t) String.IsNullOrEmpty(t.InternalName))
+            Dim types = New HyDrawCAD900_Utility.ConnectionConfig().ConnectionLines.ConnectionTypes
+            Assert.Equal("Line3|Custom 3|BYLAYER|CONTINUOUS|0", String.Join("|", types.Skip(7).Select(Function(t) String.Join("|", t.InternalName, t.ConnectionTypeName, t.ConnectionLineColor, t.LinePattern, t.Layer))))
         End Using
     End Sub
 

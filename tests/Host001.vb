@@ -194,11 +194,21 @@ Friend Class Dialogs
     Public ReadOnly Seen As New List(Of String)
     Private ReadOnly Tmr As New System.Windows.Forms.Timer With {.Interval = 100}
 
-    Public Sub New(button As String, Optional fill As Action(Of Form) = Nothing)
+    Public Sub New(button As String, Optional fill As Action(Of Form) = Nothing, Optional keys As String = "")
+        Dim typed = Text.RegularExpressions.Regex.Matches(keys, "{\w+}|.").Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Value).ToList(), filled As Form = Nothing
         AddHandler Tmr.Tick, Sub()
                                  For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                     If f IsNot filled Then fill?.Invoke(f)
+                                     filled = f
+                                     If typed.Count > 0 Then
+                                         Dim x = XOpenDisplay(IntPtr.Zero)
+                                         XSetInputFocus(x, f.Handle, 2, IntPtr.Zero)
+                                         XCloseDisplay(x)
+                                         SendKeys.Send(typed(0))
+                                         typed.RemoveAt(0)
+                                         Continue For
+                                     End If
                                      Dim box = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                     fill?.Invoke(f)
                                      Seen.Add(f.Text & ": " & If(box IsNot Nothing, CStr(box.GetValue(f)), String.Join(" ", Texts(f))))
                                      Dim b = All(f).OfType(Of Button).FirstOrDefault(Function(x) x.Text.Replace("&", "") = button)
                                      If b IsNot Nothing Then b.PerformClick() Else f.Close()
@@ -206,6 +216,10 @@ Friend Class Dialogs
                              End Sub
         Tmr.Start()
     End Sub
+    ' Xvfb has no window manager: the dialog is given the X input focus, so that SendKeys reaches it.
+    Private Declare Function XOpenDisplay Lib "libX11" (name As IntPtr) As IntPtr
+    Private Declare Function XSetInputFocus Lib "libX11" (display As IntPtr, window As IntPtr, revert As Integer, time As IntPtr) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11" (display As IntPtr) As Integer
     Public Shared Function All(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))
     End Function

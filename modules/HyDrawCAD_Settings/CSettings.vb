@@ -22,10 +22,21 @@ Namespace HyDrawCAD_Settings
                 Select Case section
                     Case ESettingFormSection.ConnectionLineSetting
                         Dim lines As ConnectionConfig.Connections = New ConnectionConfig().ConnectionLines
-                        Dim list As New BindingList(Of ConnectionConfig.LineType)(lines.ConnectionTypes)
-                        page = New DataGridView With {.DataSource = list, .AllowUserToDeleteRows = False, .Name = "GridConnections"}
+                        Dim grid As New DataGridView With {.AllowUserToDeleteRows = False, .Name = "GridConnections"}
+                        For Each n As String In {"InternalName", "ConnectionTypeName", "ConnectionLineColor", "LinePattern", "Layer"}
+                            grid.Columns.Add(n, n)
+                        Next
+                        ' Unbound: a row typed into a bound grid's new-row line fails under Mono.
+                        For Each t As ConnectionConfig.LineType In lines.ConnectionTypes
+                            grid.Rows.Add(t.InternalName, t.ConnectionTypeName, t.ConnectionLineColor, t.LinePattern, t.Layer)
+                        Next
+                        page = grid
                         save = Sub()
-                                   lines.ConnectionTypes.RemoveAll(Function(t) String.IsNullOrEmpty(t.InternalName))
+                                   lines.ConnectionTypes.Clear()
+                                   For Each r As DataGridViewRow In grid.Rows
+                                       Dim v As String() = r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)).ToArray()
+                                       If Not r.IsNewRow AndAlso Not String.IsNullOrEmpty(v(0)) Then lines.ConnectionTypes.Add(New ConnectionConfig.LineType With {.InternalName = v(0), .ConnectionTypeName = v(1), .ConnectionLineColor = v(2), .LinePattern = v(3), .Layer = v(4)})
+                                   Next
                                    Call New ConnectionConfig().SaveConnectionLines(lines)
                                End Sub
                     Case ESettingFormSection.ERPDataSetting
