@@ -51,10 +51,10 @@ Namespace AcadStandIn
                 Typed.AddRange(text.Replace(vbCrLf, vbLf).Split({vbLf(0), vbCr(0)}))
             End SyncLock
         End Sub
-        ''' <summary>Text as AutoCAD takes it from a script: Enter, Return and space end a token; a (lisp) form is one token.</summary>
         ' True while CommandWillStart is raised: text sent then (a cancel) goes ahead of the answers typed after the
         ' command name and reaches the starting command's first prompt.
         Private Shared Starting As Boolean
+        ''' <summary>Text as AutoCAD takes it from a script: Enter, Return and space end a token; a (lisp) form is one token.</summary>
         Public Shared Sub SendText(text As String)
             Dim tokens = Tokenize(text)
             SyncLock Sent
