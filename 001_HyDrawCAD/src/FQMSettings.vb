@@ -32,6 +32,9 @@ Public Class FQMSettings
 #End Region
 
     Private Sub ButtOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtOK.Click
+        If Not validateQMData() Then
+            Exit Sub
+        End If
         SaveQMSettings()
         ' Saves to the document captured on Load, not to whichever drawing is active when OK is
         ' pressed.
