@@ -175,6 +175,8 @@ Public Class HyDrawCommands
                         trans.Commit()
                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
                         trans.Abort()
+                        MsgBox(ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
+                        Exit Sub
                     End Try
                 End Using
 
@@ -404,7 +406,7 @@ Public Class HyDrawCommands
                     blocTR.Name = strBlock
 
                 Else
-                    Throw New System.Exception(String.Format("File {0} is not found for library item {1}", strFileName))
+                    Throw New System.Exception(String.Format("File {0} is not found for library item {1}", strFileName, oCount))
                 End If
             Else
                 bloc = blockTable(strBlock)
@@ -1127,6 +1129,8 @@ Public Class HyDrawCommands
                         trans.Commit()
                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
                         trans.Abort()
+                        MsgBox(ex.Message, MsgBoxStyle.OkOnly, HyDrawMsgCaption)
+                        Exit Sub
                     End Try
                 End Using
 
@@ -1428,6 +1432,9 @@ Public Class HyDrawCommands
             trans.Commit()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             trans.Abort()
+        Finally
+            trans.Dispose()
+            docLock.Dispose()
         End Try
     End Sub
 
@@ -1444,6 +1451,9 @@ Public Class HyDrawCommands
             trans.Commit()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             trans.Abort()
+        Finally
+            trans.Dispose()
+            docLock.Dispose()
         End Try
     End Sub
 
