@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Windows
+Imports System.Runtime.InteropServices
 Imports VestLocalization
 Imports HyDrawCAD_Connections
 Imports AcApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
@@ -45,7 +46,11 @@ Public Class HyDrawContextMenu
             RemoveHandler oStretch.Click, New EventHandler(AddressOf StretchConn)
             RemoveHandler oMatch.Click, New EventHandler(AddressOf MatchConn)
             RemoveHandler oJoin.Click, New EventHandler(AddressOf JoinConn)
-            RemoveHandler oConn.Click, New EventHandler(AddressOf ConnLine)
+            For Each oItem As MenuItem In oContextMenuConn.MenuItems
+                For Each oSub As MenuItem In oItem.MenuItems
+                    RemoveHandler oSub.Click, New EventHandler(AddressOf ConnLine)
+                Next
+            Next
             ' Resetting the field lets AttachConnContextMenu build and register the menu again.
             oContextMenuConn = Nothing
         End If
@@ -152,6 +157,7 @@ Public Class HyDrawContextMenu
                 Application.AddObjectContextMenuExtension(RXObject.GetClass(GetType(Polyline)), oContextMenuConn)
             End If
         Catch
+            oContextMenuConn = Nothing
         End Try
     End Sub
 
@@ -364,9 +370,7 @@ Public Class HyDrawContextMenu
             ' "BYLAYER" is matched regardless of case, and the layer's colour comes back as an OLE
             ' integer.
             If LineColor.ToUpper = "BYLAYER" Then
-                ' This lookup runs before the pattern lookup below, which is where acDoc is
-                ' refreshed. So the colour is read from whatever document acDoc held before this
-                ' call.
+                ' The layer colour is read from the active document.
                 LineColor = GetColorByLayer(oConnections.ConnectionType(LineName).Layer())
             End If
             If linePattern.ToUpper = "BYLAYER" Then
@@ -394,8 +398,8 @@ Public Class HyDrawContextMenu
 
         Dim ltr As LayerTableRecord
         Dim workingColor As System.Drawing.Color
-        ' Uses the acDoc field as last assigned, not the currently active document.
-        ' GetLinePatternByLayer and the click handlers reassign that field.
+        ' Refreshes the acDoc field so the layer is read from the active document.
+        acDoc = AcApp.DocumentManager.MdiActiveDocument
         Dim wi As Transaction = acDoc.Database.TransactionManager.StartTransaction()
 
         Try
@@ -477,8 +481,7 @@ Public Class HyDrawContextMenu
         End If
         Dim LinePattern As String = "Continuous"
         Dim workingColor As System.Drawing.Color = Color.Red
-        ' Refreshes the acDoc field as a side effect, and GetColorByLayer reads that field
-        ' afterwards.
+        ' Refreshes the acDoc field as a side effect.
         acDoc = AcApp.DocumentManager.MdiActiveDocument
         Dim wi As Transaction = acDoc.Database.TransactionManager.StartTransaction()
         Try
@@ -517,9 +520,12 @@ Public Class HyDrawContextMenu
         ' both side edges and covers rows 10 to 17.
         cg.FillRectangle(myColor, -1, 10, 18, 8) '' Upper rectangle
         cg.Save()
-        ' The Icon wraps the HICON made by GetHicon without owning it. The handle stays allocated
-        ' until DestroyIcon is called on it.
-        Return Icon.FromHandle(DrawingImage.GetHicon)
+        cg.Dispose()
+        myColor.Dispose()
+        myImgeGraphics.Dispose()
+        ' The returned Icon owns a copy of the HICON made by GetHicon; the original handle is
+        ' destroyed.
+        Return ToOwnedIcon(DrawingImage)
     End Function
     Private Function GetLineDASHIcon(ByVal ColorNumber As String) As System.Drawing.Icon
         Dim cg As Graphics
@@ -535,7 +541,27 @@ Public Class HyDrawContextMenu
         cg = Graphics.FromImage(DrawingImage)
         cg.FillRectangle(myColor, -1, 10, 18, 8) '' Upper rectangle
         cg.Save()
-        Return Icon.FromHandle(DrawingImage.GetHicon)
+        cg.Dispose()
+        myColor.Dispose()
+        myImgeGraphics.Dispose()
+        Return ToOwnedIcon(DrawingImage)
+    End Function
+
+    <DllImport("user32.dll")>
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
+    ''' <summary>
+    ''' Returns an Icon owning a copy of the bitmap's HICON, then releases the HICON and the bitmap.
+    ''' </summary>
+    Private Function ToOwnedIcon(ByVal DrawingImage As Bitmap) As System.Drawing.Icon
+        Dim hIcon As IntPtr = DrawingImage.GetHicon
+        Try
+            Return CType(Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+        Finally
+            DestroyIcon(hIcon)
+            DrawingImage.Dispose()
+        End Try
     End Function
 
 

@@ -16,3 +16,4 @@ static int slot(int h) {
 int SetParent(int child, int newParent) { int i = slot(child), old = parent[i]; parent[i] = newParent; return old; }
 int SetWindowLongA(int hwnd, int index, int value) { int i = slot(hwnd), old = longv[i]; longv[i] = value; return old; }
 int ShowWindow(int hwnd, int cmd) { int i = slot(hwnd), was = shown[i]; shown[i] = cmd != 0; return was; }
+int DestroyIcon(intptr_t icon) { return 1; } /* no icons are kept here: destroying one succeeds */
