@@ -243,7 +243,7 @@ Public Class HyDrawEventHandler
                                                     If oNewSymbolsAttr IsNot Nothing Then
                                                         If oNewSymbolsAttr.Count > 0 Then
                                                             For iIndex As Integer = 0 To oNewSymbolsAttr.Count - 1
-                                                                Dim oAttdText As DBText = oTrans.GetObject(oNewSymbolsAttr(iIndex), OpenMode.ForWrite)
+                                                                Dim oAttdText As DBText = oTrans.GetObject(oNewSymbolsAttr(iIndex), OpenMode.ForWrite, True)
                                                                 ' Every collected display text is erased on the
                                                                 ' first copied envelope. When several envelopes are
                                                                 ' copied together, the later passes find the texts
@@ -387,7 +387,7 @@ Public Class HyDrawEventHandler
                             ' the envelope is redrawn or relocated rather than the text itself.
                             Dim envHandle As String = symbProp.GetEnvHandleOfDisplayText(e.DBObject) '' Envelope display text modified, need to move/copy the related items (Envelope, Symb & Connections)
                             Dim ObjID As ObjectId = GetObjectIDFromHandle(envHandle)
-                            ModifiedSymbols.Add(ObjID)
+                            If ObjID.IsNull = False Then ModifiedSymbols.Add(ObjID)
                         End If
                     ElseIf EntityCreationCommands.Contains(oDocument.CommandInProgress.ToUpper) Then
                         If TypeOf (e.DBObject) Is Line Or TypeOf (e.DBObject) Is Arc Or TypeOf (e.DBObject) Is Polyline Then
