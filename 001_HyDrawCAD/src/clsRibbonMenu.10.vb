@@ -327,8 +327,8 @@ Partial Public Class clsRibbonMenu
     End Function
 
     ''' <summary>
-    ''' Opens an embedded resource by appending ImageName to the first manifest resource name. For a
-    ''' first name "A.B" and ImageName "c.png" it looks up "A.B.c.png".
+    ''' Opens the embedded resource whose manifest name ends with "." and ImageName. For ImageName
+    ''' "c.png" it finds a resource such as "A.B.c.png".
     ''' </summary>
     Protected Shared Function GetEmbeddedResourceStream(ImageName As String) As Stream
 
@@ -336,11 +336,15 @@ Partial Public Class clsRibbonMenu
 
         mNames = Assembly.GetExecutingAssembly().GetManifestResourceNames()
 
-        ' The prefix is the whole first manifest resource name, so the result depends on which
-        ' name the assembly lists first. An assembly with no embedded resources makes mNames(0)
-        ' throw. A composed name that matches nothing returns Nothing, and the caller owns any
-        ' returned stream and must dispose it.
-        Return Assembly.GetExecutingAssembly().GetManifestResourceStream(mNames(0) & "." & ImageName)
+        ' The first manifest name that ends with "." and ImageName is opened. A name that matches
+        ' nothing returns Nothing, and the caller owns any returned stream and must dispose it.
+        For Each mName As String In mNames
+            If mName.EndsWith("." & ImageName, StringComparison.Ordinal) Then
+                Return Assembly.GetExecutingAssembly().GetManifestResourceStream(mName)
+            End If
+        Next
+
+        Return Nothing
 
     End Function
 
