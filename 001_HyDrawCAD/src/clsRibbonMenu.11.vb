@@ -257,18 +257,19 @@ Partial Public Class clsRibbonMenu : Implements IExtensionApplication
                 Dim InternalName As String = connectiontypes.InternalNameByName(LineName)
 
                 LineColor = connectiontypes.ConnectionType(InternalName).ConnectionLineColor
+                LinePattern = connectiontypes.ConnectionType(InternalName).LinePattern
             End Try
 
             ' BYLAYER is resolved through the layer named in the connection config. Note that
             ' GetColorByLayer creates that layer if it is missing.
             If LineColor.ToUpper = "BYLAYER" Then LineColor = CStr(GetColorByLayer(connectiontypes.ConnectionType(LineName).Layer))
-            If LinePattern.ToUpper = "BYLAYER" Then LinePattern = GetLinePatternByLayer(connectiontypes.ConnectionType(LineName).Layer)
+            If LinePattern IsNot Nothing AndAlso LinePattern.ToUpper = "BYLAYER" Then LinePattern = GetLinePatternByLayer(connectiontypes.ConnectionType(LineName).Layer)
             ' Integer.TryParse sets colorNum to 0 when the text is not numeric. A non-numeric
             ' colour therefore gives 0, not the 255 default.
             Integer.TryParse(LineColor, colorNum)
             ' Any pattern other than CONTINUOUS, compared case-insensitively, counts as
             ' dashed. This includes the empty string returned when no document is open.
-            If LinePattern.ToUpper <> "CONTINUOUS" Then IsDashLine = True
+            If LinePattern IsNot Nothing AndAlso LinePattern.ToUpper <> "CONTINUOUS" Then IsDashLine = True
         Catch ex As System.Exception
         End Try
         Return colorNum
@@ -395,6 +396,9 @@ Partial Public Class clsRibbonMenu : Implements IExtensionApplication
         ' outside the bitmap are clipped.
         gfx.FillRectangle(brushWhite, -1, 10, 18, 8)
         gfx.Save()
+        gfx.Dispose()
+        brushWhite.Dispose()
+        AutoImg.Dispose()
         Return LineImage
 
     End Function
@@ -424,9 +428,13 @@ Partial Public Class clsRibbonMenu : Implements IExtensionApplication
         gfx = System.Drawing.Graphics.FromImage(LineImage)
         gfx.FillRectangle(brushWhite, -1, 10, 18, 8)
         gfx.Save()
+        gfx.Dispose()
+        brushWhite.Dispose()
+        AutoImg.Dispose()
         Return LineImage
 
     End Function
+    Private Declare Function DestroyLineIconHandle Lib "user32.dll" Alias "DestroyIcon" (ByVal hIcon As IntPtr) As Boolean
     ''' <summary>
     ''' Same drawing as GetButtonImage, returned as an Icon built from the bitmap's icon handle.
     ''' </summary>
@@ -446,7 +454,16 @@ Partial Public Class clsRibbonMenu : Implements IExtensionApplication
         Dim gfx As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(LineImage)
         gfx.FillRectangle(brushWhite, -1, 10, 18, 8)
         gfx.Save()
-        Return System.Drawing.Icon.FromHandle(LineImage.GetHicon)
+        gfx.Dispose()
+        brushWhite.Dispose()
+        AutoImg.Dispose()
+        Dim hIcon As IntPtr = LineImage.GetHicon
+        Dim tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+        Dim resultIcon As System.Drawing.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        tmpIcon.Dispose()
+        DestroyLineIconHandle(hIcon)
+        LineImage.Dispose()
+        Return resultIcon
 
     End Function
 
