@@ -83,8 +83,8 @@ Partial Public Class clsRibbonMenu
         item1 = New RibbonMenuItem
         item1.Text = oResManager.GetString("RibbonFromLibrary")
         item1.ToolTip = oResManager.GetString("RibbonFromLibraryTootTip")
-        rbsButton1.KeyTip = "L"
-        rbsButton1.Id = "LibraryExplorer"
+        item1.KeyTip = "L"
+        item1.Id = "LibraryExplorer"
         item1.CommandParameter = "LibraryExplorer "
         item1.Size = RibbonItemSize.Standard
         item1.Image = LoadImage("Insert_16")
@@ -99,8 +99,8 @@ Partial Public Class clsRibbonMenu
         toolTipForButton.Content = oResManager.GetString("RibbonFromPartsListContent")
         item1 = New RibbonMenuItem
         item1.Text = oResManager.GetString("FromPartsList")
-        rbsButton1.KeyTip = "P"
-        rbsButton1.Id = "InsertFromPartsList"
+        item1.KeyTip = "P"
+        item1.Id = "InsertFromPartsList"
         item1.CommandParameter = "InsertFromPartsList"
         item1.Size = RibbonItemSize.Standard
         item1.Image = LoadImage("Insert_PartList")
@@ -411,7 +411,7 @@ Partial Public Class clsRibbonMenu
         toolTipForButton.Title = oResManager.GetString("SymbolPortTitle")
         toolTipForButton.Content = oResManager.GetString("SymbolPortContent")
         rbsButton = New RibbonButton
-        rbsButton.KeyTip = "IP"
+        rbsButton.KeyTip = "IS"
         rbsButton.Text = oResManager.GetString("SymbolPort")
         rbsButton.CommandParameter = "InsertSymPort"
         rbsButton.Id = "InsertSymPort"
