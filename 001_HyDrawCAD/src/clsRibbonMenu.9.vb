@@ -193,6 +193,7 @@ Partial Public Class clsRibbonMenu
             Dim iconImage As System.Drawing.Icon = GetImage(ImageName)
             iconImage.Save(memStream)
         End If
+        memStream.Position = 0
         ' StreamSource only takes effect when set between BeginInit and EndInit.
         bmpImage = New BitmapImage()
         bmpImage.BeginInit()
