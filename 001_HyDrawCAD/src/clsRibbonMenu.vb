@@ -28,6 +28,7 @@ Partial Public Class clsRibbonMenu
     Private DrgSetting As HyDrawCAD900_Utility.Settings
     Private Const strXDataAppName As String = "VESTHyDraw"
     Private Const BalloonXdataAppName As String = "HyDrawBalloon"
+    Private MigrationChecked As Boolean = False
 #End Region
 
 #Region " 'INTERFACE IMPLEMENTATION' "
@@ -44,7 +45,7 @@ Partial Public Class clsRibbonMenu
             If Not acApp.DocumentManager.MdiActiveDocument Is Nothing Then
                 SetUINEvents()
             Else
-                CreateRibbon()
+                SetUINEvents()
             End If
         End If
 
@@ -346,6 +347,10 @@ Partial Public Class clsRibbonMenu
     ''' not anything was migrated.
     ''' </summary>
     Private Sub MigrateSettingsForFirstTime()
+        If MigrationChecked Then
+            Exit Sub
+        End If
+        MigrationChecked = True
         Try
             Dim RPath As String = "HKEY_LOCAL_MACHINE\Software\VEST\HyDraw\R900\HyDraw-F001:409"
             Dim IsFirstInstallation As String = My.Computer.Registry.GetValue(RPath & "\HyDrawVariable", "IsNewInstallation", Nothing)
@@ -383,8 +388,8 @@ Partial Public Class clsRibbonMenu
 
     ''' <summary>
     ''' Creates only the tabs that do not exist yet. Home, System and Services go to positions 0–2,
-    ''' and Help goes at the end. The licence check and migration run on every call, including each
-    ''' workspace change.
+    ''' and Help goes at the end. The licence check runs on every call, including each workspace
+    ''' change; migration is tried once per session.
     ''' </summary>
     Private Sub CreateRibbon()
         Dim ribTabVestHome As RibbonTab = Nothing
