@@ -64,10 +64,16 @@ Public Class FHyDrawUpdate
         If IO.Directory.Exists(sUpdated) = True Then
             ' sPath now points at the language subfolder, so this must come after the main copy.
             sPath = sPath & "it-IT\"
-            arFiles = IO.Directory.GetFiles(sUpdated)
-            For I = 0 To arFiles.Length - 1
-                IO.File.Copy(arFiles(I), sPath & Dir(arFiles(I)), True) 'overwrite the updated files.   
-            Next
+            Try
+                arFiles = IO.Directory.GetFiles(sUpdated)
+                For I = 0 To arFiles.Length - 1
+                    IO.File.Copy(arFiles(I), sPath & Dir(arFiles(I)), True) 'overwrite the updated files.   
+                Next
+            Catch ex As Exception
+                MsgBox("Please close the HyDraw CAD900 and try again.", , Me.Text)
+                BtnNxt.Enabled = True
+                Exit Sub
+            End Try
         End If
 
         Label2.Text = ""
