@@ -69,6 +69,7 @@ Public Class AddNewSubSystem
             If oSelSubSysProp.ShowDialog = Windows.Forms.DialogResult.OK Then
                 e.PropertyChanged.Value = oSelSubSysProp.SelectedItem
             End If
+            oSelSubSysProp.Dispose()
         End If
     End Sub
 
@@ -89,6 +90,7 @@ Public Class AddNewSubSystem
 
             e.PropertyChanged.Value = Value
         End If
+        oSelSubSysProp.Dispose()
 
     End Sub
 
