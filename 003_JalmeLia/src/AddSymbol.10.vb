@@ -52,9 +52,10 @@ Partial Public Class AddSymbol
             For FolderIndex As Integer = 0 To 20
                 If FolderIndex <> 0 Then
                     FolderName = DateTime.Now.Year.ToString() & "-" & FolderIndex
-                    FolderPath = FolderPath & "\" & FolderName
+                    FolderPath = SymbolsPath & "\" & FolderName
+                    If Not Directory.Exists(FolderPath) Then Exit For
                 End If
-                If Directory.GetFiles(FolderPath).Length < 1000 Then
+                If Directory.GetFiles(FolderPath, "*", SearchOption.AllDirectories).Length < 1000 Then
                     Exit For
                 End If
             Next
@@ -285,6 +286,8 @@ Partial Public Class AddSymbol
                     ' Errors here are not rethrown, so the closing and restoring steps below still
                     ' run.
                     acTransaction.Abort()
+                    MsgBox(ex.ToString())
+                    IsSolExists = True
                 Finally
                     acDocLock.Dispose()
                     acTransaction.Dispose()
