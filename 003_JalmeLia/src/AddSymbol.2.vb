@@ -180,6 +180,7 @@ Partial Public Class AddSymbol
                     blockTableRecord.DowngradeOpen()
                     blockTableRecord.Dispose()
                     acTrans.Commit()
+                    SolEntity = Sol_text
                 Catch ex As System.Exception
                     acTrans.Abort()
                 Finally
