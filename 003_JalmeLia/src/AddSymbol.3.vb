@@ -116,8 +116,8 @@ Partial Public Class AddSymbol
         Dim xspc As Double = ptzero.X
         Dim yspc As Double = ptzero.Y
         ' Points within 0.01 of a grid line on both axes are returned unchanged.
-        If (tempPoint.X Mod xspc < 0.01 Or tempPoint.X Mod xspc >= xspc - 0.01) And
-         (tempPoint.Y Mod yspc < 0.01 Or tempPoint.Y Mod yspc >= yspc - 0.01) Then
+        If (Math.Abs(tempPoint.X Mod xspc) < 0.01 Or Math.Abs(tempPoint.X Mod xspc) >= xspc - 0.01) And
+         (Math.Abs(tempPoint.Y Mod yspc) < 0.01 Or Math.Abs(tempPoint.Y Mod yspc) >= yspc - 0.01) Then
             Return tempPoint
         End If
         Dim nearestPoint3dCollection = New Point3dCollection()
@@ -290,6 +290,7 @@ Partial Public Class AddSymbol
                     Dim objSymbolProperty As New SymbolProperty(oDocument)
                     Dim db As Database = oDocument.Database
                     Dim trans As Transaction = oDocument.Database.TransactionManager.StartTransaction
+                    Dim saveError As Exception = Nothing
                     'Lock a document to be modified
                     Dim DocLock As DocumentLock = oDocument.LockDocument(DocumentLockMode.ProtectedAutoWrite, Nothing, Nothing, False)
 
@@ -361,7 +362,13 @@ Partial Public Class AddSymbol
                                     End If
                                 Else
                                     If ent.Visible Then
-                                        Dim extents As Extents3d = ent.GeometricExtents
+                                        Dim extents As Extents3d
+                                        Try
+                                            extents = ent.GeometricExtents
+                                        Catch exExtents As Exception
+                                            ent.Dispose()
+                                            Continue While
+                                        End Try
                                         If firstsymbbol = True Then
                                             minExtents(0) = extents.MinPoint.X
                                             minExtents(1) = extents.MinPoint.Y
@@ -448,11 +455,14 @@ Partial Public Class AddSymbol
                             objSymbolData.AddNewSymbolData(strDwgName, FolderID, strSymbolFName, ComponentType, ApplicationType, False)
                             objSymbolData.Dispose()
                             objSymbolData = Nothing
+                        Else
+                            objSymbolData.Dispose()
                         End If
                         btr.Dispose()
                         trans.Commit()
                     Catch ex As Exception
                         trans.Abort()
+                        saveError = ex
                     Finally
                         ' the outermost Dispose() call triggers the real unlock' So no need for a Using block for a 'DocumentLock
                         DocLock.Dispose()
@@ -461,7 +471,7 @@ Partial Public Class AddSymbol
                     ' The preview image is taken before the new drawing is closed. That drawing is
                     ' discarded because SaveAs has already written the file. In build mode the
                     ' source drawing is also closed without saving.
-                    SaveImage(oDocument, False)
+                    If saveError Is Nothing Then SaveImage(oDocument, False)
                     MakePreviousDocumentCurrent()
                     oDocument.CloseAndDiscard()
                     If IsBuildMode = True Then
@@ -470,6 +480,7 @@ Partial Public Class AddSymbol
 
                     oActiveDocument = oDocsManager.MdiActiveDocument
                     oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
+                    If saveError IsNot Nothing Then Throw saveError
                     Dim SymbollibraryData As New SymbolLibraryData(strDataPath)
                     Dim ViewData As System.Data.DataTable = SymbollibraryData.GetPageData(FolderID)
                     Dim SymbolDisplayOrder As Integer = 0
