@@ -83,6 +83,13 @@ Partial Public Class AddSymbol
             acTrans.Commit()
         Catch ex As System.Exception
             acTrans.Abort()
+            If Not SymbolId.IsNull AndAlso Not SymbolId.IsErased Then
+                Using acEraseTrans As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
+                    acEraseTrans.GetObject(SymbolId, OpenMode.ForWrite).Erase(True)
+                    acEraseTrans.Commit()
+                End Using
+            End If
+            MessageBox.Show(If(String.IsNullOrEmpty(strErrorMessage), ex.Message, strErrorMessage))
         Finally
             acTrans.Dispose()
         End Try
@@ -115,6 +122,7 @@ Partial Public Class AddSymbol
             ' gives a zero-size rectangle, Clone fails, and the uncropped copy is returned.
             Dim oRectangle As New System.Drawing.Rectangle(iLeft, iTop, iRight - iLeft, iBottom - iTop)
             oCroppedBitmap = oBitmap.Clone(oRectangle, oBitmap.PixelFormat)
+            oBitmap.Dispose()
         Catch ex As System.Exception
             oCroppedBitmap = oBitmap
         End Try
