@@ -41,14 +41,16 @@ Partial Public Class AddSymbol
             PortMaxY = Port.GeometryExtentsBestFit.MaxPoint.TransformBy(BlkRef.BlockTransform).Y
             PortMinY = Port.GeometryExtentsBestFit.MinPoint.TransformBy(BlkRef.BlockTransform).Y
 
-            'Flip Y for a rotated Block Reference.
+            'Reorder X and Y extents for a rotated Block Reference.
             If BlkRef.Rotation > 0 Then
-                ' Swaps PortMaxY and PortMinY without a temporary. With Max=5 and Min=2, Max
-                ' becomes 7, then Min becomes 5, then Max becomes 2. From here PortMaxY holds the
-                ' lower Y, so the top and bottom tests below are reversed for a rotated reference.
-                PortMaxY = PortMinY + PortMaxY
-                PortMinY = PortMaxY - PortMinY
-                PortMaxY = PortMaxY - PortMinY
+                ' Rotation can leave the transformed corners inverted in X, Y or both. Reorder
+                ' them so PortMaxX and PortMaxY always hold the larger world coordinates.
+                Dim TempMax As Double = Math.Max(PortMaxX, PortMinX)
+                PortMinX = Math.Min(PortMaxX, PortMinX)
+                PortMaxX = TempMax
+                TempMax = Math.Max(PortMaxY, PortMinY)
+                PortMinY = Math.Min(PortMaxY, PortMinY)
+                PortMaxY = TempMax
             End If
 
             'Find And Read Text Value of Attrubute Tag Alias
@@ -230,6 +232,7 @@ Partial Public Class AddSymbol
             acTrans.Commit()
         Catch ex As System.Exception
             acTrans.Abort()
+            Throw
 
         Finally
             ' The lock is released before the transaction that was started under it is disposed.
