@@ -182,9 +182,9 @@ Partial Public Class AddSymbol
                             pt3d = minPt
 
                             acPoly.SetPointAt(0, New Point2d(pt3d.X, pt3d.Y))
-                            acPoly.SetPointAt(0, New Point2d(pt3d.X + Boundarywidth, pt3d.Y))
-                            acPoly.SetPointAt(0, New Point2d(pt3d.X + Boundarywidth, pt3d.Y + Boundaryheight))
-                            acPoly.SetPointAt(0, New Point2d(pt3d.X, pt3d.Y + Boundaryheight))
+                            acPoly.SetPointAt(1, New Point2d(pt3d.X + Boundarywidth, pt3d.Y))
+                            acPoly.SetPointAt(2, New Point2d(pt3d.X + Boundarywidth, pt3d.Y + Boundaryheight))
+                            acPoly.SetPointAt(3, New Point2d(pt3d.X, pt3d.Y + Boundaryheight))
                         End If
 
                     End If
@@ -398,6 +398,7 @@ Partial Public Class AddSymbol
         iImageHeight = CUInt((iImageHeight + 0.508) * 4)
 
         Dim op As UInteger
+        Dim smoothOption As Object = Nothing
         Try
             ' Save the current Model Background Color
             op = CUInt(Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Display.GraphicsWinModelBackgrndColor)
@@ -406,18 +407,19 @@ Partial Public Class AddSymbol
                Display.GraphicsWinModelBackgrndColor =
                Convert.ToUInt32(ColorTranslator.ToOle(Color.White))
 
-            Dim smoothOption = AcadBase.Core.Application.GetSystemVariable("LINESMOOTHING")
-            ' Line smoothing is switched off for the capture. The previous value is put back only
-            ' after CaptureImage returns normally.
+            smoothOption = AcadBase.Core.Application.GetSystemVariable("LINESMOOTHING")
+            ' Line smoothing is switched off for the capture. The previous value is put back in
+            ' Finally, whether or not CaptureImage returns normally.
             AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", 0)
             '------------VES-3754---------
             '----------VES-4334-----------------------
             CaptureImage(CInt(iImageWidth), CInt(iImageHeight), False)
 
-            AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", smoothOption)
-
         Catch
         Finally
+            If smoothOption IsNot Nothing Then
+                AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", smoothOption)
+            End If
             Autodesk.AutoCAD.ApplicationServices.Application.Preferences.
                 Display.GraphicsWinModelBackgrndColor = op
         End Try
@@ -469,7 +471,7 @@ Partial Public Class AddSymbol
             iImageHeight *= 3.9
 
             If CUInt(iImageWidth) > 256 Then
-                iImageHeight = iImageHeight * iImageWidth / 256
+                iImageHeight = iImageHeight * 256 / iImageWidth
 
                 iImageWidth = 256
             Else
@@ -485,6 +487,7 @@ Partial Public Class AddSymbol
             End If
 
             Dim op As UInteger
+            Dim smoothOption As Object = Nothing
 
             Try
                 ' Save the current Model Background Color
@@ -494,15 +497,17 @@ Partial Public Class AddSymbol
                    Display.GraphicsWinModelBackgrndColor =
                    Convert.ToUInt32(ColorTranslator.ToOle(Color.White))
 
-                Dim smoothOption = AcadBase.Core.Application.GetSystemVariable("LINESMOOTHING")
+                smoothOption = AcadBase.Core.Application.GetSystemVariable("LINESMOOTHING")
                 AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", 0)
 
                 CaptureImage(CInt(iImageWidth), CInt(iImageHeight), True) '------------VES-3754---------
 
-                AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", smoothOption)
-
             Catch
+                Throw
             Finally
+                If smoothOption IsNot Nothing Then
+                    AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", smoothOption)
+                End If
                 Autodesk.AutoCAD.ApplicationServices.Application.Preferences.
                     Display.GraphicsWinModelBackgrndColor = op
             End Try
