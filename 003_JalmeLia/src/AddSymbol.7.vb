@@ -126,7 +126,7 @@ Partial Public Class AddSymbol
         Finally
             transaction.Dispose()
         End Try
-        If ltScale > 4 Then Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LTSCALE", 4)
+        If ltScale > 4 Then ltScale = 4
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("LTSCALE", ltScale)
     End Sub
     Public Sub CreatePreviewImage(ByVal acTempDoc As Document, ByVal owidth As UInteger, ByVal oheight As UInteger)
