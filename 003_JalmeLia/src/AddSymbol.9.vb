@@ -108,9 +108,9 @@ Partial Public Class AddSymbol
         If pKeyObjResult.Status = PromptStatus.OK Then
             Dim UserSelectedKeyWord As String
             UserSelectedKeyWord = pKeyObjResult.StringResult
-            ' Any keyword other than the exact text "Plugged", including the default, gives an
+            ' Any keyword other than the plugged keyword, including the default, gives an
             ' open port.
-            If UserSelectedKeyWord.Equals("Plugged") Then
+            If UserSelectedKeyWord.Equals(ResObj.GetString("Plugged")) Then
                 isGAPluggedPort = True
             End If
         Else
@@ -209,6 +209,8 @@ Partial Public Class AddSymbol
         IsolationFlag = False
         ' The default of 1 means no scaling when no PORT block is found.
         Dim dibScale As Double = 1.0
+        Dim isSymbolSaved As Boolean = False
+        Dim isTempDocClosed As Boolean = False
 
         '' Wblock to transfer selected symbol into new drawing 
         Try
@@ -284,10 +286,9 @@ Partial Public Class AddSymbol
                 ' InsPnt is the origin, so this moves the picked point there. A pick at (50,20)
                 ' shifts every entity by (-50,-20).
                 Dim TansMatRot As Matrix3d = Matrix3d.Displacement(IntialInsPoint.GetVectorTo(InsPnt))
-                ' The factor is the reciprocal of the PORT block's X scale, rounded to one decimal
-                ' place. A scale of 2.5 gives 0.4 and a unit-size symbol. A scale of 3 gives
-                ' 0.333, rounded to 0.3, so the result is 0.9 rather than 1.
-                Dim scaleMatrix As Matrix3d = Matrix3d.Scaling(Math.Round(1.0 / dibScale, 1), InsPnt)
+                ' The factor is the reciprocal of the PORT block's X scale, so the symbol is saved
+                ' at unit size. A scale of 2.5 gives 0.4.
+                Dim scaleMatrix As Matrix3d = Matrix3d.Scaling(1.0 / dibScale, InsPnt)
 
                 objBTR = acBlkTblRec.GetEnumerator()
                 While objBTR.MoveNext
@@ -375,21 +376,24 @@ Partial Public Class AddSymbol
                     entItem.Erase()
                 End If
                 Start.Commit()
+                isSymbolSaved = True
             Catch ex As Exception
                 Start.Abort()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, MsgHeading)
             Finally
                 objLock.Dispose()
                 Start.Dispose()
             End Try
 
-            ' Errors here and in the outer Try are swallowed. The update event below is raised
-            ' either way.
+            ' Errors in the outer Try are swallowed. The update event below is raised only when
+            ' the drawing was saved.
             Try
 
                 SavePortImage(oTempDoc, CentralValues, maxValue)
                 ' The source document is made current before the temporary one is closed.
                 MakePreviousDocumentCurrent()
                 oTempDoc.CloseAndDiscard()
+                isTempDocClosed = True
                 ' In build mode the source drawing is also closed and its changes are discarded.
                 If isBuildMode Then
                     oActiveDocument.CloseAndDiscard()
@@ -398,7 +402,11 @@ Partial Public Class AddSymbol
                 oActiveDocument = oDocsManager.CurrentDocument
                 oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
 
-            Catch
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, MsgHeading)
+                If Not isTempDocClosed Then
+                    oTempDoc.CloseAndDiscard()
+                End If
             End Try
 
         Catch
@@ -407,7 +415,9 @@ Partial Public Class AddSymbol
 
         IsProcessing = False
         SelectedEntities = Nothing
-        RaiseEvent UpdateImageinLE(True, strSymbolName, LibraryType, False)
+        If isSymbolSaved Then
+            RaiseEvent UpdateImageinLE(True, strSymbolName, LibraryType, False)
+        End If
     End Sub
 
     ''' <summary>
