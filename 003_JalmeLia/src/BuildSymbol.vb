@@ -72,7 +72,7 @@ Public Class BuildSymbol
             ' Uses whatever LibraryType holds at this point, not a fixed "COMPONENT".
             SetDefaultApplicationAndComponentType(LibraryType, oResManager)
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
