@@ -35,12 +35,14 @@ Friend Class CLibraryList
         Dim i As Integer
 
         oJalnoVikGenData = New ZalviNex_DataInterface.JalnoVikGenData
-        dtLibraryList = oJalnoVikGenData.GetLibraryDetailsList()
-
-        If Not oJalnoVikGenData Is Nothing Then
-            oJalnoVikGenData.Dispose()
-            oJalnoVikGenData = Nothing
-        End If
+        Try
+            dtLibraryList = oJalnoVikGenData.GetLibraryDetailsList()
+        Finally
+            If Not oJalnoVikGenData Is Nothing Then
+                oJalnoVikGenData.Dispose()
+                oJalnoVikGenData = Nothing
+            End If
+        End Try
 
         strPLibraryID = String.Empty
         For i = 0 To dtLibraryList.Rows.Count - 1
