@@ -72,16 +72,20 @@ Friend Class CNodeData
     ''' </summary>
     Public Function GetSymbolDetailsByDrawingName(ByVal strDatabasePath As String, ByVal strDrawingName As String, ByRef strPath As String, ByRef strSymbolType As String, ByRef strCompType As String, ByRef strMsg As String) As Boolean
         Dim oSymbolLibraryData As New SymbolLibraryData(strDatabasePath)
-        Dim dtGenData As DataTable = oSymbolLibraryData.GetSymbolDetailsByDrawingName(strDrawingName)
+        Dim dtGenData As DataTable
         Dim oGenData As JalnoVikGenData
         Dim oDataList As ComponentData
         Dim i As Integer
         ' The library object is released right after the query, and from then on only the returned
         ' DataTable is read.
-        If Not oSymbolLibraryData Is Nothing Then
-            oSymbolLibraryData.Dispose()
-            oSymbolLibraryData = Nothing
-        End If
+        Try
+            dtGenData = oSymbolLibraryData.GetSymbolDetailsByDrawingName(strDrawingName)
+        Finally
+            If Not oSymbolLibraryData Is Nothing Then
+                oSymbolLibraryData.Dispose()
+                oSymbolLibraryData = Nothing
+            End If
+        End Try
 
         oGenData = New JalnoVikGenData
         oDataList = New ComponentData
@@ -94,6 +98,7 @@ Friend Class CNodeData
                 Exit Function
             Next
         Catch ex As Exception
+            strMsg = ex.Message
             GetSymbolDetailsByDrawingName = False
             Exit Function
         Finally
