@@ -203,6 +203,7 @@
         Dim j As Integer
         Dim TempID As Integer
         Dim TempString As String
+        Dim TempBool As Boolean
         For i = 1 To mvarCount
             For j = i + 1 To mvarCount
                 ' CDbl parses with the current culture and throws on an empty or non-numeric
@@ -234,6 +235,18 @@
                     TempString = mvarCavityFootprintName(i)
                     mvarCavityFootprintName(i) = mvarCavityFootprintName(j)
                     mvarCavityFootprintName(j) = TempString
+                    TempString = mvarMounting(i)
+                    mvarMounting(i) = mvarMounting(j)
+                    mvarMounting(j) = TempString
+                    TempString = mvarNominalID(i)
+                    mvarNominalID(i) = mvarNominalID(j)
+                    mvarNominalID(j) = TempString
+                    TempBool = mvarWithOring(i)
+                    mvarWithOring(i) = mvarWithOring(j)
+                    mvarWithOring(j) = TempBool
+                    TempBool = mvarWithThroughBoltHoles(i)
+                    mvarWithThroughBoltHoles(i) = mvarWithThroughBoltHoles(j)
+                    mvarWithThroughBoltHoles(j) = TempBool
                 End If
             Next j
         Next i
