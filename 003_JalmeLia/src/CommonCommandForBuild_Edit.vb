@@ -259,6 +259,8 @@ Public Class CommonCommandForBuild_Edit
                 tr.Commit()
             Catch ex As System.Exception
                 tr.Abort()
+                EditingDocument.Editor.WriteMessage(ex.Message & vbCr)
+                Exit Sub
             End Try
         End Using
 
@@ -328,8 +330,8 @@ Public Class CommonCommandForBuild_Edit
             ' any active command and ChrW(32) acts as Enter after _CLOSE.
             If EditingDocument.CommandInProgress.ToUpperInvariant = "SAVECHANGES" Then
                 If LibraryTpe.ToUpperInvariant.Equals("SUBSYSTEM") Then
-                    ' A subsystem keeps solenoid texts only when the user cancels in
-                    ' IsSolenoidDBTextExists. In that case the drawing is closed instead of being
+                    ' A subsystem keeps solenoid texts when the user cancels in
+                    ' IsSolenoidDBTextExists or erasing them fails. In that case the drawing is closed instead of being
                     ' saved to the library.
                     If IsSolenoidDBTextExists() Then
                         EditingDocument.SendStringToExecute(ChrW(3) & ChrW(3), True, False, False)
@@ -348,7 +350,7 @@ Public Class CommonCommandForBuild_Edit
     End Sub
 
     ''' <summary>
-    ''' Returns True only when matching texts exist and the user chose Cancel. On OK they are erased
+    ''' Returns True when matching texts exist and the user chose Cancel, or when the check fails. On OK they are erased
     ''' and the result is False. If SelectAll fails, for example on an empty drawing, the result is
     ''' False.
     ''' </summary>
@@ -416,6 +418,7 @@ Public Class CommonCommandForBuild_Edit
             Tr.Commit()
         Catch ex As System.Exception
             Tr.Abort()
+            isSolenoidPresent = True
         Finally
             Tr.Dispose()
             acLckDoc.Dispose()
