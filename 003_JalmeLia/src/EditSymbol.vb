@@ -114,7 +114,7 @@ Public Class EditSymbol
     ''' <summary>
     ''' Opens the master drawing at dwgFilePath, collects and scales its entities, renumbers
     ''' solenoid labels, wraps them in a block at the origin and opens that block for editing.
-    ''' Exceptions are caught and dropped, so a failure partway leaves earlier steps, such as
+    ''' Exceptions are caught and reported, so a failure partway leaves earlier steps, such as
     ''' the opened drawing and the user data, in place.
     ''' </summary>
     Public Sub EditMasterSymbol()
@@ -174,6 +174,7 @@ Public Class EditSymbol
             End If
 
         Catch ex As System.Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
     ''' <summary>
