@@ -180,7 +180,6 @@ Public Class HyDrawSymbolListView
                 Else
                     SymbolFilePath = TopLevelLibraryPath & Tempstr(2).Trim
                 End If
-                SymbolFilePath = TopLevelLibraryPath & Tempstr(2).Trim
                 If Tempstr.Length > 3 Then
                     mvrFolderID = Tempstr(3)
                 End If
@@ -193,11 +192,16 @@ Public Class HyDrawSymbolListView
                 End If
                 If IO.File.Exists(Imagepath) Then
                     fs = New IO.FileStream(Imagepath, IO.FileMode.Open, IO.FileAccess.Read)
-                    img = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
-                    img = ScaleImage(img)
-
-                    fs.Close()
-                    fs.Dispose()
+                    Try
+                        Dim srcImg As Image = Image.FromStream(fs)
+                        Dim trimmedImg As Image = RemoveWhiteSpaceFromImage(srcImg)
+                        img = ScaleImage(trimmedImg)
+                        If trimmedImg IsNot img Then trimmedImg.Dispose()
+                        If srcImg IsNot img AndAlso srcImg IsNot trimmedImg Then srcImg.Dispose()
+                    Finally
+                        fs.Close()
+                        fs.Dispose()
+                    End Try
                     ' Every picture is drawn top-left onto a bitmap of the common size, because an
                     ' ImageList stretches all images to its single ImageSize.
                     bmp = New Bitmap(MaxWidth, MaxHeight)
@@ -213,9 +217,10 @@ Public Class HyDrawSymbolListView
                         End If
                         grph.DrawImage(img, 0, 0, CInt(img.Width * TempScale) - 1, CInt(img.Height * TempScale) - 1)
                     End If
+                    grph.Dispose()
                     myImageList.Images.Add(bmp)
                     img.Dispose()
-                    lvItem = New ListViewItem("", ctr)
+                    lvItem = New ListViewItem("", myImageList.Images.Count - 1)
                     lvItem.Tag = symbolsNames(ctr)
                     lvItem.Text = String.Empty
                     ListViewExplorer.Items.Add(lvItem)
@@ -228,8 +233,9 @@ Public Class HyDrawSymbolListView
                     MissingBMP = New Bitmap(MaxWidth, MaxHeight)
                     MissingGraph = Graphics.FromImage(MissingBMP)
                     MissingGraph.DrawImage(ImageToDisplay, New Point(0, 0))
+                    MissingGraph.Dispose()
                     myImageList.Images.Add(MissingBMP)
-                    lvItem = New ListViewItem("", ctr)
+                    lvItem = New ListViewItem("", myImageList.Images.Count - 1)
                     lvItem.Tag = symbolsNames(ctr)
                     lvItem.Text = String.Empty
                     ListViewExplorer.Items.Add(lvItem)
@@ -281,8 +287,9 @@ Public Class HyDrawSymbolListView
         Try
             'get the display scale
             Dim scaleFactor As Single
-            Dim screenGraphics As Graphics = CreateGraphics()
-            scaleFactor = screenGraphics.DpiX / 96.0F
+            Using screenGraphics As Graphics = CreateGraphics()
+                scaleFactor = screenGraphics.DpiX / 96.0F
+            End Using
             'determine the scaled bitmap dimensions
             Dim scaledSize = ScaleSize(sourceImage.Size, scaleFactor)
             'define maximum dimensions
@@ -725,8 +732,8 @@ Handles ListViewExplorer.ItemDrag
             Else
                 ListViewExplorer.ContextMenuStrip = New ContextMenuStrip
             End If
+            RaiseEventListViewExplorer_Click()
         End If
-        RaiseEventListViewExplorer_Click()
     End Sub
 
     ''' <summary>
@@ -874,7 +881,7 @@ Handles ListViewExplorer.ItemDrag
             DisplaySymbols(oUtility.SymbolLibraryPath, SymbolArray) ' This is to add Port Images to the explorer
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
         End Try
 
     End Sub
@@ -1313,7 +1320,7 @@ Handles ListViewExplorer.ItemDrag
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
         End Try
         ClickedFromList = False
     End Sub
