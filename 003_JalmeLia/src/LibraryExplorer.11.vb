@@ -26,7 +26,7 @@ Partial Public Class LibraryExplorer
         
             If Not oComponentType Is Nothing Then
                 For i = 0 To oComponentType.Rows.Count - 1
-                    CombCompType.Items.Add(oComponentType.Rows(i).Item(0))
+                    CombCompType.Items.Add(oComponentType.Rows(i).Item(If(ComponentGroupInternalName.Trim = "", 1, 0)))
                 Next
                 ' Only the group-specific branch selects the first type. The "All" branch leaves
                 ' the selection as it is.
@@ -326,6 +326,7 @@ Partial Public Class LibraryExplorer
         Catch Ex
         Finally
             ManufacturersLoading = False
+            If Not dataComponent Is Nothing Then dataComponent.Dispose()
         End Try
 
 
@@ -353,6 +354,8 @@ Partial Public Class LibraryExplorer
                 Return False
             End If
 
+        Catch XmlEx As Xml.XmlException
+            Return False
         Catch Ex
         End Try
 
@@ -368,14 +371,17 @@ Partial Public Class LibraryExplorer
         Try
             If System.IO.File.Exists(PathToXMLFile) Then
                 Dim xs As New System.Xml.Serialization.XmlSerializer(GetType(HyDrawCAD_DataInterface.ManufacturersSettings))
-                Dim read As New System.IO.StreamReader(PathToXMLFile)
-                mvarVESTOnlineDataSettings = xs.Deserialize(read)
-                read.Close()
+                Using read As New System.IO.StreamReader(PathToXMLFile)
+                    mvarVESTOnlineDataSettings = xs.Deserialize(read)
+                    read.Close()
+                End Using
             Else
                 ' A missing settings file gives default settings, not Nothing.
                 mvarVESTOnlineDataSettings = New HyDrawCAD_DataInterface.ManufacturersSettings
             End If
 
+        Catch ex As InvalidOperationException
+            mvarVESTOnlineDataSettings = New HyDrawCAD_DataInterface.ManufacturersSettings
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
         End Try
@@ -447,11 +453,11 @@ Partial Public Class LibraryExplorer
             If CheckedComboBoxManufacturer.Text = resManager.GetString("All") Then
                 For i = 0 To CheckedComboBoxManufacturer.Items.Count - 1
                     If CheckedComboBoxManufacturer.Items(i) <> resManager.GetString("All") Then
-                        ' Manufacturer items are stored one slot lower than their list position,
-                        ' so with "All" at index 0 the list ["All","A","B"] yields selManufacturer
+                        ' Manufacturer items are stored one slot lower than their list position
+                        ' when "All" is at index 0, so the list ["All","A","B"] yields selManufacturer
                         ' = ["A","B"].
-                        ReDim Preserve selManufacturer(0 To i - 1)
-                        selManufacturer(i - 1) = CheckedComboBoxManufacturer.Items(i).ToString
+                        ReDim Preserve selManufacturer(0 To i - If(CheckedComboBoxManufacturer.Items(0).ToString = resManager.GetString("All"), 1, 0))
+                        selManufacturer(i - If(CheckedComboBoxManufacturer.Items(0).ToString = resManager.GetString("All"), 1, 0)) = CheckedComboBoxManufacturer.Items(i).ToString
                     End If
                 Next
             Else
