@@ -115,7 +115,7 @@ Partial Public Class LibraryExplorer
                 Dim ohydrawSettings As Settings = CUtility.ReadData(oActiveDocument)
                 Dim UnitType As Utilities.EnumUnitType = ohydrawSettings.DrawingUnit
                 ' IsdatagridpopulateSubSys stays False unless every step below succeeds. A missing
-                ' componenttypeid column throws into the empty Catch.
+                ' componenttypeid column throws into the Catch.
                 IsdatagridpopulateSubSys = False
                 Dim ubindingsource As BindingSource = New BindingSource(SubSysSearchDataTable, Nothing)
                 DGVSubSystem.DataSource = ubindingsource
@@ -143,7 +143,7 @@ Partial Public Class LibraryExplorer
                 SearchLinkedSymbolForSubSys(searchby)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, FPtMsgCaption)
         End Try
     End Sub
     ''' <summary>
@@ -195,7 +195,7 @@ Partial Public Class LibraryExplorer
                 Dim ohydrawSettings As Settings = CUtility.ReadData(oActiveDocument)
                 Dim UnitType As Utilities.EnumUnitType = ohydrawSettings.DrawingUnit
                 ' Isdatagridpopulate stays False while the grid is rebound and only becomes True
-                ' after the setup completes. Any exception exits through the empty Catch with it
+                ' after the setup completes. Any exception exits through the Catch with it
                 ' still False.
                 Isdatagridpopulate = False
                 ' Blank columns are removed before binding so the grid never creates columns for
@@ -258,7 +258,7 @@ Partial Public Class LibraryExplorer
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, FPtMsgCaption)
         End Try
     End Sub
 
@@ -291,6 +291,9 @@ Partial Public Class LibraryExplorer
         End If
         If oUnitDetails.Rows.Count > 0 Then
             Dim oDetailsRow As DataRow() = oUnitDetails.Select("UnitCategoryID ='" & nUnitCatID & "'")
+            If oDetailsRow.Length = 0 Then
+                Return PropertyDisplayname
+            End If
             Dim ostrUnit As String
 
             If UnitType = Utilities.EnumUnitType.Imperial Then
@@ -341,6 +344,9 @@ Partial Public Class LibraryExplorer
                 Dim strXrefFullPath As String = ofptUtility.SymbolLibraryPath & xRefName
                 ' sdrawing is replaced only when the row has a library name; a row with a blank
                 ' library name reuses the previous row's SymbolLibraryData.
+                If Not sdrawing Is Nothing Then
+                    sdrawing.Dispose()
+                End If
                 sdrawing = New SymbolLibraryData(strXrefFullPath)
             End If
 
@@ -373,7 +379,7 @@ Partial Public Class LibraryExplorer
             End If
         Next
 
-        ' Only the SymbolLibraryData from the last row processed is disposed here.
+        ' The SymbolLibraryData from the last row processed is disposed here.
         If Not sdrawing Is Nothing Then
             sdrawing.Dispose()
             sdrawing = Nothing
@@ -500,8 +506,10 @@ Partial Public Class LibraryExplorer
                         ReturnedModelcode = fForm.ReturnModelData
                         If fForm.DialogResult = DialogResult.Cancel Then
                             fForm.Close()
+                            fForm.Dispose()
                             Return False
                         Else
+                            fForm.Dispose()
                             SelectedModelCode = ReturnedModelcode
                         End If
                     End If
