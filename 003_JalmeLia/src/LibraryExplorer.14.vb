@@ -88,9 +88,11 @@ Partial Public Class LibraryExplorer
                         ' Cancelling the dialog abandons the insertion.
                         If modelCodeDialog.DialogResult = DialogResult.Cancel Then
                             modelCodeDialog.Close()
+                            modelCodeDialog.Dispose()
                             Return False
                         Else
                             SelectedModelCode = modelData
+                            modelCodeDialog.Dispose()
                         End If
                     End If
                 End If
@@ -219,7 +221,10 @@ Partial Public Class LibraryExplorer
 
             ' arrDepandControls stays Nothing when the component type has no properties or no
             ' display properties are configured. In that case no search is run.
-            If arrDepandControls Is Nothing Then Return Nothing
+            If arrDepandControls Is Nothing Then
+                ComponentData1.Dispose()
+                Return Nothing
+            End If
             'Update Settings
             DrawingSettings = CUtility.ReadData(oActiveDocument)
 
@@ -308,6 +313,8 @@ Partial Public Class LibraryExplorer
             End If
             ' If no search data was returned, the result is an empty table, not Nothing. Nothing
             ' is returned only when the symbol details lookup fails or no search criteria exist.
+            ComponentData1.Dispose()
+            ComponentData1 = Nothing
             resultTable = FilterTable
 
         End If
