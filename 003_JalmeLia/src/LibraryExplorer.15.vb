@@ -224,8 +224,8 @@ Partial Public Class LibraryExplorer
 
                     oEntity = oTrans.GetObject(oObjID, OpenMode.ForRead)
                     Dim oProgressDownload As HyDrawCAD_CommonFunction.CCommand = Nothing
-                    ' This inner Try catches every System.Exception and only hides the status
-                    ' message. A failed download or property write therefore does not abort the
+                    ' This inner Try catches every System.Exception, hides the status message and
+                    ' shows the error. A failed download or property write therefore does not abort the
                     ' transaction, and the inserted symbol is still committed.
                     Try
                         If Not IsLocalComponentData Then
@@ -318,6 +318,7 @@ Partial Public Class LibraryExplorer
                             oProgressDownload.HideStausMessage()
                             oProgressDownload = Nothing
                         End If
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgCaption)
                     End Try
 
                     If isReplaceSymbol = True Then
@@ -870,17 +871,17 @@ Handles Me.Resize
             For i As Integer = 0 To dt.Rows.Count - 1
                 Try
                     strPath = dt.Rows(i)("Path")
-                Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Catch ex As System.Exception
                     strPath = ""
                 End Try
                 Try
                     strSymbolType = oHyDrawData.GetApplicationName(dt.Rows(i)("ApplicationID"))
-                Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Catch ex As System.Exception
                     strSymbolType = ""
                 End Try
                 Try
                     strComponentType = oComponentData.GetCompTypeFromCompTypeID(dt.Rows(i)("ComponentTypeID"))
-                Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Catch ex As System.Exception
                     strComponentType = ""
                 End Try
             Next
