@@ -258,6 +258,8 @@ Partial Public Class LibraryExplorer
         LsSearchedSymbol.LibraryID = oLibraryID
         LSviewMenuSymbol.LibraryID = oLibraryID
         ListViewSusSystem.LibraryID = oLibraryID
+        oTmpHydrawGenData.Dispose()
+        oTmpHydrawGenData = Nothing
     End Sub
 
     Private Sub PopulateStackCategory(ByVal DataSubsystems As HyDrawCAD_DataInterface.Subsystems)
@@ -373,7 +375,7 @@ Partial Public Class LibraryExplorer
             Dim oPointLableTest As Point = LblParameterTest.Location
             ' With no display properties configured, no rows are built and
             ' PopulatedPropertiesCount stays 0.
-            If SearchCriteriaSettings.DisplayProperty IsNot Nothing Then
+            If SearchCriteriaSettings IsNot Nothing AndAlso SearchCriteriaSettings.DisplayProperty IsNot Nothing Then
                 For Ikey As Integer = 0 To oProperty.Count - 1
                     Dim oPropSpec As HyDrawSystem.PropertySpec = oProperty(Ikey)
                     ' These properties are left out of the generated rows. The test is a substring
@@ -573,8 +575,11 @@ Partial Public Class LibraryExplorer
             If File.Exists(settingsFilePath) Then
                 Dim settingfile As StreamReader = Nothing
                 settingfile = New StreamReader(settingsFilePath)
-                SearchCriteriaSettings = CType(Serializer.Deserialize(settingfile), HyDrawCAD_Settings.SearchCriteria)
-                settingfile.Close()
+                Try
+                    SearchCriteriaSettings = CType(Serializer.Deserialize(settingfile), HyDrawCAD_Settings.SearchCriteria)
+                Finally
+                    settingfile.Close()
+                End Try
             Else
                 SearchCriteriaSettings = Nothing
             End If
