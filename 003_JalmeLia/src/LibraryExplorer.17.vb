@@ -363,7 +363,7 @@ Partial Public Class LibraryExplorer
             ' scaled for the panel's DPI.
             PanelModelCodeSearch.MaximumSize = New Size(0, ChangeDimValueAccordingToDPI(300, PanelModelCodeSearch))
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
         End Try
     End Sub
     ''' <summary>
@@ -376,6 +376,7 @@ Partial Public Class LibraryExplorer
             Dim g As Graphics
             Dim CurrentSysDpi As Graphics = CreateGraphics()
             Dim scale As Single = CurrentSysDpi.DpiX / 96
+            CurrentSysDpi.Dispose()
             Dim NewSize As Size = ScaleSize(image.Size, scale)
             tmpImage = New Bitmap(NewSize.Width, NewSize.Height)
             g = Graphics.FromImage(tmpImage)
@@ -540,7 +541,7 @@ Partial Public Class LibraryExplorer
                             ' Reached after the launch or after the missing-file message, so at
                             ' most one datasheet is handled per click.
                             Exit For
-                        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                        Catch ex As Exception
                             MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
                         End Try
                     Else
@@ -582,7 +583,7 @@ Partial Public Class LibraryExplorer
                                 MsgBox(Filepath & " " & resManager.GetString("FileDoesnotExist"))
                             End If
                         End If
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As Exception
                         MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
                     End Try
                 Else
