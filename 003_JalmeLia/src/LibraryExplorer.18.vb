@@ -243,6 +243,7 @@ Partial Public Class LibraryExplorer
             If Not (CombCompGroup.Text = resManager.GetString("AllComponentGroups") Or CombCompGroup.Text = "") Then
                 If (CombCompType.Text = resManager.GetString("AllComponentTypes")) Then
                     MsgBox(resManager.GetString("PleaseSelectTheComponentType"), , MsgCaption)
+                    oCompData.Dispose()
                     Return True
                 End If
             End If
@@ -376,6 +377,7 @@ Partial Public Class LibraryExplorer
                     Dim rowIndex As Integer
                     Dim colIndex As Integer
                     For rowIndex = 0 To BaseSearchDataTable.Rows.Count - 1
+                        tobeSearchedTable = Nothing
                         ' The local branch picks the base-model lookup from the SearchBy
                         ' argument. The online branch below decides from the first grid
                         ' column's Tag instead.
@@ -386,7 +388,7 @@ Partial Public Class LibraryExplorer
                                 tobeSearchedTable = oComponentData.GetSymbolNamesFromModelCode(BaseSearchDataTable.Rows(rowIndex)("ModelCode"))
                             End If
                         End If
-                        If Not (tobeSearchedTable.Rows.Count <= 0) Then
+                        If Not (tobeSearchedTable Is Nothing OrElse tobeSearchedTable.Rows.Count <= 0) Then
                             For colIndex = 0 To tobeSearchedTable.Rows.Count - 1
                                 ' The first non-empty lookup is copied whole, so duplicates
                                 ' inside that first table are kept. Only later tables are
@@ -415,6 +417,8 @@ Partial Public Class LibraryExplorer
                             Next colIndex
                         End If
                     Next rowIndex
+                    oComponentData.Dispose()
+                    oComponentData = Nothing
                 Else
                     Dim rowIndex As Integer
                     Dim colIndex As Integer
@@ -496,7 +500,7 @@ Partial Public Class LibraryExplorer
                             tobeSearchedTable = oComponentData.GetSymbolNamesFromModelCode(SubSysSearchDataTable.Rows(rowIndex)("ModelCode"))
                         End If
                     End If
-                    If tobeSearchedTable.Rows.Count > 0 Then
+                    If tobeSearchedTable IsNot Nothing AndAlso tobeSearchedTable.Rows.Count > 0 Then
                         For colIndex = 0 To tobeSearchedTable.Rows.Count - 1
 
                             If pAllLinkedSymbolTable Is Nothing Then
@@ -515,6 +519,8 @@ Partial Public Class LibraryExplorer
                         Next colIndex
                     End If
                 Next rowIndex
+                oComponentData.Dispose()
+                oComponentData = Nothing
                 ' As in SearchLinkedSymbol, the list is emptied even when no linked subsystem
                 ' is found.
                 HyDrawSubSysListViewSearch.ClearDisplayedItems()
