@@ -176,7 +176,7 @@ Partial Public Class LibraryExplorer
             ' The list is cleared before the empty check, so symbols from the previously selected
             ' model never stay on screen when the new one has none.
             LsSearchedSymbol.ClearDisplayedItems()
-            If dt.Rows.Count = 0 Then
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                 If DefaultSelection = False Then
                     MsgBox(resManager.GetString("ThereIsNoSymbolLinkedToTheModel"), MsgBoxStyle.OkOnly, MsgCaption)
                 End If
@@ -698,7 +698,7 @@ Partial Public Class LibraryExplorer
                     PanelEditSubsysSearch.Visible = False
                     BtnEditMode.Checked = False
 
-                    BtnEditMode.Checked = False
+                    BtnEditMode.Tag = False
                     BtnEditMode.ToolTipText = resManager.GetString("OpenLibraryEditor")
                 End If
             End If
