@@ -254,7 +254,7 @@ Partial Public Class LibraryExplorer
             Me.SplitContainerSubSysLibrary.Panel1Collapsed = False
             Me.SplitContainerSubSysLibrary.Panel2Collapsed = True
             LblHelp.Text = resManager.GetString("NavigateThroughSymbolLibrary")
-            Me.PictBoxUp.Visible = False
+            Me.ButtonUpSubsystem.Visible = False
 
             Cursor.Current = Cursors.Default
         End If
@@ -452,6 +452,7 @@ Partial Public Class LibraryExplorer
             ImgLeftPos = rect.Left
             bgSolidBrush = New SolidBrush(Color.LightSkyBlue)
             e.Graphics.FillRectangle(bgSolidBrush, rect)
+            bgSolidBrush.Dispose()
             rect.X -= ChangeDimValueAccordingToDPI(35, Me)
         End If
         Dim img As Image
@@ -472,6 +473,7 @@ Partial Public Class LibraryExplorer
                 Dim g1a As Graphics = Graphics.FromImage(img)
                 Dim hBitmapa As IntPtr = g1a.GetHdc()
                 g1a.ReleaseHdc()
+                g1a.Dispose()
 
                 e.Graphics.DrawImage(img, imgLocation)
                 ' The folder icon sits 17 right of the glyph. Leaf nodes below use the same offset
@@ -486,6 +488,7 @@ Partial Public Class LibraryExplorer
                 Dim g1 As Graphics = Graphics.FromImage(img2)
                 Dim hBitmap As IntPtr = g1.GetHdc()
                 g1.ReleaseHdc()
+                g1.Dispose()
 
                 e.Graphics.DrawImage(img2, imgLocation2)
                 Dim nodeFont As Font = e.Node.NodeFont
@@ -579,11 +582,11 @@ Partial Public Class LibraryExplorer
                 If Not IsOpenINBE() Then
                     TreeViewSubSystem.ContextMenuStrip = ContextMenuStripSubSys
                 Else
-                    TreeViewSubSystem.ContextMenuStrip = New ContextMenuStrip 'BTE-506 added to disable long menu strip items
+                    TreeViewSubSystem.ContextMenuStrip = GetEmptyContextMenuSubSys()
                 End If
 
             Else
-                TreeViewSubSystem.ContextMenuStrip = New ContextMenuStrip 'BTE-506 added to disable long menu strip items
+                TreeViewSubSystem.ContextMenuStrip = GetEmptyContextMenuSubSys()
             End If
         ElseIf e.Button = MouseButtons.Left Then
             If TreeViewSubSystem.SelectedNode Is Nothing Then
@@ -651,11 +654,11 @@ Partial Public Class LibraryExplorer
                     TreeViewSubSystem.ContextMenuStrip = ContextMenuStripSubSys
                     SetMoveUpMoveDownButtonStateSubsys(Nothing)
                 Else
-                    TreeViewSubSystem.ContextMenuStrip = New ContextMenuStrip 'BTE-506 added to disable long menu strip items
+                    TreeViewSubSystem.ContextMenuStrip = GetEmptyContextMenuSubSys()
                 End If
 
             Else
-                TreeViewSubSystem.ContextMenuStrip = New ContextMenuStrip 'BTE-506 added to disable long menu strip items
+                TreeViewSubSystem.ContextMenuStrip = GetEmptyContextMenuSubSys()
             End If
 
         ElseIf e.Button = MouseButtons.Left Then
@@ -678,6 +681,15 @@ Partial Public Class LibraryExplorer
             End If
         End If
     End Sub
+
+    Private mEmptyContextMenuSubSys As ContextMenuStrip
+
+    Private Function GetEmptyContextMenuSubSys() As ContextMenuStrip
+        If mEmptyContextMenuSubSys Is Nothing Then
+            mEmptyContextMenuSubSys = New ContextMenuStrip 'BTE-506 added to disable long menu strip items
+        End If
+        Return mEmptyContextMenuSubSys
+    End Function
 
     Private Sub TreeViewSubSystem_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TreeViewSubSystem.NodeMouseClick
         ' Any exception is swallowed, so a failure part way leaves panes and buttons as far as
