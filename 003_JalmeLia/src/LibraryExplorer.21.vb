@@ -170,9 +170,9 @@ Partial Public Class LibraryExplorer
             For ID As Integer = 0 To componentProp.Count - 1
                 Dim PropSpec As PropertySpec = componentProp.Item(ID)
 
-                ' This is a substring test on the joined list, so any name contained in it, such
-                ' as "Model" or "Part", is skipped as well.
-                If (Not "ModelCode,BaseModel,Manufacturer,PartNumber".Contains(PropSpec.InternalName)) Then
+                ' Only these four exact names are skipped. A name such as "Model" or "Part" is
+                ' kept.
+                If (Array.IndexOf(New String() {"ModelCode", "BaseModel", "Manufacturer", "PartNumber"}, PropSpec.InternalName) < 0) Then
 
                     If Not SearchCriteriaSettings Is Nothing Then
                         If Not SearchCriteriaSettings.DisplayProperty Is Nothing Then
@@ -373,6 +373,7 @@ Partial Public Class LibraryExplorer
             Btn_DeleteFolder_SubSystem.Enabled = True
             SetMoveUpMoveDownButtonStateSubsys(Nothing)
         End If
+        dlgNewFolder.Dispose()
 
     End Sub
 
@@ -390,6 +391,7 @@ Partial Public Class LibraryExplorer
             If dlgEditFolder.IsButtonOKClicked Then
                 TreeViewSubSystem.SelectedNode.Text = dlgEditFolder.TextBoxName.Text
             End If
+            dlgEditFolder.Dispose()
         End If
 
     End Sub
@@ -603,6 +605,7 @@ Partial Public Class LibraryExplorer
 
             DialogShowData.PopulateData(modelProperties)
             DialogShowData.ShowDialog(Me)
+            DialogShowData.Dispose()
         End If
         LblHelp.Text = InsertStatusMsg
     End Sub
@@ -698,6 +701,7 @@ Partial Public Class LibraryExplorer
             End If
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, MsgCaption)
         Finally
             If Not dataLibrary Is Nothing Then
                 dataLibrary.Dispose()
