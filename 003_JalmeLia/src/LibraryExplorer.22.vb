@@ -559,6 +559,9 @@ Partial Public Class LibraryExplorer
 
                 EngSymbolDBInfo = readData.SubSystemDataPath & subDBPath
 
+                If Not ReadSymbolData Is Nothing Then
+                    ReadSymbolData.Dispose()
+                End If
                 ReadSymbolData = New SymbolLibraryData(EngSymbolDBInfo)
             End If
 
