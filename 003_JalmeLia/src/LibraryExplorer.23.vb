@@ -131,6 +131,8 @@ Partial Public Class LibraryExplorer
                                 oCInsertSymbol.ModelCode = String.Empty
                             End If
                         Next
+                        oComponentData.Dispose()
+                        oComponentData = Nothing
                     End If
                 End If
 
@@ -184,9 +186,10 @@ Partial Public Class LibraryExplorer
             End Try
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Exit Sub
         End Try
 
-        ' Runs after a successful insert or after a caught AutoCAD exception. An early Exit Sub
+        ' Runs only after a successful insert. A caught AutoCAD exception or an early Exit Sub
         ' leaves before this point. Other exception types propagate.
         oSymbolProperty = New SymbolProperty(oActiveDocument)
         If (bReplceSubsystm = False) Then
@@ -262,9 +265,10 @@ Partial Public Class LibraryExplorer
 
     Public Sub TempBalloon(ByVal SymbID As ObjectId)
         Try
-            Dim oTransaction As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
-            Dim oBlockReference As BlockReference = oTransaction.GetObject(SymbID, OpenMode.ForWrite)
-            oTransaction.Commit()
+            Using oTransaction As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction()
+                Dim oBlockReference As BlockReference = oTransaction.GetObject(SymbID, OpenMode.ForWrite)
+                oTransaction.Commit()
+            End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
     End Sub
