@@ -138,7 +138,7 @@ Partial Public Class LibraryExplorer
                     Dim MoveMatrix1 As Matrix3d() = {New Matrix3d(New Double() {1.0, 0.0, 0.0, TopEndPoint.X - BottomEndPoint.X, 0.0, 1.0, 0.0, 0.0, 0.0, 0.0, 1.0, 0.0, 0.0, 0.0, 0.0, 1.0})}
                     CommonObj.MoveSelectedSymbolPart(SymbolObjId, MoveMatrix1(0), oTrans, False)
                 ElseIf StackOption = 2 Then
-                    If BottomEndPoint.Y > TopEndPoint.Y Then
+                    If TopEndPoint.Y > BottomEndPoint.Y Then
                         ' The 0.1 threshold skips the move for symbols with almost no height.
                         If InsertSymbolTopEndPoint.Y - InsertSymbolBottomEndPoint.Y > 0.1 Then
                             Dim MoveMatrix As Matrix3d() = {New Matrix3d(New Double() {1.0, 0.0, 0.0, 0.0, 0.0, 1.0, 0.0, BottomEndPoint.Y - InsertSymbolBottomEndPoint.Y, 0.0, 0.0, 1.0, 0.0, 0.0, 0.0, 0.0, 1.0})}
