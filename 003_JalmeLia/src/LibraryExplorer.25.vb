@@ -433,8 +433,8 @@ Partial Public Class LibraryExplorer
                         resManager.GetString("AreYouSureYouWantToMoveThe") & " " & objNode.Text & " " &
                         resManager.GetString("Folder"), MsgBoxStyle.YesNo, MsgCaption) = MsgBoxResult.Yes Then
                         ' A target at the root has no parent to compare, so the move goes ahead.
-                        ' Otherwise the move is refused when the target's parent is the dragged
-                        ' folder, that is, a drop on one of its direct children.
+                        ' Otherwise the move is refused when the target lies anywhere inside the
+                        ' dragged folder's subtree.
                         If ParentNode.Parent Is Nothing Then
                             ' The tree is changed first, then ChangeParentFolder writes the new
                             ' parent to the folder table.
@@ -442,7 +442,7 @@ Partial Public Class LibraryExplorer
                             ParentNode.Nodes.Add(objNode)
                             '' Update Folder Table
                             db.ChangeParentFolder(ParentFolderId, CType(objNode.Tag, String))
-                        ElseIf (Not ParentNode.Parent.Tag.ToString.Trim = objNode.Tag.ToString.Trim) Then
+                        ElseIf (Not IsDescendantNode(ParentNode, objNode)) Then
                             objNode.Remove()
                             ParentNode.Nodes.Add(objNode)
                             '' Update Folder Table
@@ -450,6 +450,7 @@ Partial Public Class LibraryExplorer
                         Else
                             MsgBox(resManager.GetString("ParentFolderCanNotMoveToItsOwnChildFolder"),
                                    MsgBoxStyle.Information, MsgCaption)
+                            db.Dispose()
                             db = Nothing
                             DragSelectedNode.ImageIndex = 0
                             Exit Sub
@@ -467,6 +468,17 @@ Partial Public Class LibraryExplorer
 
         End Try
     End Sub
+
+    Private Function IsDescendantNode(node As TreeNode, ancestor As TreeNode) As Boolean
+        Dim current As TreeNode = node.Parent
+        While current IsNot Nothing
+            If current Is ancestor Then
+                Return True
+            End If
+            current = current.Parent
+        End While
+        Return False
+    End Function
 
     Private Sub TreeViewComponent_DragEnter(sender As Object, e As DragEventArgs) _
         Handles TreeViewComponent.DragEnter
