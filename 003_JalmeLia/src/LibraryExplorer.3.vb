@@ -103,6 +103,7 @@ Partial Public Class LibraryExplorer
             InitializeComponent()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             isInitialize = False
+            Exit Sub
         End Try
         ' With a connection error no document or editor events are attached and no localized text
         ' or tool tips are applied.
