@@ -317,15 +317,15 @@ Partial Public Class LibraryExplorer
                 tsbMoveUp.Enabled = False
                 tsbMoveDown.Enabled = False
             Else
-                Btn_RenameFolder_Component.Visible = True
-                Btn_DeleteFolder_Component.Visible = True
+                Btn_RenameFolder_Component.Enabled = True
+                Btn_DeleteFolder_Component.Enabled = Not ChildLibrary
                 tsbFolderSeperator.Enabled = True
                 tsbMoveUp.Enabled = True
                 tsbMoveDown.Enabled = True
                 RenameToolStripMenuItem.Enabled = True
-                DeleteToolStripMenuItem.Enabled = True
+                DeleteToolStripMenuItem.Enabled = Not ChildLibrary
                 tsbRenameFolder.Enabled = True
-                tsbDeleteFolderBut.Enabled = True
+                tsbDeleteFolderBut.Enabled = Not ChildLibrary
                 ' Expand is enabled only for a collapsed node that has children.
                 If Not h.IsExpanded Then
                     If h.Nodes.Count = 0 Then
