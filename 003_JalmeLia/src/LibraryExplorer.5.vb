@@ -207,7 +207,7 @@ Partial Public Class LibraryExplorer
     End Sub 'ComLibrary_SelectedIndexChanged
 
     Private Sub ChkReplaceSymbol_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles ChkReplaceSymbol.CheckedChanged
-        LSviewMenuSymbol.ReplaceSymbol = ChkReplaceByModel.Checked
+        LSviewMenuSymbol.ReplaceSymbol = ChkReplaceSymbol.Checked
     End Sub 'ChkReplaceSymbol_CheckedChanged
 
     Private Sub ChkBxSubSysExplode_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles ChkBxSubSysExplode.CheckedChanged
