@@ -109,6 +109,7 @@ Partial Public Class LibraryExplorer
                     ' replacement update after the transaction is skipped.
                     If Not oSymbol.InsertSymbol(newSymObjID, sCompDesc, IsReplacementSymbol, ReplaceSymbolObjectId) Then
                         IsReplacementSymbol = False
+                        If IsReplaceIncludedInPartList = "False" Then IsReplaceIncludedInPartList = "True"
                     End If
 
                 Else
