@@ -86,8 +86,8 @@ Partial Public Class LibraryExplorer
                                 If VisibleAttributeRef.TextString = PortText Then
                                     oPolyLine = CreatePolyline(objspace, objspace1, Vertspace)
                                     ' Exit Do leaves the outer Do loop from inside the For Each.
-                                    ' The enumerator stays on the matched port, and the line
-                                    ' search below continues from there.
+                                    ' The line search below then starts again from the first
+                                    ' entity.
                                     Exit Do
 
 
@@ -103,9 +103,10 @@ Partial Public Class LibraryExplorer
             End If
         Loop
 
-        ' This loop reuses the enumerator from the port search. Only entities enumerated after the
-        ' matched port are tested, and if no port matched, the enumerator is already exhausted and
-        ' this loop does nothing.
+        ' When a port matched, the enumerator is restarted so every entity in the definition is
+        ' tested. If no port matched, the enumerator is already exhausted and this loop does
+        ' nothing.
+        If oPolyLine.NumberOfVertices > 0 Then oBlkTableEnum = BlkTblRec.GetEnumerator()
         Do While oBlkTableEnum.MoveNext()
             oBlkEnt = oTrans.GetObject(oBlkTableEnum.Current, OpenMode.ForRead)
             If TypeOf oBlkEnt Is Line Then
@@ -482,7 +483,7 @@ Partial Public Class LibraryExplorer
         objHorizontal1 = bref.GeometryExtentsBestFit().MaxPoint
         Horizontal = New Point3d((objHorizontal.X + objHorizontal1.X) / 2, (objHorizontal.Y + objHorizontal1.Y) / 2, 0)
 
-        Center = Horizontal.TransformBy(bref.BlockTransform)
+        Center = Horizontal
         While btrenum.MoveNext()
             oDBObj = acTrans.GetObject(btrenum.Current, OpenMode.ForRead)
             If TypeOf oDBObj Is BlockReference Then
