@@ -59,7 +59,7 @@ Partial Public Class LibraryExplorer
     End Sub
     Private Sub Flip(ByVal oInsertedBlkRefID As ObjectId)
         Using trans1 As Transaction = oActiveDocument.Database.TransactionManager.StartTransaction
-            Dim oInsertedBlkRef As BlockReference = CType(trans1.GetObject(oInsertedBlkRefID, OpenMode.ForRead), BlockReference)
+            Dim oInsertedBlkRef As BlockReference = CType(trans1.GetObject(oInsertedBlkRefID, OpenMode.ForWrite), BlockReference)
 
             Dim minPt As Point3d = oInsertedBlkRef.GeometricExtents.MaxPoint
             Dim maxPt As Point3d = oInsertedBlkRef.GeometricExtents.MinPoint
@@ -173,7 +173,7 @@ Partial Public Class LibraryExplorer
             End If
 
             BalloonsArray = DrawingSettings.PortSymbol.Split(";")
-            If BalloonsArray(0) Is Nothing Then BalloonsArray(0) = "Circle"
+            If String.IsNullOrEmpty(BalloonsArray(0)) Then BalloonsArray(0) = "Circle"
             Try
                 For i As Integer = 0 To BalloonsArray.Length - 1
                     If BalloonsArray(i).ToUpper = "Circle".ToUpper Then
@@ -276,7 +276,6 @@ Partial Public Class LibraryExplorer
                 End If
             Next
         End If
-        PortTypeAvailable = False
 
         If PortTypeAvailable Then
             DataGridPort.Rows(2).Cells(1).Value = portType
