@@ -130,15 +130,17 @@ Partial Public Class LibraryExplorer
                 Dim idBtr As ObjectId
                 If Not oBlkTable.Has(TempSymbolName) Then
                     Dim blocksdef As Database = New Database(False, True)
-                    blocksdef.ReadDwgFile(ExternalPortSymbolName, FileShare.Read, True, "")
-                    ' With an empty name, Insert copies the whole external drawing into a new
-                    ' block definition. Its id is then renamed to the GUID so the preview can find
-                    ' it by name.
-                    idBtr = oActiveDocument.Database.Insert(String.Empty, blocksdef, True)
-
-                    ' The side database is only needed until Insert has copied its objects into
-                    ' the active drawing.
-                    blocksdef.Dispose()
+                    Try
+                        blocksdef.ReadDwgFile(ExternalPortSymbolName, FileShare.Read, True, "")
+                        ' With an empty name, Insert copies the whole external drawing into a new
+                        ' block definition. Its id is then renamed to the GUID so the preview can find
+                        ' it by name.
+                        idBtr = oActiveDocument.Database.Insert(String.Empty, blocksdef, True)
+                    Finally
+                        ' The side database is only needed until Insert has copied its objects into
+                        ' the active drawing.
+                        blocksdef.Dispose()
+                    End Try
 
                     Dim bt1 As BlockTableRecord = oTrans.GetObject(idBtr, OpenMode.ForWrite)
                     bt1.Name = TempSymbolName
@@ -232,12 +234,12 @@ Partial Public Class LibraryExplorer
 
                 oSymbolProperty = New HyDrawCAD_InsertSymbol.SymbolProperty(oActiveDocument)
                 If SymbolForReplace Then
-                    ' If this fails, the early return leaves the transaction uncommitted, so
+                    ' If this fails, the early exit leaves the transaction uncommitted, so
                     ' disposing it in Finally rolls it back.
                     If Not oInsertSymbol.InsertSymbol(SymbolObjectId, ErrorMessage, SymbolForReplace, ReplaceSymbolObjectId) Then
 
                         MsgBox(ErrorMessage, MsgBoxStyle.OkOnly, MsgCaption)
-                        Return SymbolObjectId
+                        Exit Try
                     End If
                     Dim oReplaceSymbolEntity As BlockReference = oTrans.GetObject(ReplaceSymbolObjectId, OpenMode.ForRead)
                     oReplaceSymbolEntity.UpgradeOpen()
@@ -411,12 +413,16 @@ Partial Public Class LibraryExplorer
     Private Function GetEnvelopeLineAllignmentPoint(ByVal EnvelopeLine As Polyline, TextAlignment As String) As Double
         Dim AligmentPoint As Double
         Dim Trans = oActiveDocument.Database.TransactionManager.StartTransaction
+        Dim EnvelopeLines As Line = Nothing
         Try
-            Dim EnvelopeLines As Line
 
             ' The last pass pairs the final vertex with vertex 0, so the closing edge is checked
             ' too. Only vertex positions are used, so arc segments count as straight chords.
             For i As Integer = 0 To EnvelopeLine.NumberOfVertices - 1
+                If EnvelopeLines IsNot Nothing Then
+                    EnvelopeLines.Dispose()
+                    EnvelopeLines = Nothing
+                End If
                 If EnvelopeLine.NumberOfVertices > i + 1 Then
                     EnvelopeLines = New Line(EnvelopeLine.GetPoint3dAt(i), EnvelopeLine.GetPoint3dAt(i + 1))
                 Else
@@ -457,6 +463,9 @@ Partial Public Class LibraryExplorer
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Trans.Abort()
         Finally
+            If EnvelopeLines IsNot Nothing Then
+                EnvelopeLines.Dispose()
+            End If
             Trans.Dispose()
         End Try
     End Function
