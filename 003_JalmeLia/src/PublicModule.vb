@@ -1118,8 +1118,7 @@ Module PublicModule
                 db.DeepCloneObjects(ids, bId, idMapping, False)
 
                 If (InsertItemID) Then
-                    InsertItemIDObject(doc, tr, newbtr, ids)
-                    db.DeepCloneObjects(ids, bId, idMapping, False)
+                    InsertItemIDObject(doc, tr, newbtr, New ObjectIdCollection())
                 End If
 
                 ' The block's base point becomes pt while the reference sits at the world origin,
@@ -2477,10 +2476,9 @@ Module PublicModule
                             If oResBuffer IsNot Nothing Then
                                 Dim ListOfValues = oResBuffer.AsArray()
                                 Try
-                                    ' CInt rounds, so a stored 2.6 becomes 3. A failed conversion
-                                    ' is ignored.
+                                    ' A failed conversion is ignored.
                                     oDoc.Database.Pdmode = CInt(ListOfValues(1).Value)
-                                    oDoc.Database.Pdsize = CInt(ListOfValues(2).Value)
+                                    oDoc.Database.Pdsize = CDbl(ListOfValues(2).Value)
                                 Catch ex As System.Exception
 
                                 End Try
@@ -2536,7 +2534,7 @@ Module PublicModule
 
                         While blkTableRecordEnum.MoveNext
                             Dim oEntity As Entity = acTrans.GetObject(blkTableRecordEnum.Current, OpenMode.ForRead)
-                            If TypeOf (oEntity) Is DBPoint Then
+                            If TypeOf (oEntity) Is DBPoint AndAlso CType(oEntity, DBPoint).GetXDataForApplication("InsertionPoint") IsNot Nothing Then
 
                                 Dim dbpnt As DBPoint = CType(oEntity, DBPoint)
 
@@ -2547,7 +2545,7 @@ Module PublicModule
                                         Dim ListOfValues = oResBuffer.AsArray()
                                         Try
                                             EditingDocument.Database.Pdmode = CInt(ListOfValues(1).Value)
-                                            EditingDocument.Database.Pdsize = CInt(ListOfValues(2).Value)
+                                            EditingDocument.Database.Pdsize = CDbl(ListOfValues(2).Value)
                                         Catch ex As System.Exception
 
                                         End Try
