@@ -212,6 +212,7 @@ Public Class SaveChangesInLibrary
             odoctrans.Commit()
         Catch ex As System.Exception
             odoctrans.Abort()
+            Throw
         Finally
             odoctrans.Dispose() : odocLock.Dispose()
         End Try
@@ -239,13 +240,13 @@ Public Class SaveChangesInLibrary
         oheight = (oheight + (0.508)) * 4
     End Sub
     ''' <summary>
-    ''' Example: 100 x 20 becomes 390 x 78, then is capped to a width of 256 with height 78*390/256
-    ''' ≈ 119. A width of 20 becomes 78 and is raised to 116. Height is never below 40.
+    ''' Example: 100 x 20 becomes 390 x 78, then is capped to a width of 256 with height 78*256/390
+    ''' ≈ 51. A width of 20 becomes 78 and is raised to 116. Height is never below 40.
     ''' </summary>
     Private Sub CalculatePortImageSize(ByRef owidth As UInteger, ByRef oheight As UInteger)
         owidth = owidth * 3.9 : oheight = oheight * 3.9
         If owidth > 256 Then
-            oheight = oheight * owidth / 256 : owidth = 256
+            oheight = oheight * 256 / owidth : owidth = 256
         ElseIf owidth < 116 Then
             owidth = 116
         End If
@@ -397,12 +398,17 @@ Public Class SaveChangesInLibrary
             ac_ss.Delete() : ac_ss = Nothing : acadDoc = Nothing
 
             Dim oBitmap As System.Drawing.Image
-            Dim fs As FileStream = New FileStream(strFile & ".bmp", FileMode.Open, FileAccess.Read)
-            oBitmap = RemoveWhiteSpaceFromImage(System.Drawing.Image.FromStream(fs))
+            Using fs As FileStream = New FileStream(strFile & ".bmp", FileMode.Open, FileAccess.Read)
+                Dim oSource As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                Try
+                    oBitmap = RemoveWhiteSpaceFromImage(oSource)
+                Finally
+                    If oSource IsNot oBitmap Then oSource.Dispose()
+                End Try
+            End Using
 
             ' The stream is closed only after the trimmed image has been built from it, because an
             ' image read from a stream needs that stream while it is used.
-            fs.Close() : fs.Dispose()
             File.Delete(strFile & ".bmp")
             Using gif As New FileStream(strGifFilename, FileMode.Create) : oBitmap.Save(gif, System.Drawing.Imaging.ImageFormat.Png) : End Using : oBitmap.Dispose()
 
@@ -549,7 +555,7 @@ Public Class SaveChangesInLibrary
 
         Dim width As Double = SzDoc.Width
         Dim height As Double = SzDoc.Height
-        Dim center As Point2d = New Point2d(height / 2, width / 2)
+        Dim center As Point2d = New Point2d(width / 2, height / 2)
         viewportTableRec.Height = height
         ' SzDoc.Height is used for both the view width and the view height.
         viewportTableRec.Width = height
