@@ -85,7 +85,7 @@ Public Class SelectSubSystemPropFromMaster
             If mvarPropertyInternalName = "Category" Then
                 bExist = mvarSubsystemData.IsCategoryExist(txtPropertyName.Text.Trim)
             Else
-                bExist = mvarSubsystemData.IsMasterPropertyValueExists("Manufacturer", "Manufacturer", txtPropertyName.Text.Trim)
+                bExist = mvarSubsystemData.IsMasterPropertyValueExists(mvarPropertyInternalName, mvarPropertyInternalName, txtPropertyName.Text.Trim)
             End If
             If bExist Then
                 MsgBox(txtPropertyName.Text & " " & resManager.GetString("AlreadyExistEnterADifferentName"), , Me.Text)
