@@ -104,6 +104,7 @@ Public Class SubsystemProperty
             ' explicitly, None included.
             ListBoxProperty.SelectedItem = Nothing
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, MsgCaption)
         End Try
     End Sub
 
