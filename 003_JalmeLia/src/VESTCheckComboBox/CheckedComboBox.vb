@@ -110,6 +110,9 @@ Namespace VESTCheckComboBox
             If disposing AndAlso (Not components Is Nothing) Then
                 components.Dispose()
             End If
+            If disposing AndAlso odropdown IsNot Nothing Then
+                odropdown.Dispose()
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
@@ -240,8 +243,8 @@ Namespace VESTCheckComboBox
 
             Private odropdownClosed As Boolean = True
             ''' <summary>
-            ''' This fixed separator is used only by CustomCheckedListBox_ASDE. It is independent of
-            ''' ccbParent.ValueSeparator.
+            ''' This separator is used only by CustomCheckedListBox_ASDE, which copies
+            ''' ccbParent.ValueSeparator into it on each call.
             ''' </summary>
             Dim separator As String = ";"
             Dim resManager As New VestLocalization.ResManager
@@ -436,12 +439,13 @@ Namespace VESTCheckComboBox
                             End If
                         Else
                             ' With "All" checked, toggling another entry clears "All" and rebuilds
-                            ' Text. The clicked entry's pending state is not yet part of that
-                            ' string.
+                            ' Text. The clicked entry's pending state is applied first, so it is
+                            ' part of that string.
                             If cclb.Visible And ccbParent.GetItemChecked(0) Then
                                 cclb.ClearSelected()
                                 RemoveHandler cclb.ItemCheck, AddressOf cclb_ItemCheck
                                 cclb.SetItemCheckState(0, CheckState.Unchecked)
+                                cclb.SetItemCheckState(e.Index, e.NewValue)
                                 Dim perviousStr As String = GetCheckedItemsStringValue()
                                 ccbParent.Text = perviousStr
                                 AddHandler cclb.ItemCheck, AddressOf cclb_ItemCheck
@@ -463,34 +467,34 @@ Namespace VESTCheckComboBox
             ''' <summary>
             ''' Toggles senderText inside the parent's Text. "None" + "A" gives "A". "A;B" + "C"
             ''' gives "A;B;C". "A" + "A" gives "None". "A;B" + "A" gives "B". "B;A" + "A" gives "B".
-            ''' Matching is by substring, not by whole entry.
+            ''' Matching is by whole entry, not by substring.
             ''' </summary>
             Private Sub CustomCheckedListBox_ASDE(ByVal senderText As String)
                 Dim isRemoved As Boolean = False
                 Dim strValue = String.Empty
+                separator = ccbParent.ValueSeparator
 
                 '--------------------------------ITEMS----------------------------'
                 '-----------------------------------------------------------------'
                 '-----------------------------------------------------------------'
 
-                If ccbParent.Text.Equals(resManager.GetString("None")) Then
+                If ccbParent.Text.Equals(resManager.GetString("None")) OrElse ccbParent.Text.Trim().Length = 0 Then
                     strValue = senderText
                 Else
                     strValue = ccbParent.Text.Trim() & separator & senderText.Trim()
                 End If
 
-                If ccbParent.Text.Contains(senderText) Then
+                If (separator & ccbParent.Text & separator).Contains(separator & senderText & separator) Then
                     If strValue.Equals(senderText & separator & senderText) Then
                         isRemoved = True
-                    ElseIf strValue.EndsWith(senderText & separator & senderText) Then
-                        strValue = ccbParent.Text.Replace(senderText, "")
+                    ElseIf strValue.EndsWith(separator & senderText & separator & senderText) Then
+                        strValue = ccbParent.Text.Remove(ccbParent.Text.Length - senderText.Length)
                         If strValue.EndsWith(separator) Then
-                            ' This removes exactly one character, matching the one-character
-                            ' separator.
-                            strValue = strValue.Remove(strValue.Length - 1, 1)
+                            ' This removes the trailing separator.
+                            strValue = strValue.Remove(strValue.Length - separator.Length, separator.Length)
                         End If
                     Else
-                        strValue = ccbParent.Text.Replace(senderText & separator, "").Trim()
+                        strValue = (separator & ccbParent.Text).Replace(separator & senderText & separator, separator).Substring(separator.Length).Trim()
 
 
                     End If
