@@ -56,12 +56,15 @@ Public Class VESTCommands
             If Not LibraryExplorer.isInitialize Then
                 oCommon.HideStausMessage()
                 oCommon = Nothing
+                LibraryExplorerPaletteSet.Dispose()
+                LibraryExplorerPaletteSet = Nothing
                 Exit Sub
             End If
             LibraryExplorerPaletteSet.Add(ResMan.GetString("HyDrawLibraryExplorer"), mypalete)
             LibraryExplorerPaletteSet.Icon = My.Resources.HyDrawCAD2017
             ' The panel opens at the size stored in My.Settings.PalleteSize.
             LibraryExplorerPaletteSet.Size = CType(My.Settings.PalleteSize, Size)
+            AddHandler LibraryExplorerPaletteSet.SizeChanged, AddressOf LibraryExplorerPaletteSetSizeChanged
 
             LibraryExplorerPaletteSet.Visible = True
             oCommon.HideStausMessage()
@@ -77,6 +80,8 @@ Public Class VESTCommands
             LibraryExplorerPaletteSet.DisplayPalette = True
         End If
         LibraryExplorerPaletteSet.Style = 14
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseLibraryExplorerPalette
+        RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentDestroyed, AddressOf CloseLibraryExplorerPalette
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf oDocsManager_BecameCurrent
     End Sub
@@ -126,6 +131,7 @@ Public Class VESTCommands
                     Exit Function
                 End If
             End If
+            Return True
         Catch ex As System.Exception
 
         End Try
@@ -140,6 +146,7 @@ Public Class VESTCommands
         oCompData.UpdateTableSize("ComponentFrameSize", "FrameSize", "Text", 100)
 
         If Not oCompData.UpdatetoCAD2018(oCADUtility.DataPath) Then
+            oCompData.Dispose()
             Return False
         End If
 
