@@ -107,16 +107,18 @@ Class VestLibraryDataGridView
             ' Clicks outside a header, or with Ctrl held, are ignored.
             If (hti.Type <> DataGridViewHitTestType.ColumnHeader) OrElse (Control.ModifierKeys And Keys.Control) = Keys.Control Then Return
 
-            ' The clicked column must be a DataGridViewComboBoxColumn, or DirectCast throws
-            ' InvalidCastException.
-            Dim cbx As DataGridViewComboBoxColumn = DirectCast(Me.Columns(hti.ColumnIndex), DataGridViewComboBoxColumn)
+            ' Only a DataGridViewComboBoxColumn is filled; clicks on other columns are ignored.
+            Dim cbx As DataGridViewComboBoxColumn = TryCast(Me.Columns(hti.ColumnIndex), DataGridViewComboBoxColumn)
+            If cbx Is Nothing Then Return
 
             Select Case Me.ComboItemsFormat
                 Case Auto_Filter.ComboItemsFormat.AllItems
-                    ' Binding to the rows lists one entry per row, duplicates included.
-                    cbx.DataSource = Me.Rows
-                    cbx.ValueMember = "Cells(" & hti.ColumnIndex & ").Value"
-                    cbx.DisplayMember = "Cells(" & hti.ColumnIndex & ").Value"
+                    ' One entry per row is listed, duplicates included.
+                    Dim al As List(Of Object) = New List(Of Object)
+                    For Each row As DataGridViewRow In Me.Rows
+                        al.Add(row.Cells(hti.ColumnIndex).Value)
+                    Next
+                    cbx.DataSource = al
                 Case Auto_Filter.ComboItemsFormat.Unique
                     Dim il As List(Of Object) = New List(Of Object)
 
