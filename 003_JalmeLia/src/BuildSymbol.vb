@@ -98,7 +98,8 @@ Public Class BuildSymbol
                 OpenSymbolInBlockEditor(oDoc, editMode, LibraryType, id, Nothing)
 
             End Using
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         ' This sits outside the Try, so the extension data is still written when block creation or
         ' opening fails.
