@@ -94,7 +94,12 @@ Partial Public Class AddSymbol
                         End If
 
                         ' Target object
-                        Dim targetObjExtents As Extents3d = ent.GeometricExtents
+                        Dim targetObjExtents As Extents3d
+                        Try
+                            targetObjExtents = ent.GeometricExtents
+                        Catch exExtents As System.Exception
+                            Continue For
+                        End Try
 
                         ' The first visible entity seeds all four values, so the result does not
                         ' depend on what the arrays held before. Ties use <= and >=, which is
@@ -229,7 +234,12 @@ Partial Public Class AddSymbol
                     If ent.Visible = True Then
 
                         ' Target object
-                        Dim targetObjExtents As Extents3d = ent.GeometricExtents
+                        Dim targetObjExtents As Extents3d
+                        Try
+                            targetObjExtents = ent.GeometricExtents
+                        Catch exExtents As System.Exception
+                            Continue For
+                        End Try
 
                         If isFirstObj = True Then
 
@@ -315,7 +325,12 @@ Partial Public Class AddSymbol
                     Else
                         If ent.Visible = True Then
                             ' Target object
-                            Dim targetObjExtents As Extents3d = ent.GeometricExtents
+                            Dim targetObjExtents As Extents3d
+                            Try
+                                targetObjExtents = ent.GeometricExtents
+                            Catch exExtents As System.Exception
+                                Continue Do
+                            End Try
 
                             If isFirst = True Then
                                 minExt(0) = targetObjExtents.MinPoint.X
