@@ -502,4 +502,22 @@ Public Class SymbolFlowTests
         Assert.Equal({"1", "2"}, files.Select(Function(s) Regex.Match(s, "_Plugged(\d+)\.dwg$").Groups(1).Value).OrderBy(Function(x) x))
     End Sub
 
+    <Fact>
+    Public Sub AYearFolderOf1000FilesSendsTheNextSymbolToTheNextFolder()
+        Dim sYear = Date.Now.Year.ToString()
+        Dim sSymbols = Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols")
+        Dim sFull = Path.Combine(sSymbols, sYear, sYear & "dwg")
+        Directory.CreateDirectory(sFull)
+        Dim filler = Enumerable.Range(0, 1000).Select(Function(i) Path.Combine(sFull, "filler" & i & ".dwg")).ToList()
+        Try
+            filler.ForEach(Sub(s) File.WriteAllText(s, ""))
+            AddThroughForm(False)
+            Dim r = Rows(SymDb).Last()
+            Assert.Equal(sYear & "-1", r("Path"))
+            Assert.True(File.Exists(Path.Combine(sSymbols, sYear & "-1", sYear & "-1dwg", r("DrawingName") & ".dwg")))
+        Finally
+            filler.ForEach(Sub(s) File.Delete(s))
+        End Try
+    End Sub
+
 End Class
