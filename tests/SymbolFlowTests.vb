@@ -520,4 +520,28 @@ Public Class SymbolFlowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub APortDrawnWithItsPortBlockAtScale3IsSavedAtUnitSize()
+        Dim d = Application.DocumentManager.Add("")
+        Draw(d, New Circle(New Point3d(15, 15, 0), Vector3d.ZAxis, 15))
+        PortBlock(d, New Point3d(15, 0, 0))
+        Using tr = d.Database.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(CType(tr.GetObject(d.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            For Each br In ms.Cast(Of ObjectId).Select(Function(i) TryCast(tr.GetObject(i, OpenMode.ForWrite), BlockReference)).Where(Function(b) b IsNot Nothing)
+                br.ScaleFactors = New Scale3d(3)
+            Next
+            tr.Commit()
+        End Using
+        Host.QueueInput("ALL") : Host.QueueInput("") : Host.QueueInput("Open")
+        Dim sDwg = NewPortFile(Sub() Call New AddSymbol(False).AddPort(False))
+        Using db As New Database(False, True)
+            db.ReadDwgFile(sDwg, FileShare.Read, True, "")
+            Using tr = db.TransactionManager.StartTransaction()
+                Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                Dim radii = ms.Cast(Of ObjectId).Select(Function(i) TryCast(tr.GetObject(i, OpenMode.ForRead), Circle)).Where(Function(c) c IsNot Nothing).Select(Function(c) Math.Round(c.Radius, 3))
+                Assert.Equal({5.0}, radii)
+            End Using
+        End Using
+    End Sub
+
 End Class
