@@ -453,7 +453,7 @@ Partial Public Class LibraryExplorer
 
         If DisplayListTemp.Count > 0 Then
 
-            If SearchCriteriaSettings.DisplayProperty IsNot Nothing Then
+            If SearchCriteriaSettings IsNot Nothing AndAlso SearchCriteriaSettings.DisplayProperty IsNot Nothing Then
                 Dim counter As Integer = 1
                 For PropIDX = 0 To DisplayListTemp.Count - 1
                     Dim dispProp As PropertySpec = DisplayListTemp.Item(PropIDX)
