@@ -457,9 +457,8 @@ Partial Public Class LibraryExplorer
                 Dim counter As Integer = 1
                 For PropIDX = 0 To DisplayListTemp.Count - 1
                     Dim dispProp As PropertySpec = DisplayListTemp.Item(PropIDX)
-                    ' This is a substring test on one string. Any property name that occurs inside
-                    ' it, for example "Model", is also excluded.
-                    If Not "ModelCode,BaseModel,Manufaturer,PartNumber".Contains(dispProp.InternalName) Then
+                    ' Only these four exact names are excluded. A name such as "Model" is kept.
+                    If Array.IndexOf(New String() {"ModelCode", "BaseModel", "Manufaturer", "PartNumber"}, dispProp.InternalName) < 0 Then
                         If SearchCriteriaSettings.IsContains(dispProp.InternalName) Then
                             Dim strObject As String = dispProp.InternalName
                             DisplayList.Add(strObject)

@@ -378,10 +378,9 @@ Partial Public Class LibraryExplorer
             If SearchCriteriaSettings IsNot Nothing AndAlso SearchCriteriaSettings.DisplayProperty IsNot Nothing Then
                 For Ikey As Integer = 0 To oProperty.Count - 1
                     Dim oPropSpec As HyDrawSystem.PropertySpec = oProperty(Ikey)
-                    ' These properties are left out of the generated rows. The test is a substring
-                    ' match on the joined text, so any internal name that appears inside that text
-                    ' is skipped as well.
-                    If Not "ModelCode,BaseModel,Manufacturer,PartNumber".Contains(oPropSpec.InternalName) Then
+                    ' These properties are left out of the generated rows. Only these four exact
+                    ' names are skipped; a name such as "Model" or "Part" is kept.
+                    If Array.IndexOf(New String() {"ModelCode", "BaseModel", "Manufacturer", "PartNumber"}, oPropSpec.InternalName) < 0 Then
                         If SearchCriteriaSettings IsNot Nothing Then
                             If (SearchCriteriaSettings.IsContains(oPropSpec.InternalName)) Then
                                 ' Index advances only when a row was actually added, so a rejected
