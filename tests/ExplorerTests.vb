@@ -442,4 +442,30 @@ Public Class ExplorerTests
         Click("ViewModelPropToolStripViewData")
         Assert.StartsWith("Model Code=DV-100;", sShown)
     End Sub
+    <Fact>
+    Public Sub L7_FolderDroppedIntoItsOwnGrandchildIsRefused()
+        Dim tv = Ctl(Of TreeView)("TreeViewComponent")
+        Dim oData As New HyDrawCAD_DataInterface.SymbolLibraryData(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))
+        Dim nOuter = oData.AddMenuItem(0, "Outer")
+        oData.AddMenuItem(oData.AddMenuItem(nOuter, "Middle"), "Inner")
+        Invoke(LE, "ComLibrary_SelectedIndexChanged", Nothing, EventArgs.Empty)
+        Dim outer = tv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Outer")
+        outer.ExpandAll()
+        Dim inner = Flatten(outer.Nodes).First(Function(n) n.Text = "Inner")
+        inner.EnsureVisible()
+        Dim pt = tv.PointToScreen(New Drawing.Point(inner.Bounds.X + 5, inner.Bounds.Y + 2))
+        Dim drag As New DragEventArgs(New DataObject(outer), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+        Invoke(LE, "TreeViewComponent_DragOver", tv, drag)
+        ' Yes to the move question, OK to the refusal.
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                               Dim f = Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                               If f IsNot Nothing Then f.Controls.OfType(Of Button).First(Function(b) {"Yes", "OK"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+                           End Sub
+        tm.Start()
+        Invoke(LE, "TreeViewComponent_DragDrop", tv, drag)
+        tm.Dispose()
+        Assert.Contains(outer, tv.Nodes.Cast(Of TreeNode))
+        Assert.Equal(0, CInt(MenuDb().Tables("MenuData").Select("NodeID = " & nOuter)(0)("ParentID")))
+    End Sub
 End Class
