@@ -468,4 +468,22 @@ Public Class ExplorerTests
         Assert.Contains(outer, tv.Nodes.Cast(Of TreeNode))
         Assert.Equal(0, CInt(MenuDb().Tables("MenuData").Select("NodeID = " & nOuter)(0)("ParentID")))
     End Sub
+
+    <Fact>
+    Public Sub L4_ComponentTypeChosenWithoutSearchCriteriaFile()
+        Dim sFile = Path.Combine(F.Root, "Data", "Settings", "SearchCriteria.xml")
+        Dim fCriteria = GetType(LibraryExplorer).GetField("SearchCriteriaSettings", All)
+        Dim cbo = Ctl(Of ComboBox)("CombCompType")
+        File.Move(sFile, sFile & ".off")
+        Try
+            fCriteria.SetValue(LE, Nothing)
+            cbo.SelectedIndex = 0
+            cbo.SelectedItem = "Directional Valve"
+            Assert.Equal(0, CInt(Field(LE, "PopulatedPropertiesCount")))
+        Finally
+            File.Move(sFile & ".off", sFile)
+            fCriteria.SetValue(LE, Nothing)
+            cbo.SelectedIndex = 0
+        End Try
+    End Sub
 End Class
