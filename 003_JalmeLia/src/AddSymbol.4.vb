@@ -229,7 +229,7 @@ Partial Public Class AddSymbol
                             ' PDMODE and PDSIZE. If they are missing or not numeric, the point is
                             ' still used.
                             oDoc.Database.Pdmode = CInt(arrTypedValues(1).Value)
-                            oDoc.Database.Pdsize = CInt(arrTypedValues(2).Value)
+                            oDoc.Database.Pdsize = CDbl(arrTypedValues(2).Value)
                         Catch ex As System.Exception
                         End Try
                         InsertionPoint = oDBPoint.Position

@@ -482,7 +482,7 @@ Public Class SaveChangesInLibrary
                             ' PDSIZE. Missing or non-numeric values are skipped. These settings
                             ' are applied to EditingDocument's database.
                             EditingDocument.Database.Pdmode = CInt(ptresr(1).Value)
-                            EditingDocument.Database.Pdsize = CInt(ptresr(2).Value)
+                            EditingDocument.Database.Pdsize = CDbl(ptresr(2).Value)
                         Catch ex As System.Exception
 
                         End Try
