@@ -144,13 +144,19 @@ Public Class HyDrawSymbolListView
                     ' The stream is closed only after trimming and scaling, since an image read
                     ' with Image.FromStream needs its stream open while it is used.
                     fs = New IO.FileStream(Imagepath, IO.FileMode.Open, IO.FileAccess.Read)
-                    img = RemoveWhiteSpaceFromImage(Image.FromStream(fs))
-                    img = ScaleImage(img)
-
-                    fs.Close()
-                    fs.Dispose()
+                    Try
+                        Dim srcImg As Image = Image.FromStream(fs)
+                        Dim trimmedImg As Image = RemoveWhiteSpaceFromImage(srcImg)
+                        img = ScaleImage(trimmedImg)
+                        If trimmedImg IsNot img Then trimmedImg.Dispose()
+                        If srcImg IsNot img AndAlso srcImg IsNot trimmedImg Then srcImg.Dispose()
+                    Finally
+                        fs.Close()
+                        fs.Dispose()
+                    End Try
                     PictureW = img.Width
                     PictureH = img.Height
+                    img.Dispose()
                     ' ImageList.ImageSize cannot exceed 256 in either dimension, so the tile size
                     ' is capped there even when a picture is larger.
                     If PictureW > 256 Then
