@@ -403,6 +403,19 @@ Public Class ExplorerTests
         End Using
     End Sub
 
+    ''' <summary>Port sizes sorted on pressure flow keep their own mounting, nominal size, O-ring and bolt holes.</summary>
+    <Fact>
+    Public Sub L5_PortSizesSortedOnFlowKeepTheirOwnFittings()
+        Dim l As New CPortSizeList
+        For Each s In {("1/2", "20", True), ("1/4", "10", False)}
+            Invoke(l, "AddItem")
+            l.PortSize = s.Item1 : l.PressureMaxFlowGPM = s.Item2 : l.Mounting = s.Item1 : l.NominalID = s.Item1 : l.WithOring = s.Item3 : l.WithThroughBoltHoles = s.Item3
+        Next
+        l.SortAscOnFlow()
+        l.Index = 1
+        Assert.Equal({"1/4", "1/4", "1/4", "False", "False"}, {l.PortSize, l.Mounting, l.NominalID, CStr(l.WithOring), CStr(l.WithThroughBoltHoles)})
+    End Sub
+
     <Fact>
     Public Sub L4_SearchByTypeFillsResultsAndInsertsTheChosenModel()
         Ctl(Of ComboBox)("CombCompType").SelectedItem = "Directional Valve"
