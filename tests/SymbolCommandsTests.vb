@@ -375,4 +375,31 @@ Public Class SymbolCommandsTests
             Assert.Empty(d.Where(Function(e) Kind(e) = "TERMINATOR"))
         End Using
     End Sub
+
+    ''' <summary>Saving an edited symbol moves everything, plain points too, so that its InsertionPoint marker lands on the
+    ''' origin, and restores the point size kept on the marker.</summary>
+    <Fact>
+    Public Sub EditedSymbolMovesItsPointsWithTheRestToTheInsertionPoint()
+        Dim doc = Application.DocumentManager.Add("")
+        Try
+            Dim pt, ln As ObjectId
+            Using lk = doc.LockDocument(), tr = doc.Database.TransactionManager.StartTransaction()
+                Dim ms = ModelSpace(doc.Database, tr, OpenMode.ForWrite)
+                pt = SymbolCommandsFixture.Add(tr, ms, New DBPoint With {.Position = New Point3d(6, 3, 0)})
+                Dim mark As New DBPoint With {.Position = New Point3d(4, 3, 0)}
+                SymbolCommandsFixture.Add(tr, ms, mark)
+                SetXData(mark, tr, "InsertionPoint", "3", "0.5")
+                ln = SymbolCommandsFixture.Add(tr, ms, New Line(New Point3d(4, 3, 0), New Point3d(10, 3, 0)))
+                tr.Commit()
+            End Using
+            GetType(JalmeLia.LibraryExplorer).Assembly.GetType("JalmeLia.PublicModule").GetMethod("ChangeInsertionPointInEditSymbol").Invoke(Nothing, {doc, False})
+            Using tr = doc.Database.TransactionManager.StartTransaction()
+                Same(0, 0, CType(tr.GetObject(ln, OpenMode.ForRead), Line).StartPoint)
+                Same(2, 0, CType(tr.GetObject(pt, OpenMode.ForRead), DBPoint).Position)
+            End Using
+            Assert.Equal(0.5, doc.Database.Pdsize)
+        Finally
+            doc.CloseAndDiscard()
+        End Try
+    End Sub
 End Class
