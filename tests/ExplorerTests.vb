@@ -184,6 +184,15 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub L5_PortGridStartsWithTheDefaultPortType()
+        ' The cleared port grid is filled again as the palette fills it when it opens.
+        Invoke(LE, "butPortDataclear_Click", Nothing, EventArgs.Empty)
+        Ctl(Of ComboBox)("ComboPortType").Items.Clear()
+        Invoke(LE, "PopulatePortTypeList")
+        Assert.Equal("SAE Flange", CStr(Ctl(Of DataGridView)("DataGridPort").Rows(2).Cells(1).Value))
+    End Sub
+
+    <Fact>
     Public Sub L2_FolderShowsItsSymbols()
         OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
         Assert.Equal({"Valves@V01@\Hydraulic Symbols\Symbols"}, Tiles("LSviewMenuSymbol").Select(Function(t) String.Join("@", t.Split("@"c).Take(3))))
