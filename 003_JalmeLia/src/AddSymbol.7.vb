@@ -207,7 +207,7 @@ Partial Public Class AddSymbol
     Private Sub SetViewportToExtentsTest(ByVal SzDoc As System.Windows.Size, ByVal viewportTableRec As ViewportTableRecord)
         Dim wdth As Double = SzDoc.Width
         Dim ht As Double = SzDoc.Height
-        Dim center As Point2d = New Point2d(ht / 2, wdth / 2)
+        Dim center As Point2d = New Point2d(wdth / 2, ht / 2)
 
         ' Resize and center the view
 
