@@ -169,6 +169,7 @@ Partial Public Class LibraryExplorer
                     If oSymbol.InsertSymbol(oObjID, strMsg, isReplaceSymbol, ReplaceSymbolObjectId) = False Then
                         ' Leaving here skips Commit, so the Dispose in the Finally block rolls
                         ' back everything done in this transaction.
+                        If IsReplaceIncludedInPartList = "False" Then IsReplaceIncludedInPartList = "True"
                         Exit Sub
                     End If
 
