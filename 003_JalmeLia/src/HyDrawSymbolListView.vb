@@ -839,7 +839,7 @@ Handles ListViewExplorer.ItemDrag
             Dim PortStrings As New ObjectModel.Collection(Of String)
             Dim PortArray() As String = MyHydrawSetting.PortSymbol.Split(";")
 
-            If PortArray(0) Is Nothing Then
+            If String.IsNullOrEmpty(PortArray(0)) Then
                 PortArray(0) = "Circle"
             End If
             For index As Integer = 0 To PortArray.Length - 1
