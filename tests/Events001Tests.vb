@@ -122,6 +122,18 @@ Public Class Events001Tests
     End Sub
 
     <Fact>
+    Public Sub MoveWithAPlainTextStillTakesTheSymbolsBalloonAlong()
+        Using c As New Circuit
+            BehindTheLicenceCheck(c)
+            DrawBalloon(c, c.Sym1)
+            Dim before = Balloons(c)(0).Center
+            c.Doc.Editor.SetImpliedSelection({c.Sym1, c.T1})
+            Run("MOVE", "0,0", "100,0")
+            Assert.Equal(before + New Vector3d(100, 0, 0), Balloons(c)(0).Center)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EraseRemovesTheBalloonOfTheErasedSymbolOnly()
         Using c As New Circuit
             BehindTheLicenceCheck(c)
