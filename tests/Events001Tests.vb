@@ -156,6 +156,21 @@ Public Class Events001Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CopyOfTwoEnvelopesGivesEachCopyABalloon()
+        Using c As New Circuit
+            BehindTheLicenceCheck(c)
+            c.Doc.Editor.SetImpliedSelection({c.Env})
+            Run("COPY", "0,0", "0,100")
+            Dim sel = c.WithXData("VESTHyDrawEnv").Concat(c.WithXData("VESTHyDrawEnvText")).Select(Function(e) e.ObjectId).ToArray()
+            c.Doc.Editor.SetImpliedSelection(sel)
+            Run("COPY", "0,0", "200,0")
+            Dim copies = c.WithXData("VESTHyDrawEnv").Where(Function(e) Not sel.Contains(e.ObjectId)).ToList()
+            Assert.Equal(2, copies.Count)
+            Assert.All(copies, Sub(e) Assert.Contains(Balloons(c), Function(b) XValues(b, "HyDrawBalloon")(0) = e.Handle.ToString()))
+        End Using
+    End Sub
+
     ' ---- context menus ----
 
     Private Shared Function Menu(t As Type) As Dictionary(Of String, Autodesk.AutoCAD.Windows.MenuItem)
