@@ -170,6 +170,31 @@ Public Class Commands001Tests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CC1AsksForTheLibraryPathAndKeepsTheSettingsWhenItIsBlank()
+        Dim u As New HyDrawCAD900_Utility.CUtility
+        Dim old = {u.QMUserName, u.QMPassword, u.MDToolLibraryPath}, oldUse = u.UseMDToolsData
+        Try
+            u.MDToolLibraryPath = "/data/mdtools" : u.UseMDToolsData = False
+            Using c As New Circuit, d As New Dialogs("OK")
+                Run("CC1")
+                Dim f = System.Windows.Forms.Application.OpenForms.OfType(Of FQMSettings).Single()
+                Dim ctl = Function(n As String) Dialogs.All(f).First(Function(x) x.Name = n)
+                CType(ctl("optMyMDToolsLibrary"), RadioButton).Checked = True
+                ctl("txtMDToolsLibrary").Text = " "
+                CType(ctl("ButtOK"), Button).PerformClick()
+                Dim stayed = f.Visible
+                f.Close()
+                Assert.Contains(d.Seen, Function(t) t.Contains("Enter the MDTools library path."))
+                Assert.True(stayed)
+                Assert.Equal("/data/mdtools", u.MDToolLibraryPath)
+                Assert.False(u.UseMDToolsData)
+            End Using
+        Finally
+            u.QMUserName = old(0) : u.QMPassword = old(1) : u.MDToolLibraryPath = old(2) : u.UseMDToolsData = oldUse
+        End Try
+    End Sub
+
     ''' <summary>The dialog commands: each opens its form (the settings dialog at its page), and the test answers it.</summary>
     <Theory>
     <InlineData("CC4", "OK", "Version: R1")>
