@@ -300,7 +300,7 @@ Partial Public Class AddSymbol
                     'Close the newly Inserted Drawing
                     MakePreviousDocumentCurrent()
                     acTempDoc.CloseAndDiscard()
-                    'bug 4382 Revert the current drawing to original state after ave file
+                    'Revert the current drawing to its original state after saving the file
                     oActiveDocument = oTargetDocument
 
                     oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized
@@ -324,7 +324,7 @@ Partial Public Class AddSymbol
                     ' The original document is made current before the temporary one is discarded.
                     MakePreviousDocumentCurrent()
                     acTempDoc.CloseAndDiscard()
-                    'bug 4382 Revert the current drawing to original state after ave file
+                    'Revert the current drawing to its original state after saving the file
                     oActiveDocument = oDocsManager.MdiActiveDocument
 
                     oActiveDocument.Window.WindowState = Autodesk.AutoCAD.Windows.Window.State.Maximized

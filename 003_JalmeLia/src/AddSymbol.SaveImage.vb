@@ -426,8 +426,6 @@ Partial Public Class AddSymbol
             ' Line smoothing is switched off for the capture. The previous value is put back in
             ' Finally, whether or not CaptureImage returns normally.
             AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", 0)
-            '------------VES-3754---------
-            '----------VES-4334-----------------------
             CaptureImage(CInt(iImageWidth), CInt(iImageHeight), False)
 
         Catch
@@ -515,7 +513,7 @@ Partial Public Class AddSymbol
                 smoothOption = AcadBase.Core.Application.GetSystemVariable("LINESMOOTHING")
                 AcadBase.Core.Application.SetSystemVariable("LINESMOOTHING", 0)
 
-                CaptureImage(CInt(iImageWidth), CInt(iImageHeight), True) '------------VES-3754---------
+                CaptureImage(CInt(iImageWidth), CInt(iImageHeight), True)
 
             Catch
                 Throw

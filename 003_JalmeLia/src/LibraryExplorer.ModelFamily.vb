@@ -262,7 +262,6 @@ Partial Public Class LibraryExplorer
                 GetFPTUnitCollection(oFPTUnitCol)
                 Dim compID As Integer = 0
                 If ArrCompTypeIDs.Length = 1 Then compID = ArrCompTypeIDs(0)
-                '#13398
                 Dim hyDrawComponentService As New HyDrawCAD_DataInterface.HyDrawComponentDataService
                 Dim arrManufacturer As String() = hyDrawComponentService.FetchManufacturersFromXml()
                 Cursor.Current = Cursors.WaitCursor
@@ -407,7 +406,6 @@ Partial Public Class LibraryExplorer
                 GetFPTUnitCollection(oFPTUnitCol)
                 Dim compID As Integer = 0
                 If ArrCompTypeIDs.Length = 1 Then compID = ArrCompTypeIDs(0)
-                '#13398
                 Dim hyDrawComponentService As New HyDrawCAD_DataInterface.HyDrawComponentDataService
                 Dim arrManufacturer As String() = hyDrawComponentService.FetchManufacturersFromXml()
                 Cursor.Current = Cursors.WaitCursor

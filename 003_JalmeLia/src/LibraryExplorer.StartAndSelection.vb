@@ -503,7 +503,7 @@ Partial Public Class LibraryExplorer
             End If
         Else
             BtnEditMode.Enabled = True
-            Dim IsFromEdit As Boolean = False 'Add For Issue_No_680
+            Dim IsFromEdit As Boolean = False
             If BtnEditMode.Checked = True Then
                 PanelEditControls.Visible = True
                 If Not SplitContainerMain.Panel2Collapsed = True Then
@@ -521,7 +521,7 @@ Partial Public Class LibraryExplorer
                 Else
                     ' The main lower pane is collapsed, so the component symbol buttons are
                     ' disabled further down.
-                    IsFromEdit = True 'Add For Issue_No_680
+                    IsFromEdit = True
                 End If
                 PanelPortEdit.Visible = True
 
@@ -550,7 +550,7 @@ Partial Public Class LibraryExplorer
                 Btn_EditPort.Enabled = False
                 Btn_DeletePort.Enabled = False
             End If
-            If IsFromEdit = True Then 'Add For Issue_No_680
+            If IsFromEdit = True Then
                 Btn_AddSymbol.Enabled = False
                 Btn_DeleteSymbol_Component.Enabled = False
                 Btn_EditSymbol_Component.Enabled = False

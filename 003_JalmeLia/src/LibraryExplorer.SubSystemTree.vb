@@ -554,7 +554,6 @@ Partial Public Class LibraryExplorer
                 ' Expand is offered only for a collapsed node that has children, and Collapse only
                 ' for an expanded one that has children.
                 If Not ClickedNode.IsExpanded Then
-                    'This If-Else Part done against task HYL-103 
                     If ClickedNode.Nodes.Count = 0 Then
                         ExpandToolStripMenuItemSubSys.Enabled = False
                     Else
