@@ -237,7 +237,7 @@ Public Class Commands001Tests
         If TypeOf g Is PropertyGrid Then f.Text &= " " & CType(g, PropertyGrid).SelectedObject.GetType().Name
     End Sub
 
-    ' ---- start and ribbon (A1, A2) ----
+    ' ---- start and ribbon ----
 
     <Fact>
     Public Sub InitializeSetsTheSystemVariablesOfTheOpenDrawing()

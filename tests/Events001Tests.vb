@@ -39,7 +39,7 @@ Public Class EventHandlerFixture
     End Function
 End Class
 
-''' <summary>The event handler (A3) and the context menus it attaches (A4), on drawings opened after it was made.</summary>
+''' <summary>The event handler and the context menus it attaches, on drawings opened after it was made.</summary>
 Public Class Events001Tests
     Implements IClassFixture(Of EventHandlerFixture)
 

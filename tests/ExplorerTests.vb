@@ -79,7 +79,7 @@ Public Class ExplorerFixture
     End Sub
 End Class
 
-''' <summary>Library Explorer jobs L1-L7 through the explorer's own code, then the rules they rest on.</summary>
+''' <summary>The Library Explorer's jobs (open, browse, insert, search, ports, subsystems, edit mode) through the explorer's own code, then the rules they rest on.</summary>
 Public Class ExplorerTests
     Implements IClassFixture(Of ExplorerFixture)
 

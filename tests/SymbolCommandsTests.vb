@@ -137,7 +137,7 @@ Public Class SymbolDrawing
 End Class
 
 ''' <summary>
-''' Issue 8: the symbol-editing commands of HyDrawCommands run by name in the host (behind the licence check), one
+''' The symbol-editing commands of HyDrawCommands run by name in the host (behind the licence check), one
 ''' each; then the selection and transform rules they rest on.
 ''' </summary>
 Public Class SymbolCommandsTests

@@ -40,7 +40,7 @@ Public Class SymbolLibraryFixture
     End Sub
 End Class
 
-''' <summary>Jobs L8 (add a symbol, subsystem or port to the library) and L9 (build, edit, end the edit) through 003's own code, then the rules they rest on.</summary>
+''' <summary>Adding a symbol, subsystem or port to the library, and building, editing and ending the edit, through 003's own code, then the rules they rest on.</summary>
 Public Class SymbolFlowTests
     Implements IClassFixture(Of SymbolLibraryFixture)
 
@@ -205,7 +205,7 @@ Public Class SymbolFlowTests
         CType(oAdd.Controls.Find("cmdOk", True)(0), Button).PerformClick()
     End Sub
 
-    ' ---- L8: add to the library ----
+    ' ---- add to the library ----
 
     <Fact>
     Public Sub AddSymbolFormWritesDwgGifAndRow()
@@ -242,7 +242,7 @@ Public Class SymbolFlowTests
         Assert.Equal(before, Rows(SymDb).Length)
     End Sub
 
-    ' ---- L9: build ----
+    ' ---- build ----
 
     <Fact>
     Public Sub BuildSymbolThenSaveChangesInsertsTheBuiltSymbol()
@@ -356,7 +356,7 @@ Public Class SymbolFlowTests
         Assert.Equal(before, Rows(SubDb).Length)
     End Sub
 
-    ' ---- L9: edit a library symbol, then save, save as new or discard ----
+    ' ---- edit a library symbol, then save, save as new or discard ----
 
     Private Function EditMaster(sName As String, Optional sType As String = "COMPONENT") As String
         Application.DocumentManager.Add("")
@@ -429,7 +429,7 @@ Public Class SymbolFlowTests
         Assert.Equal(sBefore, File.ReadAllText(sDwg))
     End Sub
 
-    ' ---- L9: edit a placed symbol ----
+    ' ---- edit a placed symbol ----
 
     Private Function EditPlaced(sName As String) As ObjectId
         Dim id = Placed(sName)
