@@ -88,8 +88,7 @@ Namespace HyDrawCAD_InsertSymbol
 
         Public Function FromHandle(ByVal db As Database, ByVal text As String) As ObjectId
             Try
-                Dim id As ObjectId = db.GetObjectId(False, New Handle(Convert.ToInt64(text, 16)), 0)
-                Return id
+                Return db.GetObjectId(False, New Handle(Convert.ToInt64(text, 16)), 0)
             Catch
                 Return ObjectId.Null
             End Try

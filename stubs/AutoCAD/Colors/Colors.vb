@@ -68,8 +68,7 @@ Namespace Autodesk.AutoCAD.Colors
             Dim hue = ((index - 10) \ 10) * 15.0, vr = (index - 10) Mod 10
             Dim value = {1.0, 1.0, 0.8, 0.8, 0.6, 0.6, 0.5, 0.5, 0.3, 0.3}(vr)
             Dim sat = If(vr Mod 2 = 0, 1.0, 0.5)
-            Dim c = HsvToRgb(hue, sat, value)
-            Return c
+            Return HsvToRgb(hue, sat, value)
         End Function
         Private Shared Function HsvToRgb(h As Double, s As Double, v As Double) As Integer
             Dim i = CInt(Math.Floor(h / 60)) Mod 6, f = h / 60 - Math.Floor(h / 60)
