@@ -685,7 +685,7 @@ Partial Public Class LibraryExplorer
 
     Private Function GetEmptyContextMenuSubSys() As ContextMenuStrip
         If mEmptyContextMenuSubSys Is Nothing Then
-            mEmptyContextMenuSubSys = New ContextMenuStrip 'BTE-506 added to disable long menu strip items
+            mEmptyContextMenuSubSys = New ContextMenuStrip ' an empty menu disables the long menu strip items
         End If
         Return mEmptyContextMenuSubSys
     End Function
