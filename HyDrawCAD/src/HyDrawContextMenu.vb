@@ -554,7 +554,7 @@ Public Class HyDrawContextMenu
     ''' <summary>
     ''' Returns an Icon owning a copy of the bitmap's HICON, then releases the HICON and the bitmap.
     ''' </summary>
-    Private Function ToOwnedIcon(ByVal DrawingImage As Bitmap) As System.Drawing.Icon
+    Friend Shared Function ToOwnedIcon(ByVal DrawingImage As Bitmap) As System.Drawing.Icon
         Dim hIcon As IntPtr = DrawingImage.GetHicon
         Try
             Return CType(Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)

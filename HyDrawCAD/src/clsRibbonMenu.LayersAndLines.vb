@@ -434,7 +434,6 @@ Partial Public Class clsRibbonMenu : Implements IExtensionApplication
         Return LineImage
 
     End Function
-    Private Declare Function DestroyLineIconHandle Lib "user32.dll" Alias "DestroyIcon" (ByVal hIcon As IntPtr) As Boolean
     ''' <summary>
     ''' Same drawing as GetButtonImage, returned as an Icon built from the bitmap's icon handle.
     ''' </summary>
@@ -457,13 +456,7 @@ Partial Public Class clsRibbonMenu : Implements IExtensionApplication
         gfx.Dispose()
         brushWhite.Dispose()
         AutoImg.Dispose()
-        Dim hIcon As IntPtr = LineImage.GetHicon
-        Dim tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
-        Dim resultIcon As System.Drawing.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
-        tmpIcon.Dispose()
-        DestroyLineIconHandle(hIcon)
-        LineImage.Dispose()
-        Return resultIcon
+        Return HyDrawContextMenu.ToOwnedIcon(LineImage)
 
     End Function
 
