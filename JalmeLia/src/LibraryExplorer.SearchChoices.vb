@@ -451,13 +451,14 @@ Partial Public Class LibraryExplorer
         ' split on ";".
         If CheckedComboBoxManufacturer.Text <> "" Then
             If CheckedComboBoxManufacturer.Text = resManager.GetString("All") Then
+                Dim AllOffset As Integer = If(CheckedComboBoxManufacturer.Items(0).ToString = resManager.GetString("All"), 1, 0)
                 For i = 0 To CheckedComboBoxManufacturer.Items.Count - 1
                     If CheckedComboBoxManufacturer.Items(i) <> resManager.GetString("All") Then
                         ' Manufacturer items are stored one slot lower than their list position
                         ' when "All" is at index 0, so the list ["All","A","B"] yields selManufacturer
                         ' = ["A","B"].
-                        ReDim Preserve selManufacturer(0 To i - If(CheckedComboBoxManufacturer.Items(0).ToString = resManager.GetString("All"), 1, 0))
-                        selManufacturer(i - If(CheckedComboBoxManufacturer.Items(0).ToString = resManager.GetString("All"), 1, 0)) = CheckedComboBoxManufacturer.Items(i).ToString
+                        ReDim Preserve selManufacturer(0 To i - AllOffset)
+                        selManufacturer(i - AllOffset) = CheckedComboBoxManufacturer.Items(i).ToString
                     End If
                 Next
             Else
