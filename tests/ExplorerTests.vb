@@ -365,6 +365,32 @@ Public Class ExplorerTests
         End Using
     End Sub
     <Fact>
+    Public Sub L5_PortDroppedOnAnEnvelopeLineIsTaggedWithThatLine()
+        Dim env As ObjectId
+        Using lk = F.Doc.LockDocument(), tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(F.Doc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim pl = SymbolDrawing.Pl(True, 150, 0, 250, 0, 250, 50, 150, 50)
+            env = SymbolCommandsFixture.Add(tr, ms, pl)
+            HyDrawCAD_InsertSymbol.DrawingData.SetXData(pl, tr, "VESTHyDrawEnv", "ENVELOPE")
+            tr.Commit()
+        End Using
+        Dim sPort = Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "dwg", "00148Circle.dwg")
+        Invoke(LE, "ListViewPort_SymbolDroped", sPort, New Point3d(200, 0, 0))
+        RunSent()
+        Dim id As ObjectId
+        Answer("OK")
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            id = CType(Invoke(LE, "InsertPort"), ObjectId)
+            tr.Commit()
+        End Using
+        Pending.Dispose()
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim xd = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).GetXDataForApplication("EnvelopeData")
+            Assert.NotNull(xd)
+            Assert.Equal(env.Handle.ToString(), CStr(xd.AsArray()(1).Value))
+        End Using
+    End Sub
+    <Fact>
     Public Sub L6_SubsystemTabInsertsASubsystemAsBlockOrExploded()
         OpenFolder("TreeViewSubSystem", "TreeViewSubSystem_NodeMouseClick", "General")
         Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewSusSystem")

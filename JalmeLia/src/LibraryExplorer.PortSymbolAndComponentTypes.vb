@@ -282,7 +282,8 @@ Partial Public Class LibraryExplorer
 
 
                     Next
-                    ' XData code 1042 takes a Double, so the whole-degree angle is converted.
+                    ' XData codes 1040 to 1042 take a Double, so the whole-degree angle is
+                    ' converted, and so are the alignment code and the middle flag (1 or 0).
                     Dim Angle As Double = CDbl(RotationAngle)
 
 
@@ -290,9 +291,9 @@ Partial Public Class LibraryExplorer
                     ' on the port symbol so its placement can be read back from the drawing.
                     Dim resBuf As New ResultBuffer
                     resBuf.Add(New TypedValue(1001, "EnvelopeData"))
-                    resBuf.Add(New TypedValue(1000, SelectedLineHandle.Value))
-                    resBuf.Add(New TypedValue(1040, Alignment))
-                    resBuf.Add(New TypedValue(1041, AlignMiddle))
+                    resBuf.Add(New TypedValue(1000, SelectedLineHandle.ToString()))
+                    resBuf.Add(New TypedValue(1040, CDbl(Alignment)))
+                    resBuf.Add(New TypedValue(1041, If(AlignMiddle, 1.0, 0.0)))
                     resBuf.Add(New TypedValue(1042, Angle))
 
                     Dim acRegAppId As ObjectId = oActiveDocument.Database.RegAppTableId

@@ -84,6 +84,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return New ResultBuffer(XDataBuf)
             End Get
             Set(value As ResultBuffer)
+                ' As in AutoCAD, a value whose type does not fit its group code is refused: text for 1000-1005, Double for 1040-1042, Short for 1070, Integer for 1071.
+                If value IsNot Nothing AndAlso value.AsArray().Any(Function(tv) (tv.TypeCode >= 1000 AndAlso tv.TypeCode <= 1005 AndAlso tv.TypeCode <> 1004 AndAlso TypeOf tv.Value IsNot String) OrElse (tv.TypeCode >= 1040 AndAlso tv.TypeCode <= 1042 AndAlso TypeOf tv.Value IsNot Double) OrElse (tv.TypeCode = 1070 AndAlso TypeOf tv.Value IsNot Short) OrElse (tv.TypeCode = 1071 AndAlso TypeOf tv.Value IsNot Integer)) Then Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
                 WillModify()
                 Dim groups = SplitXData(XDataBuf)
                 For Each g In SplitXData(If(value Is Nothing, Nothing, value.AsArray()))
