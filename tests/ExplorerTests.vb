@@ -391,6 +391,28 @@ Public Class ExplorerTests
         End Using
     End Sub
     <Fact>
+    Public Sub L5_PortInsertedWithAnEmptyPressureTakesTheFlowTypedAndNoEarlierPressure()
+        Ctl(Of ComboBox)("ComboPortType").SelectedItem = "SAE Flange"
+        Dim grid = Ctl(Of DataGridView)("DataGridPort")
+        Dim sPort = Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "dwg", "00148Circle.dwg")
+        Dim id As ObjectId
+        For Each s In {("200", "100"), (Nothing, "50")}
+            grid.Rows(0).Cells(1).Value = s.Item1
+            grid.Rows(1).Cells(1).Value = s.Item2
+            Invoke(LE, "ListViewPort_SymbolDroped", sPort, New Point3d(300, 10, 0))
+            RunSent()
+            Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+                id = CType(Invoke(LE, "InsertPort"), ObjectId)
+                tr.Commit()
+            End Using
+        Next
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            Dim design = New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).ReadSymbolProperties(CType(tr.GetObject(id, OpenMode.ForRead), BlockReference), "DesignData")
+            Assert.Equal("", CStr(design("DesignPressure").Value))
+            Assert.Equal("50", CStr(design("DesignFlow").Value))
+        End Using
+    End Sub
+    <Fact>
     Public Sub L6_SubsystemTabInsertsASubsystemAsBlockOrExploded()
         OpenFolder("TreeViewSubSystem", "TreeViewSubSystem_NodeMouseClick", "General")
         Dim lsv = Ctl(Of HyDrawSymbolListView)("ListViewSusSystem")

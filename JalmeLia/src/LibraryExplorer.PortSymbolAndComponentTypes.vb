@@ -86,11 +86,10 @@ Partial Public Class LibraryExplorer
         ClearPortData = ChkClearData.Checked
         ExternalPortItemID = TxtPortName.Text.Trim
         Try
-            ' Row 0 holds pressure and row 1 flow, both in column 1. An empty cell raises
-            ' NullReferenceException, which is ignored, so that value keeps whatever the previous
-            ' port used.
-            ExternalPortOpPressure = Me.DataGridPort.Rows(0).Cells(1).Value.ToString()
-            ExternalPortFlow = Me.DataGridPort.Rows(1).Cells(1).Value.ToString()
+            ' Row 0 holds pressure and row 1 flow, both in column 1. An empty cell gives an empty
+            ' value, not the previous port's.
+            ExternalPortOpPressure = Convert.ToString(Me.DataGridPort.Rows(0).Cells(1).Value)
+            ExternalPortFlow = Convert.ToString(Me.DataGridPort.Rows(1).Cells(1).Value)
         Catch ex As NullReferenceException
 
         End Try
