@@ -160,7 +160,7 @@ Partial Public Class AddSymbol
                     RBX.Add(New TypedValue(1001, oTag))
                     RBX.Add(New TypedValue(1000, "a"))
                     RBX.Add(New TypedValue(1000, "b"))
-                    RBX.Add(New TypedValue(1071, show))
+                    RBX.Add(New TypedValue(1071, If(show, 1, 0)))
                     ' The application name must be in the RegAppTable before XData that uses it is
                     ' assigned to the text, which is why this registration comes before the XData
                     ' is set.
