@@ -314,6 +314,28 @@ Public Class ExplorerTests
         Assert.False(File.Exists(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols", "Motors", "Motorsdwg", "M09.dwg")))
         Assert.Empty(lv.Items)
     End Sub
+    ''' <summary>One click on the delete button (the press, then the click) asks once.</summary>
+    <Fact>
+    Public Sub L7_OneClickOnDeleteAsksOnce()
+        OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")
+        Dim lv = CType(Ctl(Of HyDrawSymbolListView)("LSviewMenuSymbol").Controls.Find("ListViewExplorer", True)(0), ListView)
+        lv.Items(0).Selected = True
+        Dim nAsked = 0
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   Dim f = Windows.Forms.Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                                   If f Is Nothing Then Return
+                                   nAsked += 1
+                                   f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "No").PerformClick()
+                               End Sub
+            t.Start()
+            Dim btn = CType(LE.GetType().GetProperty("Btn_DeleteSymbol_Component", All).GetValue(LE), ToolStripItem)
+            Invoke(btn, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            Invoke(btn, "OnClick", EventArgs.Empty)
+        End Using
+        Assert.Equal(1, nAsked)
+        Assert.NotEmpty(lv.Items)
+    End Sub
     <Fact>
     Public Sub L7_SymbolTileDroppedOnAnotherFolderMovesThere()
         Dim oData As New HyDrawCAD_DataInterface.SymbolLibraryData(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "MenuData", "HydraulicSymbols.xml"))

@@ -391,7 +391,7 @@ Partial Public Class LibraryExplorer
         BtnEditSymbolFromSearch.Enabled = False
     End Sub
 
-    Private Sub tsbDeleteSymbol_Click(sender As Object, e As EventArgs) Handles Btn_DeleteSymbol_Component.MouseDown, Btn_DeleteSymbol_Component.Click
+    Private Sub tsbDeleteSymbol_Click(sender As Object, e As EventArgs) Handles Btn_DeleteSymbol_Component.Click
         If Not LSviewMenuSymbol.DeleteSymbolToolStripMenuItem.Enabled Then
             LSviewMenuSymbol.DeleteSymbolToolStripMenuItem.Enabled = True
         End If
@@ -405,7 +405,7 @@ Partial Public Class LibraryExplorer
         End If
     End Sub
 
-    Private Sub BtnDeleteSymbolFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSymbolFromSearch.MouseDown, BtnDeleteSymbolFromSearch.Click
+    Private Sub BtnDeleteSymbolFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSymbolFromSearch.Click
         If Not LsSearchedSymbol.DeleteSymbolToolStripMenuItem.Enabled Then
             LsSearchedSymbol.DeleteSymbolToolStripMenuItem.Enabled = True
         End If

@@ -270,7 +270,7 @@ Partial Public Class LibraryExplorer
             End If
         End Sub
 
-        Private Sub BtnDeleteSubsysFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSubsysFromSearch.MouseDown, BtnDeleteSubsysFromSearch.Click
+        Private Sub BtnDeleteSubsysFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSubsysFromSearch.Click
             ' PerformClick ignores a disabled item, so the delete item is enabled before it is
             ' triggered.
             If Not Me.HyDrawSubSysListViewSearch.DeleteSubSysToolStripMenuItem.Enabled Then
