@@ -495,6 +495,22 @@ Public Class ExplorerTests
         Assert.Equal({"1/4", "1/4", "1/4", "False", "False"}, {l.PortSize, l.Mounting, l.NominalID, CStr(l.WithOring), CStr(l.WithThroughBoltHoles)})
     End Sub
 
+    ''' <summary>A right-click on a result row other than the current one offers the datasheet item for that row's model.</summary>
+    <Fact>
+    Public Sub L4_RightClickOnAnotherResultRowChecksThatRowsCatalog()
+        Dim ds As New DataSet, sData = Path.Combine(F.Root, "Data", "HyDrawData.xml")
+        ds.ReadXml(sData)
+        ds.Tables("Models").Rows.Add(502, "DV-200", "DV", "PN-200", "Acme", 4, 1, "Valve 200", "", False)
+        ds.Tables("LinkedDocs").Rows.Add(1, "DV-200.pdf", "Catalog", "", "", False, 502)
+        ds.WriteXml(sData, XmlWriteMode.WriteSchema)
+        Ctl(Of ComboBox)("CombCompType").SelectedItem = "Directional Valve"
+        Invoke(LE, "BtnSearch_Click", Nothing, EventArgs.Empty)
+        Dim g = Ctl(Of DataGridView)("DGVBaseModels")
+        g.CurrentCell = g.Rows(0).Cells(0)
+        Invoke(LE, "DGVBaseModels_CellMouseDown", g, New DataGridViewCellMouseEventArgs(0, 1, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)))
+        Assert.Equal("DV-200", CStr(g.SelectedRows(0).Cells("ModelCode").Value))
+        Assert.True(g.ContextMenuStrip.Items(2).Enabled)
+    End Sub
     <Fact>
     Public Sub L4_SearchByTypeFillsResultsAndInsertsTheChosenModel()
         Ctl(Of ComboBox)("CombCompType").SelectedItem = "Directional Valve"

@@ -52,11 +52,13 @@ Partial Public Class LibraryExplorer
                     Me.ContextMenuListViewMenu.Items(0).Enabled = False
                     Me.ContextMenuListViewMenu.Items(1).Enabled = True
                     If Me.rbLocalComponentData.Checked Then
-                        Dim RowIndex As Integer = DGVBaseModels.CurrentRow.Index
+                        ' The row just selected, which the menu items act on; setting Selected
+                        ' does not move CurrentRow.
+                        Dim RowIndex As Integer = If(DGVBaseModels.SelectedRows.Count > 0, DGVBaseModels.SelectedRows(0).Index, -1)
 
-                        ' Without a ModelCode column, item 2 keeps whatever state an earlier click
-                        ' left it in.
-                        If DGVBaseModels.Columns.Contains("ModelCode") Then
+                        ' Without a ModelCode column or a selected row, item 2 keeps whatever state
+                        ' an earlier click left it in.
+                        If RowIndex >= 0 AndAlso DGVBaseModels.Columns.Contains("ModelCode") Then
                             Dim ColIndex As Integer = DGVBaseModels.Columns("ModelCode").Index
 
                             ' With local data, item 2 is offered only when a catalog exists for
