@@ -242,6 +242,29 @@ Public Class SymbolFlowTests
         Assert.Equal(before, Rows(SymDb).Length)
     End Sub
 
+    ''' <summary>A placed symbol whose reference carries a SOLENOID1ID attribute is added with its solenoid ID text (XData Solenoid1ID).</summary>
+    <Fact>
+    Public Sub AddedSymbolWithASolenoidIdAttributeKeepsItsSolenoidIdText()
+        Dim id = Placed("V1")
+        Using tr = Doc().Database.TransactionManager.StartTransaction()
+            Dim ar As New AttributeReference(New Point3d(50, 12, 0), "Y1", "SOLENOID1ID", ObjectId.Null) With {.Height = 2.5}
+            CType(tr.GetObject(id, OpenMode.ForWrite), BlockReference).AttributeCollection.AppendAttribute(ar)
+            tr.AddNewlyCreatedDBObject(ar, True)
+            tr.Commit()
+        End Using
+        Host.QueueInput(id.Handle.Value.ToString("X")) : Host.QueueInput("")
+        Call New AddSymbol(False) With {.LibraryID = 41, .FolderID = 1}.AddValidSymbol(False)
+        Dim r = Rows(SymDb).Last()
+        Using db As New Database(False, True)
+            db.ReadDwgFile(Path.Combine(F.Root, "Symbol Library", "Hydraulic Symbols", "Symbols", CStr(r("Path")), r("Path") & "dwg", r("DrawingName") & ".dwg"), FileShare.Read, True, "")
+            Using tr = db.TransactionManager.StartTransaction()
+                Dim ms = CType(tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                Dim texts = ms.Cast(Of ObjectId).Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).OfType(Of DBText)()
+                Assert.Contains(texts, Function(t) t.TextString = "Y1" AndAlso t.GetXDataForApplication("Solenoid1ID") IsNot Nothing)
+            End Using
+        End Using
+    End Sub
+
     ' ---- build ----
 
     <Fact>
