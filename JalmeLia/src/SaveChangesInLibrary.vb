@@ -145,9 +145,10 @@ Public Class SaveChangesInLibrary
 
             acTrans.Commit()
         Catch ex As System.Exception
-            ' Any failure undoes this transaction and skips the image. Closing and the refresh
-            ' event below still happen.
+            ' Any failure undoes this transaction, is shown, and skips the image and the date
+            ' update. Closing and the refresh event below still happen.
             acTrans.Abort() : IsSuccess = False
+            MsgBox(ex.Message)
         Finally
             acDocLck.Dispose()
             acTrans.Dispose()
@@ -192,7 +193,7 @@ Public Class SaveChangesInLibrary
 
         End Try
         Dim SymbolName As String = System.IO.Path.GetFileNameWithoutExtension(dwgFilePath)
-        UpdateComponentTypeAndDateModified(SymbolName, LibraryType)
+        If IsSuccess Then UpdateComponentTypeAndDateModified(SymbolName, LibraryType)
         RaiseEvent UpdateImageInLE(True, SymbolName, LibraryType, IsSearchedSymbol)
 
     End Sub
