@@ -192,6 +192,24 @@ Public Class ExplorerTests
         Assert.Equal("SAE Flange", CStr(Ctl(Of DataGridView)("DataGridPort").Rows(2).Cells(1).Value))
     End Sub
 
+    ''' <summary>The saved data source is chosen, after the background fetch, on the palette's own thread.</summary>
+    <Fact>
+    Public Sub L1_SavedDataSourceIsChosenOnThePalettesThread()
+        Dim rb = Ctl(Of RadioButton)("rbLocalComponentData")
+        Dim worker = CType(LE.GetType().GetProperty("BackgroundWorker1", All).GetValue(LE), ComponentModel.BackgroundWorker)
+        Dim nThread = -1
+        Dim h As EventHandler = Sub() nThread = Threading.Thread.CurrentThread.ManagedThreadId
+        rb.Checked = False
+        AddHandler rb.CheckedChanged, h
+        LE.PopulateLibraryExplorer()
+        Dim tEnd = Date.Now.AddSeconds(10)
+        While (worker.IsBusy OrElse Not rb.Checked) AndAlso Date.Now < tEnd
+            Windows.Forms.Application.DoEvents()
+        End While
+        RemoveHandler rb.CheckedChanged, h
+        Assert.True(rb.Checked)
+        Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, nThread)
+    End Sub
     <Fact>
     Public Sub L2_FolderShowsItsSymbols()
         OpenFolder("TreeViewComponent", "TreeView1_NodeMouseClick", "General")

@@ -264,12 +264,15 @@ Partial Public Class LibraryExplorer
             ' The fetched flag is cleared before each fetch begins.
             FPTComponentsFetched = False
             GetOnlineComponents(True)
-            ' The saved setting decides which data source is selected once the fetch returns.
-            If My.Settings.IsSerchUsingLocalDatabase Then
-                rbLocalComponentData.Checked = True
-            Else
-                rbVESTOnlineData.Checked = True
-            End If
+            ' The saved setting decides which data source is selected once the fetch returns. The
+            ' buttons, and the lists their change refills, are set on the palette's own thread.
+            Me.Invoke(Sub()
+                          If My.Settings.IsSerchUsingLocalDatabase Then
+                              rbLocalComponentData.Checked = True
+                          Else
+                              rbVESTOnlineData.Checked = True
+                          End If
+                      End Sub)
         End Sub
 
         Private Sub BtnDeleteSubsysFromSearch_Click(sender As Object, e As EventArgs) Handles BtnDeleteSubsysFromSearch.Click
