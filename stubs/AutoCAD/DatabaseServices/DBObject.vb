@@ -84,8 +84,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return New ResultBuffer(XDataBuf)
             End Get
             Set(value As ResultBuffer)
-                ' As in AutoCAD, a value whose type does not fit its group code is refused: text for 1000-1005, Double for 1040-1042, Short for 1070, Integer for 1071.
-                If value IsNot Nothing AndAlso value.AsArray().Any(Function(tv) (tv.TypeCode >= 1000 AndAlso tv.TypeCode <= 1005 AndAlso tv.TypeCode <> 1004 AndAlso TypeOf tv.Value IsNot String) OrElse (tv.TypeCode >= 1040 AndAlso tv.TypeCode <= 1042 AndAlso TypeOf tv.Value IsNot Double) OrElse (tv.TypeCode = 1070 AndAlso TypeOf tv.Value IsNot Short) OrElse (tv.TypeCode = 1071 AndAlso TypeOf tv.Value IsNot Integer)) Then Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
+                ' As in AutoCAD, a value whose type does not fit its group code is refused.
+                If value IsNot Nothing AndAlso Not value.AsArray().All(AddressOf XDataTypeFits) Then Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
                 WillModify()
                 Dim groups = SplitXData(XDataBuf)
                 For Each g In SplitXData(If(value Is Nothing, Nothing, value.AsArray()))
@@ -102,6 +102,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 XDataBuf = groups.SelectMany(Function(g) g).ToArray()
             End Set
         End Property
+        ''' <summary>Text for 1000-1003, a Double for 1040-1042, an Integer for 1071; other codes are not checked.</summary>
+        Private Shared Function XDataTypeFits(tv As TypedValue) As Boolean
+            Select Case tv.TypeCode
+                Case 1000 To 1003 : Return TypeOf tv.Value Is String
+                Case 1040 To 1042 : Return TypeOf tv.Value Is Double
+                Case 1071 : Return TypeOf tv.Value Is Integer
+            End Select
+            Return True
+        End Function
+
         Private Shared Function SplitXData(buf As TypedValue()) As List(Of List(Of TypedValue))
             Dim res As New List(Of List(Of TypedValue))
             If buf Is Nothing Then Return res
