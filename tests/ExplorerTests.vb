@@ -404,6 +404,16 @@ Public Class ExplorerTests
             Assert.Equal("100", CStr(sp.ReadSymbolProperties(br, "DesignData")("DesignFlow").Value))
         End Using
     End Sub
+    ''' <summary>The shipped circle port dropped from the port list at a point, then inserted as InsertExtPort does after the licence check.</summary>
+    Private Function DropAndInsertPort(pt As Point3d) As ObjectId
+        Invoke(LE, "ListViewPort_SymbolDroped", Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "dwg", "00148Circle.dwg"), pt)
+        RunSent()
+        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
+            DropAndInsertPort = CType(Invoke(LE, "InsertPort"), ObjectId)
+            tr.Commit()
+        End Using
+    End Function
+
     <Fact>
     Public Sub L5_PortDroppedOnAnEnvelopeLineIsTaggedWithThatLine()
         Dim env As ObjectId
@@ -414,15 +424,8 @@ Public Class ExplorerTests
             HyDrawCAD_InsertSymbol.DrawingData.SetXData(pl, tr, "VESTHyDrawEnv", "ENVELOPE")
             tr.Commit()
         End Using
-        Dim sPort = Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "dwg", "00148Circle.dwg")
-        Invoke(LE, "ListViewPort_SymbolDroped", sPort, New Point3d(200, 0, 0))
-        RunSent()
-        Dim id As ObjectId
         Answer("OK")
-        Using tr = F.Doc.Database.TransactionManager.StartTransaction()
-            id = CType(Invoke(LE, "InsertPort"), ObjectId)
-            tr.Commit()
-        End Using
+        Dim id = DropAndInsertPort(New Point3d(200, 0, 0))
         Pending.Dispose()
         Using tr = F.Doc.Database.TransactionManager.StartTransaction()
             Dim xd = CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).GetXDataForApplication("EnvelopeData")
@@ -434,17 +437,11 @@ Public Class ExplorerTests
     Public Sub L5_PortInsertedWithAnEmptyPressureTakesTheFlowTypedAndNoEarlierPressure()
         Ctl(Of ComboBox)("ComboPortType").SelectedItem = "SAE Flange"
         Dim grid = Ctl(Of DataGridView)("DataGridPort")
-        Dim sPort = Path.Combine(F.Root, "Symbol Library", "Miscellaneous Symbols", "dwg", "00148Circle.dwg")
         Dim id As ObjectId
         For Each s In {("200", "100"), (Nothing, "50")}
             grid.Rows(0).Cells(1).Value = s.Item1
             grid.Rows(1).Cells(1).Value = s.Item2
-            Invoke(LE, "ListViewPort_SymbolDroped", sPort, New Point3d(300, 10, 0))
-            RunSent()
-            Using tr = F.Doc.Database.TransactionManager.StartTransaction()
-                id = CType(Invoke(LE, "InsertPort"), ObjectId)
-                tr.Commit()
-            End Using
+            id = DropAndInsertPort(New Point3d(300, 10, 0))
         Next
         Using tr = F.Doc.Database.TransactionManager.StartTransaction()
             Dim design = New HyDrawCAD_InsertSymbol.SymbolProperty(F.Doc).ReadSymbolProperties(CType(tr.GetObject(id, OpenMode.ForRead), BlockReference), "DesignData")
